@@ -1,0 +1,36 @@
+Partial Class ctrlEmbeddeControlContainer
+  Inherits System.Windows.Forms.UserControl
+
+  'UserControl overrides dispose to clean up the component list.
+  Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+    If disposing Then
+      If Not (components Is Nothing) Then
+        components.Dispose()
+      End If
+    End If
+    m_Source = Nothing
+    m_PWCtrl = Nothing
+    MyBase.Dispose(disposing)
+  End Sub
+
+  'Required by the Windows Form Designer
+  Private components As System.ComponentModel.IContainer
+
+  'NOTE: The following procedure is required by the Windows Form Designer
+  'It can be modified using the Windows Form Designer.
+  'Do not modify it using the code editor.
+  <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+    '
+    'ctrlEmbeddeControlContainer
+    '
+    Me.SuspendLayout()
+    Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+    Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+    Me.BackColor = System.Drawing.SystemColors.Control
+    MyBase.Name = "ctrlEmbeddeControlContainer"
+    Me.Size = New System.Drawing.Size(608, 477)
+    Me.ResumeLayout(False)
+
+  End Sub
+
+End Class
