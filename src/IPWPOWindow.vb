@@ -5,6 +5,7 @@ Public Interface IPWPOWindow
 	''' </summary>
 	WriteOnly Property UiTyp() As QuaneVelEnumUserinterfaceType
 	WriteOnly Property TypInfo() As String
+	WriteOnly Property Source() As IQuaneVelDescriptor
 End Interface
 
 Public Enum ProfileDialogType

@@ -28,7 +28,7 @@ Public Class clsAddinWrapper
     Private Function RemoveMenus(ByVal typ As QuaneVelEnumMenuTyp) As ToolStripMenuItem
 
         Dim menu As ToolStripMenuItem
-        menu = MainForm.GetMenu(typ)
+        menu = MainForm.MainMenu(typ)
         If menu Is Nothing Then Return Nothing
 
         Dim col As Collection
@@ -398,3 +398,15 @@ Public Class clsAddinWrapper
     End Function
 
 End Class
+
+''' <summary>
+''' The typinfo of the about window of an engineering application and of a communication
+''' application; it is closed before such an add-in unloads.
+''' </summary>
+Friend Module EPAConfig
+    Public Const AboutID As String = "About"
+End Module
+
+Friend Module DTMConfig
+    Public Const AboutID As String = "About"
+End Module

@@ -17,7 +17,7 @@ Public Class clsFileLogging
 
         FileId = CShort(FreeFile())
         FileOpen(FileId, Application.StartupPath & "\QUANEVEL.LOG", OpenMode.Append)
-        PrintLine(FileId, Format(Now, "yyyy-MM-dd HH:mm:ss") & ": " & text)
+        PrintLine(FileId, Strings.Format(Now, "yyyy-MM-dd HH:mm:ss") & ": " & text)
         FileClose(FileId)
 
     End Sub

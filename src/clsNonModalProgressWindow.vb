@@ -208,14 +208,14 @@ Public Class clsNonModalProgressWindow
         End Get
     End Property
 
-    Public ReadOnly Property UiTyp() As PWID.QuaneVelEnumUserinterfaceType Implements PWID.IQuaneVelDescriptor.UiTyp
+    Public ReadOnly Property UiTyp() As PWID.QuaneVelEnumUserinterfaceType Implements PWID.IQuaneVelWindow.UiTyp
         Get
             UiTyp = CTRL_Window
         End Get
     End Property
 
 
-    Public Overloads Function OnProgress(ByVal progress As Single, ByVal state As String) As Boolean
+    Public Overloads Function OnProgress(ByVal progress As Single, ByVal state As String) As Boolean Implements PWID.IQuaneVelWindow.OnProgress
         Dim handled As Boolean
 
         ' Stored first so the timer callback can apply the latest values later.
@@ -255,7 +255,7 @@ Public Class clsNonModalProgressWindow
         m_CreateProcessAysncResult = MainForm.CreateProgress(IQuaneVelDescriptor_id, title)
 
         ' An Infinite due time keeps the timer idle until Change is called.
-        m_Timer = New Threading.Timer(AddressOf UpdateProgress, Nothing, Timeout.Infinite, Timeout.Infinite)
+        m_Timer = New Threading.Timer(New Threading.TimerCallback(AddressOf UpdateProgress), Nothing, Timeout.Infinite, Timeout.Infinite)
 
         Dim i As Long
         For i = 1 To m_CallbackCol.Count

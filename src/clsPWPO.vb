@@ -151,7 +151,7 @@ Public Class clsPWPO
           End With
         End If
 
-        Dim cl As New PWUtil4.clsCmdLine(commandline)
+        Dim cl As New clsCmdLine(commandline)
         Dim cle As clsCmdLineEntry
         cle = Nothing
         Dim projfile As String
@@ -1330,7 +1330,7 @@ Public Class clsPWPO
       End If
     End If
   End Sub
-  Public Event OnExchangeProjectNode As PWID.OnExchangeProjectNodeEventHandler Implements PWID.IQuaneVelProjectEvents.OnExchangeProjectNode
+  Public Event OnExchangeProjectNode As PWID.OnExchangeProjectNodeEventHandler
   Public Sub OnProjectNameChanged(ByVal name As String) Implements IQuaneVelProjectEvents.OnProjectNameChanged
 
   End Sub

@@ -432,14 +432,14 @@ Public Class clsProfileCollection
                 loaderrefid = m_LoadActionReference
                 If m_LoadActionCallbackCol.Count > 0 Then
                     If Not CType(PWPOUiKernel, PWID.IQuaneVelUIKernel3).StartAsyncAction(m_LoadActionReference, MainLanguage.GetString("Profiles", "LoadProfileTitle", "Lade Profil"), m_LoadActionCallbackCol) Then
-                        ShowMessage(clsMessage.PWEnumMessageIDs.pwmidLoadProjectFailure, VB6.PWMsgBox.PWMsgBoxBtnConstants.pwmbOK, 0, "")
+                        ShowMessage(MSG_CANNOT_START_PROFILE_LOAD, QuaneVelEnumMessageTypes.OK, 0, "")
                     Else
                         ' True only means the async load was started. The helpers in
                         ' m_LoadActionCallbackCol do the actual restore.
                         bRet = True
                     End If
                 Else
-                    ShowMessage(clsMessage.PWEnumMessageIDs.pwmidMsg, VB6.PWMsgBox.PWMsgBoxBtnConstants.pwmbOK, 0, "No creator for Action found")
+                    ShowMessage(MSG_CANNOT_START_PROFILE_LOAD, QuaneVelEnumMessageTypes.OK, 0, "No creator for Action found")
                 End If
             End If
             TraceOut()
@@ -886,7 +886,7 @@ Public Class clsProfileCollection
     '   sequence id (I)
     'Notes:
     '---------------------------------------------------------------------------
-    Public Sub OnShowPlantNodeMenu(ByVal seqid As String, ByVal item As PWID.IQuaneVelMenuItem) Implements PWID.IQuaneVelActionEvents2.OnShowPlantNodeMenu
+    Public Sub OnShowPlantNodeMenu(ByVal seqid As String, ByVal item As PWID.IQuaneVelMenuItem) Implements PWID.IQuaneVelUIKernelEvents3.OnShowPlantNodeMenu
 
     End Sub
 

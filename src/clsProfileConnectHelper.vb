@@ -324,67 +324,67 @@ Public Class clsProfileConnectHelper
     End Sub
 
 #Region "IQuaneVelProjectEvents3"
-    Public Sub OnMoveProjectNode(ByVal id As String, ByVal newparentid As String, ByVal oldparentid As String, ByVal success As Boolean) Implements PWID.IQuaneVelProjectEvents.OnMoveProjectNode
+    Public Sub OnMoveProjectNode(ByVal id As String, ByVal newparentid As String, ByVal oldparentid As String, ByVal success As Boolean) Implements PWID.IQuaneVelProjectEvents3.OnMoveProjectNode
         'Wird Aufgerufen, wenn der Event Handler an die IQuaneVelProject Interface angeschlossen wurde
         'Wird ausgelöst, nachdem ein Projektknoten verschoben wurde
     End Sub
-    Public Sub OnSaveProjectNode(ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelProjectEvents.OnSaveProjectNode
+    Public Sub OnSaveProjectNode(ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelProjectEvents3.OnSaveProjectNode
         'Wird Aufgerufen, wenn der Event Handler an die IQuaneVelProject Interface angeschlossen wurde
         'Wird ausgelöst, nachdem ein Projektknoten gespeichert wurde
     End Sub
-    Public Sub OnProjectNameChanged(ByVal name As String) Implements PWID.IQuaneVelProjectEvents.OnProjectNameChanged
+    Public Sub OnProjectNameChanged(ByVal name As String) Implements PWID.IQuaneVelProjectEvents3.OnProjectNameChanged
         'Wird Aufgerufen, wenn der Event Handler an die IQuaneVelProject Interface angeschlossen wurde
         'Wird ausgelöst, wenn sich der Projektname geändert hat   
     End Sub
     ''' <summary>
     ''' The Valid callbacks return True, so this sink never blocks an add, a remove or a disconnect.
     ''' </summary>
-    Public Function AddProjectNodeValid(ByVal refid As String, ByVal parentid As String, ByVal catalogueid As String) As Boolean Implements PWID.IQuaneVelProjectEvents.AddProjectNodeValid
+    Public Function AddProjectNodeValid(ByVal refid As String, ByVal parentid As String, ByVal catalogueid As String) As Boolean Implements PWID.IQuaneVelProjectEvents3.AddProjectNodeValid
         'Wird Aufgerufen, wenn der Event Handler an die IQuaneVelProject Interface angeschlossen wurde
         'Wird ausgelöst zur Vorabfrage, ob ein Projektknoten hinzugefügt werden kann.
         'Projektknoten können mit Hilfe dieses Events verhindert werden.
         AddProjectNodeValid = True
     End Function
-    Public Function DisconnectNodeValid(ByVal id As String) As Boolean Implements PWID.IQuaneVelProjectEvents.DisconnectNodeValid
+    Public Function DisconnectNodeValid(ByVal id As String) As Boolean Implements PWID.IQuaneVelProjectEvents3.DisconnectNodeValid
         'Wird Aufgerufen, wenn der Event Handler an die IQuaneVelProject Interface angeschlossen wurde
         'Wird ausgelöst zur Vorabfrage, ob ein DTM disconnected werden kann
         'Eine Disconnect Operation kann mit Hilfe dieses Events verhindert werden.
         DisconnectNodeValid = True
     End Function
-    Public Sub OnAddProjectNode(ByVal refid As String, ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelProjectEvents.OnAddProjectNode
+    Public Sub OnAddProjectNode(ByVal refid As String, ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelProjectEvents3.OnAddProjectNode
         'Wird Aufgerufen, wenn der Event Handler an die IQuaneVelProject Interface angeschlossen wurde
         'Wird ausgelöst, nachdem ein Projekt Element hinzugefügt wurde
     End Sub
-    Public Sub OnChanged(ByVal changed As Boolean) Implements PWID.IQuaneVelProjectEvents.OnChanged
+    Public Sub OnChanged(ByVal changed As Boolean) Implements PWID.IQuaneVelProjectEvents3.OnChanged
         'Wird Aufgerufen, wenn der Event Handler an die IQuaneVelProject Interface angeschlossen wurde
         'Wird ausgelöst, wenn sich der Projektzustand ändert
     End Sub
     ''' <summary>
     ''' Fires for every node in the project. IntProcessAction filters by m_Ids.
     ''' </summary>
-    Public Sub OnConnectNode(ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelProjectEvents.OnConnectNode
+    Public Sub OnConnectNode(ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelProjectEvents3.OnConnectNode
         'Wird Aufgerufen, wenn der Event Handler an die IQuaneVelProject Interface angeschlossen wurde
         'Wird ausgelöst, nachdem auf einen Projektknoten eine Connect operation angewendet wurde.
         ProcessAction(id, success)
     End Sub
-    Public Sub OnDisconnectNode(ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelProjectEvents.OnDisconnectNode
+    Public Sub OnDisconnectNode(ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelProjectEvents3.OnDisconnectNode
         'Wird Aufgerufen, wenn der Event Handler an die IQuaneVelProject Interface angeschlossen wurde
         'Wird ausgelöst, nachdem auf einen Projektknoten eine Disconnect operation angewendet wurde.
         ProcessAction(id, success)
     End Sub
-    Public Sub OnDownloadNode(ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelProjectEvents.OnDownloadNode
+    Public Sub OnDownloadNode(ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelProjectEvents3.OnDownloadNode
         'Wird Aufgerufen, wenn der Event Handler an die IQuaneVelProjekt Interface angeschlossen wurde
         'Wird ausgelöst, nachdem die DM-Daten zur Device heruntergeladen wurden
     End Sub
-    Public Sub OnRemoveProjectNode(ByVal refid As String, ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelProjectEvents.OnRemoveProjectNode
+    Public Sub OnRemoveProjectNode(ByVal refid As String, ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelProjectEvents3.OnRemoveProjectNode
         'Wird Aufgerufen, wenn der Event Handler an die IQuaneVelProjekt Interface angeschlossen wurde
         'Wird ausgelöst, nachdem ein Projektelement entfernt wurde
     End Sub
-    Public Sub OnUploadNode(ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelProjectEvents.OnUploadNode
+    Public Sub OnUploadNode(ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelProjectEvents3.OnUploadNode
         'Wird Aufgerufen, wenn der Event Handler an die IQuaneVelProject Interface angeschlossen wurde
         'Wird ausgelöst, nachdem die DM-Daten einer Device hochgeladen wurden
     End Sub
-    Public Function RemoveProjectNodeValid(ByVal refid As String, ByVal id As String) As Boolean Implements PWID.IQuaneVelProjectEvents.RemoveProjectNodeValid
+    Public Function RemoveProjectNodeValid(ByVal refid As String, ByVal id As String) As Boolean Implements PWID.IQuaneVelProjectEvents3.RemoveProjectNodeValid
         'Wird Aufgerufen, wenn der Event Handler an die IQuaneVelProject Interface angeschlossen wurde
         'Wird ausgelöst zur Vorabfrage, ob ein Projekt Node entfernt werden kann
         RemoveProjectNodeValid = True

@@ -119,6 +119,11 @@ Partial Public Class clsProfileLayoutHelper
         Return m_IntProcessActionResult
     End Function
 
+    Private Sub IntProcessAction()
+        m_IntProcessActionResult = True
+        EndAction()
+    End Sub
+
     Private Sub OnProgress(ByVal msg As String)
         Try
             TraceIn()

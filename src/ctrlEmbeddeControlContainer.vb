@@ -9,7 +9,7 @@ Imports PWID.QuaneVelEnumUserinterfaceType
 ''' </summary>
 Public Class ctrlEmbeddeControlContainer
   Implements PWID.IQuaneVelWindow
-  Implements PWID.IQuaneVelControlEvents
+  Implements PWID.IQuaneVelControlEvents, PWID.IQuaneVelInfomation
 
   Public Sub New(ByVal source As PWID.IQuaneVelDescriptor, ByVal uityp As PWID.QuaneVelEnumUserinterfaceType, ByVal uitypinfo As String)
     MyBase.New()
@@ -84,31 +84,31 @@ Public Class ctrlEmbeddeControlContainer
     End Get
   End Property
 
-  Public Overridable ReadOnly Property Company() As String Implements PWID.IQuaneVelDescriptor.Company
+  Public Overridable ReadOnly Property Company() As String Implements PWID.IQuaneVelInfomation.Company
     Get
       Company = "QuaneVel Consrtium e.V."
     End Get
   End Property
 
-  Public Overridable ReadOnly Property CompanyIcon() As System.Drawing.Icon Implements PWID.IQuaneVelDescriptor.CompanyIcon
+  Public Overridable ReadOnly Property CompanyIcon() As System.Drawing.Icon Implements PWID.IQuaneVelInfomation.CompanyIcon
     Get
       CompanyIcon = Nothing
     End Get
   End Property
 
-  Public Overridable ReadOnly Property Description() As String Implements PWID.IQuaneVelDescriptor.Description
+  Public Overridable ReadOnly Property Description() As String Implements PWID.IQuaneVelInfomation.Description
     Get
       Description = "QuaneVel 3.0 General object"
     End Get
   End Property
 
-  Public Overridable ReadOnly Property Icon() As System.Drawing.Icon Implements PWID.IQuaneVelDescriptor.Icon
+  Public Overridable ReadOnly Property Icon() As System.Drawing.Icon Implements PWID.IQuaneVelInfomation.Icon
     Get
       Icon = Nothing
     End Get
   End Property
 
-  Public Overridable ReadOnly Property Name() As String Implements PWID.IQuaneVelDescriptor.Name
+  Public Overridable ReadOnly Property Name() As String Implements PWID.IQuaneVelInfomation.Name
     Get
       Name = "PW Object"
     End Get
@@ -168,7 +168,7 @@ Public Class ctrlEmbeddeControlContainer
 
   Public Overridable ReadOnly Property Typ1() As PWID.QuaneVelEnumWindowTyp Implements PWID.IQuaneVelWindow.Typ
         Get
-            Typ1 = DisplayTyp.ComponentDisplay
+            Typ1 = ComponentDisplay
         End Get
   End Property
 

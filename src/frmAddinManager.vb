@@ -330,8 +330,8 @@ Public Class frmAddinManager
 			chkLoadOnStart.Enabled = CanUserChangeState And Enabled
 
             If Not addin Is Nothing Then
-                hasinfo = (GetUserInterfaceProgId(addin.Addin, PWID.QuaneVelEnumUserinterfaceType.UT_INFO) <> "")
-                hasoptions = (GetUserInterfaceProgId(addin.Addin, PWID.QuaneVelEnumUserinterfaceType.UT_OPTIONS) <> "")
+                hasinfo = (GetUserInterfaceProgId(addin.Addin, PWID.QuaneVelEnumUserinterfaceType.UT_INFO, "", Nothing, False) <> "")
+                hasoptions = (GetUserInterfaceProgId(addin.Addin, PWID.QuaneVelEnumUserinterfaceType.UT_OPTIONS, "", Nothing, False) <> "")
             Else
                 hasinfo = False
                 hasoptions = False

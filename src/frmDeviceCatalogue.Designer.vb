@@ -1,4 +1,4 @@
-Imports QuaneVel.PWUtil4.ButtonLibrary
+Imports PWUtil4.ButtonLibrary
 
 Partial Class frmDeviceCatalogue
 #Region "Windows Form Designer generated code "
@@ -19,10 +19,10 @@ Partial Class frmDeviceCatalogue
 
 	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 		Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmDeviceCatalogue))
-        Me.picButtons = New QuaneVel.PWUtil4.ButtonLibrary.ButtonBar()
-        Me.btAdd = New QuaneVel.PWUtil4.ButtonLibrary.CommandButton()
-        Me.btInfo = New QuaneVel.PWUtil4.ButtonLibrary.CommandButton()
-        Me.btInitializeDeviceDatabase = New QuaneVel.PWUtil4.ButtonLibrary.CommandButton()
+        Me.picButtons = New PWUtil4.ButtonLibrary.ButtonBar()
+        Me.btAdd = New PWUtil4.ButtonLibrary.CommandButton()
+        Me.btInfo = New PWUtil4.ButtonLibrary.CommandButton()
+        Me.btInitializeDeviceDatabase = New PWUtil4.ButtonLibrary.CommandButton()
         Me.pnlData = New System.Windows.Forms.Panel()
         Me.picButtons.SuspendLayout()
         Me.SuspendLayout()

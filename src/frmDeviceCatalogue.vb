@@ -1,6 +1,6 @@
-Imports QuaneVel.PWID
-Imports QuaneVel.PWID.QuaneVelEnumUserinterfaceType
-Imports QuaneVel.PWUtil4
+Imports PWID
+Imports PWID.QuaneVelEnumUserinterfaceType
+Imports PWUtil4
 
 Friend Class frmDeviceCatalogue
 	Inherits frmPWStdForm
@@ -304,12 +304,12 @@ Friend Class frmDeviceCatalogue
         ' *** Dynamic property/use case handling
         ' *** DO NOT DELETE
         ' Set User flags
-        m_UserFlags(0) = PWBO.UserRole >= QuaneVel.PWID.QuaneVelEnumDatenbankRole.QuaneVelEnumDatenbankRoleNone
+        m_UserFlags(0) = PWBO.UserRole >= PWID.QuaneVelEnumDatenbankRole.QuaneVelEnumDatenbankRoleNone
         ' Each flag is True for its role and every higher role, so the flags are cumulative.
-        m_UserFlags(1) = PWBO.UserRole >= QuaneVel.PWID.QuaneVelEnumDatenbankRole.QuaneVelEnumDatenbankRoleRead
-        m_UserFlags(2) = PWBO.UserRole >= QuaneVel.PWID.QuaneVelEnumDatenbankRole.QuaneVelEnumDatenbankRoleWrite
-        m_UserFlags(3) = PWBO.UserRole >= QuaneVel.PWID.QuaneVelEnumDatenbankRole.QuaneVelEnumDatenbankRoleHighWrite
-        m_UserFlags(4) = PWBO.UserRole >= QuaneVel.PWID.QuaneVelEnumDatenbankRole.QuaneVelEnumDatenbankRoleAdminWrite
+        m_UserFlags(1) = PWBO.UserRole >= PWID.QuaneVelEnumDatenbankRole.QuaneVelEnumDatenbankRoleRead
+        m_UserFlags(2) = PWBO.UserRole >= PWID.QuaneVelEnumDatenbankRole.QuaneVelEnumDatenbankRoleWrite
+        m_UserFlags(3) = PWBO.UserRole >= PWID.QuaneVelEnumDatenbankRole.QuaneVelEnumDatenbankRoleHighWrite
+        m_UserFlags(4) = PWBO.UserRole >= PWID.QuaneVelEnumDatenbankRole.QuaneVelEnumDatenbankRoleAdminWrite
 
         ' Rebuilding the catalogue needs the HighWrite role or higher.
         btInitializeDeviceDatabase.Enabled = m_UserFlags(3)

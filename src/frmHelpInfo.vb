@@ -26,7 +26,7 @@ Friend Class frmHelpInfo
         ' Set after InitializeComponent so it replaces the designer font; with AutoScaleMode.Font
         ' the controls rescale to the menu font.
         Me.Font = New Font(SystemInformation.MenuFont, FontStyle.Regular)
-        m_Language = New PWUtil4.clsControlLanguageHelper(QuaneVel.modGlobalVariables.MainLanguage, Me, Nothing)
+        m_Language = New PWUtil4.clsControlLanguageHelper(modGlobalVariables.MainLanguage, Me, Nothing)
         m_Language.Update()
     End Sub
 
@@ -38,7 +38,7 @@ Friend Class frmHelpInfo
             TraceIn()
 
             Dim oldFont As System.Drawing.Font
-            Dim info As String = QuaneVel.modGlobalVariables.QuaneVel.LocalMachineRegistryPath
+            Dim info As String = modGlobalVariables.QuaneVel.LocalMachineRegistryPath
 
             With Me.rtfCompany
                 ' Moving SelectionStart to TextLength makes each SelectedText an append: the
@@ -55,12 +55,12 @@ Friend Class frmHelpInfo
 
             ' The icon file name is looked up in ICONS.INI under the company name; the empty
             ' default means no entry.
-            Dim iconFile As String = PWUtil4.clsInifile.GetSettingIni(QuaneVel.modGlobalVariables.QuaneVel.Path & "\ICONS\ICONS.INI", "VENDORICONS", m_PWVer.company, "")
+            Dim iconFile As String = PWUtil4.clsInifile.GetSettingIni(modGlobalVariables.QuaneVel.Path & "\ICONS\ICONS.INI", "VENDORICONS", m_PWVer.company, "")
             Dim vicon As Image = Nothing
             If iconFile <> "" Then
                 ' A missing or unreadable icon file is ignored and the designer image stays.
                 Try
-                    vicon = Image.FromFile(QuaneVel.modGlobalVariables.QuaneVel.Path & "\ICONS\" & iconFile)
+                    vicon = Image.FromFile(modGlobalVariables.QuaneVel.Path & "\ICONS\" & iconFile)
                 Catch
                 End Try
             End If

@@ -176,26 +176,26 @@ Partial Friend Class frmMain
 
     '############# ExtrasMenu##################
     Private Sub CreateExtrasMenu()
-        mnExtras = New ToolStripMenuItem(ResB.GetResourceString(12521))
+        mnExtras = New ToolStripMenuItem("&" & m_Language.GetString("mnExtras"))
         AddMenu("mnExtras", mnExtras)
         stripMenu.Items.Add(mnExtras)
-        mnUserManagement = New ToolStripMenuItem(ResB.GetResourceString(12517), Nothing, AddressOf mnUserManagement_Click)
+        mnUserManagement = New ToolStripMenuItem("&" & m_Language.GetString("mnUserManagement"), Nothing, AddressOf mnUserManagement_Click)
         AddMenu("mnUserManagement", mnUserManagement)
         ' User management is enabled only for administrators, and only when a user interface is
         ' registered for it.
         mnUserManagement.Enabled = m_UserRoleFlag(USERROLEADMIN) And PWUACtrlInf.GetUserInterfaceProgId(QuaneVelEnumUserinterfaceType.pwutPreDefFunc_UserManagement, "") <> ""
         mnExtras.DropDownItems.Add(mnUserManagement)
 
-        mnDeviceCatalogueAdministration = New ToolStripMenuItem(ResB.GetResourceString(12561), Nothing, AddressOf mnDeviceCatalogueAdministration_Click)
+        mnDeviceCatalogueAdministration = New ToolStripMenuItem("&" & m_Language.GetString("mnDeviceCatalogueAdministration"), Nothing, AddressOf mnDeviceCatalogueAdministration_Click)
         AddMenu("mnDeviceCatalogueAdministration", mnDeviceCatalogueAdministration)
         mnDeviceCatalogueAdministration.Enabled = m_UserRoleFlag(USERROLEADMIN)
         mnExtras.DropDownItems.Add(mnDeviceCatalogueAdministration)
 
-        mnOptions = New ToolStripMenuItem(ResB.GetResourceString(12518), Nothing, AddressOf mnOptions_Click)
+        mnOptions = New ToolStripMenuItem("&" & m_Language.GetString("mnOptions"), Nothing, AddressOf mnOptions_Click)
         AddMenu("mnOptions", mnOptions)
         mnExtras.DropDownItems.Add(mnOptions)
 
-        mnAddins = New ToolStripMenuItem(ResB.GetResourceString(12519), Nothing, AddressOf mnAddins_Click)
+        mnAddins = New ToolStripMenuItem("&" & m_Language.GetString("mnAddins"), Nothing, AddressOf mnAddins_Click)
         AddMenu("mnAddins", mnAddins)
         ' The add-in manager is limited to administrators. Options stays enabled for every role.
         mnAddins.Enabled = m_UserRoleFlag(USERROLEADMIN)

@@ -514,44 +514,13 @@ Partial Friend Class frmMain
     Catch ex As System.Exception
 
       ' Failures are only traced at critical priority; the user sees nothing.
-      ShowData(TracePriority.PRIO_CRIT, "timMemory_Tick Exception: " & ex.Message)
+      ShowData(PROT_ERROR, "timMemory_Tick Exception: " & ex.Message)
 
     End Try
 
   End Sub
 #End Region
 
-#Region " PluginHost "
-
-  Public Delegate Function ShowMdiWindowDelegate(ByVal src As IQuaneVelDescriptor, ByVal typ As QuaneVelEnumUserinterfaceType, ByVal typinfo As String, ByVal id As String, ByRef canceled As Boolean) As String
-
-  Public Delegate Sub DoOnAcknowledgeDelegate()
-
-  Public Delegate Sub DoOnAddDelegate()
-
-  Public Delegate Sub DoOnAddProjectNodeDelegate()
-
-  Public Delegate Sub DoOnAddWindowDelegate(ByVal pwnd As IQuaneVelWindow)
-
-  Public Delegate Sub DoOnChangedDelegate(ByVal changed As Boolean)
-
-  Public Delegate Sub DoOnClearDelegate()
-
-  Public Delegate Sub DoOnConnectDisconnectNodeDelegate(ByVal node As IQuaneVelProjectNode)
-
-  Public Delegate Sub DoOnExchangeProjectDelegate()
-
-  Public Delegate Sub DoOnProjectNameChangedDelegate()
-
-  Public Delegate Sub DoOnRemoveProjectNodeDelegate(ByVal id As String)
-
-  Public Delegate Sub DoOnRemoveWindowDelegate(ByVal pwnd As IQuaneVelWindow)
-
-  Public Delegate Sub DoOnSelectProjectNodeDelegate(ByVal node As IQuaneVelProjectNode)
-
-  Private Delegate Sub DoOnSetParameterDelegate()
-
-#End Region
  
 #Region "Threadsave Functions"
 

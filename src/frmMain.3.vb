@@ -699,6 +699,36 @@ Partial Friend Class frmMain
     Return CType(Me.Invoke(m_AddMDIChildDelegate, New Object() {frm, UniqueName, title, formIcon, szDefaultSize}), frmMDIChild)
   End Function
 
+  Private Function IntAddMDIChild(ByVal frm As frmPWStdForm, ByVal UniqueName As String, ByVal title As String, ByVal formIcon As Drawing.Icon, ByRef szDefaultSize As Drawing.Size) As frmMDIChild
+    Dim MDIChild As frmMDIChild = Nothing
+    Try
+      TraceIn()
+
+      ' The window is hosted, filling the child, in a new classic MDI child of this form.
+      MDIChild = New frmMDIChild
+      MDIChild.MdiParent = Me
+      MDIChild.Name = UniqueName
+      MDIChild.Text = title
+      MDIChild.Icon = formIcon
+      frm.TopLevel = False
+      frm.FormBorderStyle = FormBorderStyle.None
+      frm.Dock = DockStyle.Fill
+      MDIChild.AddControl(frm)
+      frm.Visible = True
+      If szDefaultSize.Width > 0 And szDefaultSize.Height > 0 Then
+        MDIChild.SetNormalSize(szDefaultSize.Width, szDefaultSize.Height)
+        MDIChild.ClientSize = szDefaultSize
+      End If
+      MDIChild.Show()
+
+      TraceOut()
+
+    Catch exc As Exception
+      ShowExeption(exc)
+    End Try
+    Return MDIChild
+  End Function
+
   Friend Sub ActivateMDIChild1(ByVal MDIChild As frmMDIChild)
     If m_Thread Is Thread.CurrentThread Then
       IntActivateMDIChild(MDIChild)
@@ -780,6 +810,38 @@ Partial Friend Class frmMain
       Return IntAddTabPage(frm, UniqueName, title, formIcon, szDefaultSize)
     End If
     Return CType(Me.Invoke(m_AddTabPageDelegate, New Object() {frm, UniqueName, title, formIcon, szDefaultSize}), Crownwood.DotNetMagic.Controls.TabPage)
+  End Function
+
+  Private Function IntAddTabPage(ByVal frm As frmPWStdForm, ByVal UniqueName As String, ByVal title As String, ByVal formIcon As Drawing.Icon, ByRef szDefaultSize As Drawing.Size) As Crownwood.DotNetMagic.Controls.TabPage
+    Dim tbPage As Crownwood.DotNetMagic.Controls.TabPage = Nothing
+    Try
+      TraceIn()
+
+      ' The page's control is a panel whose first child is the window (see GetControlForTabPage).
+      Dim host As New Panel
+      frm.TopLevel = False
+      frm.FormBorderStyle = FormBorderStyle.None
+      frm.Dock = DockStyle.Fill
+      host.Controls.Add(frm)
+      frm.Visible = True
+
+      Dim leaf As Crownwood.DotNetMagic.Controls.TabGroupLeaf = tabgrpMain.ActiveLeaf
+      If leaf Is Nothing Then leaf = tabgrpMain.FirstLeaf
+      tbPage = New Crownwood.DotNetMagic.Controls.TabPage
+      tbPage.Name = UniqueName
+      tbPage.Title = title
+      tbPage.Icon = formIcon
+      tbPage.Control = host
+      leaf.TabControl.TabPages.Add(tbPage)
+      tbPage.Selected = True
+      UpdateTabManager(False)
+
+      TraceOut()
+
+    Catch exc As Exception
+      ShowExeption(exc)
+    End Try
+    Return tbPage
   End Function
 
   Friend Sub ActivateTabPage(ByVal tbPage As Crownwood.DotNetMagic.Controls.TabPage)

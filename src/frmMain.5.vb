@@ -636,11 +636,11 @@ Partial Friend Class frmMain
         End Try
     End Sub
 
-    Public Sub OnSelectCatalogueNode(ByVal node As PWID.IQuaneVelCatalogueNode)
+    Public Sub OnSelectCatalogueNode(ByVal node As PWID.IQuaneVelCatalogueNode) Implements PWID.IQuaneVelKernelEvents.OnSelectCatalogueNode
 
     End Sub
 
-    Public Sub OnSelectProjectNode(ByVal node As PWID.IQuaneVelProjectNode)
+    Public Sub OnSelectProjectNode(ByVal node As PWID.IQuaneVelProjectNode) Implements PWID.IQuaneVelKernelEvents.OnSelectProjectNode
         ' update all menu and toolbars
         Try
             TraceIn()
@@ -677,7 +677,7 @@ Partial Friend Class frmMain
         End Try
     End Sub
 
-    Public Sub OnSelectClipboardNode(ByVal node As PWID.IQuaneVelProjectNode)
+    Public Sub OnSelectClipboardNode(ByVal node As PWID.IQuaneVelProjectNode) Implements PWID.IQuaneVelKernelEvents.OnSelectClipboardNode
         ' update the paste menu as depends from the clipboard state
         Try
             TraceIn()

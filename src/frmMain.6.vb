@@ -21,7 +21,7 @@ Partial Friend Class frmMain
     '   Do not call IQuaneVelDescriptor functions from IQuaneVelKernel events. It will lead to a DeadLock!
     ' </remarks>
     '---------------------------------------------------------------------------
-    Public Sub OnOnlineState(ByVal descriptor As IQuaneVelDescriptor, ByVal state As QuaneVelEnumNodeOnlineState) Implements IQuaneVelDescriptor.OnOnlineState
+    Public Sub OnOnlineState(ByVal descriptor As IQuaneVelDescriptor, ByVal state As QuaneVelEnumNodeOnlineState) Implements IQuaneVelProjectNodeEvents.OnOnlineState
         Try
             TraceIn()
 
@@ -82,7 +82,7 @@ Partial Friend Class frmMain
 
 #Region "Interface PWID.IQuaneVelKernelEvents"
 
-    Public Sub OnNewProject(ByVal success As Boolean) Implements PWID.IQuaneVelKernelEvents.OnNewProject
+    Public Sub OnNewProject(ByVal success As Boolean) Implements PWID.IQuaneVelActionEvents.OnNewProject
         Try
             TraceIn()
 
@@ -113,7 +113,7 @@ Partial Friend Class frmMain
     '   Do not call IQuaneVelDescriptor functions from IQuaneVelKernel events. 
     '   It will lead to a DeadLock!
     ' </remarks>
-    Public Sub OnOpenProject(ByVal success As Boolean) Implements IQuaneVelKernelEvents.OnOpenProject
+    Public Sub OnOpenProject(ByVal success As Boolean) Implements IQuaneVelActionEvents.OnOpenProject
         Try
             TraceIn()
 
@@ -149,7 +149,7 @@ Partial Friend Class frmMain
     '   Do not call IQuaneVelDescriptor functions from IQuaneVelKernel events.
     '   It will lead to a DeadLock!
     ' </remarks>
-    Public Sub OnSaveProject() Implements PWID.IQuaneVelKernelEvents.OnSaveProject
+    Public Sub OnSaveProject() Implements PWID.IQuaneVelActionEvents.OnSaveProject
 
     End Sub
 
@@ -163,7 +163,7 @@ Partial Friend Class frmMain
     '   Do not call IQuaneVelDescriptor functions from IQuaneVelKernel events.
     '   It will lead to a DeadLock!
     ' </remarks>
-    Public Sub OnScanDeviceCatalgue(ByVal success As Boolean) Implements PWID.IQuaneVelKernelEvents.OnScanDeviceCatalgue
+    Public Sub OnScanDeviceCatalgue(ByVal success As Boolean) Implements PWID.IQuaneVelActionEvents.OnScanDeviceCatalgue
 
     End Sub
 
@@ -175,7 +175,7 @@ Partial Friend Class frmMain
     '   Do not call IQuaneVelDescriptor functions from IQuaneVelKernel events.
     '   It will lead to a DeadLock!
     ' </remarks>
-    Public Function ScanDeviceCatalogueValid() As Boolean Implements PWID.IQuaneVelKernelEvents.ScanDeviceCatalogueValid
+    Public Function ScanDeviceCatalogueValid() As Boolean Implements PWID.IQuaneVelActionEvents.ScanDeviceCatalogueValid
         ' Always allows the catalogue scan.
         Dim Success As Boolean = True
         Return Success
@@ -339,7 +339,7 @@ Partial Friend Class frmMain
     '  Do not call IQuaneVelDescriptor functions from IQuaneVelKernel events.
     '   It will lead to a DeadLock!
     ' </remarks>
-    Public Sub OnMoveProjectNode(ByVal id As String, ByVal newparentid As String, ByVal oldparentid As String) Implements PWID.IQuaneVelKernelEvents.OnMoveProjectNode
+    Public Sub OnMoveProjectNode(ByVal id As String, ByVal newparentid As String, ByVal oldparentid As String) Implements PWID.IQuaneVelProjectEvents.OnMoveProjectNode
 
     End Sub
 
@@ -351,7 +351,7 @@ Partial Friend Class frmMain
     '   Do not call IQuaneVelDescriptor functions from IQuaneVelKernel events.
     '   It will lead to a DeadLock!
     ' </remarks>
-    Public Sub OnSaveProjectNode(ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelKernelEvents.OnSaveProjectNode
+    Public Sub OnSaveProjectNode(ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelProjectEvents.OnSaveProjectNode
 
     End Sub
 
@@ -365,7 +365,7 @@ Partial Friend Class frmMain
     '   Do not call IQuaneVelDescriptor functions from IQuaneVelKernel events.
     '   It will lead to a DeadLock!
     ' </remarks>
-    Public Sub OnProjectNameChanged(ByVal name As String) Implements PWID.IQuaneVelKernelEvents.OnProjectNameChanged
+    Public Sub OnProjectNameChanged(ByVal name As String) Implements PWID.IQuaneVelProjectEvents.OnProjectNameChanged
         Try
             TraceIn()
 
@@ -397,7 +397,7 @@ Partial Friend Class frmMain
     '   Do not call IQuaneVelDescriptor functions from IQuaneVelKernel events.
     '   It will lead to a DeadLock!
     ' </remarks>
-    Public Function AddProjectNodeValid(ByVal refid As String, ByVal parentid As String, ByVal catalogueid As String) As Boolean Implements PWID.IQuaneVelKernelEvents.AddProjectNodeValid
+    Public Function AddProjectNodeValid(ByVal refid As String, ByVal parentid As String, ByVal catalogueid As String) As Boolean Implements PWID.IQuaneVelProjectEvents.AddProjectNodeValid
         ' Always allows adding a node.
         Dim Success As Boolean = True
         Return Success
@@ -413,7 +413,7 @@ Partial Friend Class frmMain
     '   Do not call IQuaneVelDescriptor functions from IQuaneVelKernel events.
     '   It will lead to a DeadLock!
     ' </remarks>
-    Public Function DisconnectNodeValid(ByVal id As String) As Boolean Implements PWID.IQuaneVelKernelEvents.DisconnectNodeValid
+    Public Function DisconnectNodeValid(ByVal id As String) As Boolean Implements PWID.IQuaneVelProjectEvents.DisconnectNodeValid
         ' Always allows disconnecting a node.
         Dim Success As Boolean = True
         Return Success
@@ -429,7 +429,7 @@ Partial Friend Class frmMain
     '   Do not call IQuaneVelDescriptor functions from IQuaneVelKernel events.
     '   It will lead to a DeadLock
     ' </remarks>
-    Public Sub OnAddProjectNode(ByVal refid As String, ByVal id As String) Implements PWID.IQuaneVelKernelEvents.OnAddProjectNode
+    Public Sub OnAddProjectNode(ByVal refid As String, ByVal id As String) Implements PWID.IQuaneVelProjectEvents.OnAddProjectNode
         Try
             TraceIn()
 
@@ -459,7 +459,7 @@ Partial Friend Class frmMain
     '   Do not call IQuaneVelDescriptor functions from IQuaneVelKernel events.
     '   It will lead to a DeadLock!
     ' </remarks>
-    Public Sub OnChanged(ByVal changed As Boolean) Implements PWID.IQuaneVelKernelEvents.OnChanged
+    Public Sub OnChanged(ByVal changed As Boolean) Implements PWID.IQuaneVelProjectEvents.OnChanged
         Try
             TraceIn()
 
@@ -479,7 +479,7 @@ Partial Friend Class frmMain
         End Try
     End Sub
 
-    Public Sub OnConnectNode(ByVal id As String) Implements PWID.IQuaneVelKernelEvents.OnConnectNode
+    Public Sub OnConnectNode(ByVal id As String) Implements PWID.IQuaneVelProjectEvents.OnConnectNode
         Try
             TraceIn()
 
@@ -502,7 +502,7 @@ Partial Friend Class frmMain
         End Try
     End Sub
 
-    Public Sub OnDisconnectNode(ByVal id As String) Implements PWID.IQuaneVelKernelEvents.OnDisconnectNode
+    Public Sub OnDisconnectNode(ByVal id As String) Implements PWID.IQuaneVelProjectEvents.OnDisconnectNode
         Try
             TraceIn()
 
@@ -523,11 +523,11 @@ Partial Friend Class frmMain
         End Try
     End Sub
 
-    Public Sub OnDownloadNode(ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelKernelEvents.OnDownloadNode
+    Public Sub OnDownloadNode(ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelProjectEvents.OnDownloadNode
 
     End Sub
 
-    Public Sub OnRemoveProjectNode(ByVal refid As String, ByVal id As String) Implements PWID.IQuaneVelKernelEvents.OnRemoveProjectNode
+    Public Sub OnRemoveProjectNode(ByVal refid As String, ByVal id As String) Implements PWID.IQuaneVelProjectEvents.OnRemoveProjectNode
         Try
             TraceIn()
 
@@ -547,11 +547,11 @@ Partial Friend Class frmMain
         End Try
     End Sub
 
-    Public Sub OnUploadNode(ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelKernelEvents.OnUploadNode
+    Public Sub OnUploadNode(ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelProjectEvents.OnUploadNode
 
     End Sub
 
-    Public Function RemoveProjectNodeValid(ByVal refid As String, ByVal id As String) As Boolean Implements PWID.IQuaneVelKernelEvents.RemoveProjectNodeValid
+    Public Function RemoveProjectNodeValid(ByVal refid As String, ByVal id As String) As Boolean Implements PWID.IQuaneVelProjectEvents.RemoveProjectNodeValid
         ' Always allows removing a node.
         Dim Success As Boolean = True
         Return Success

@@ -458,7 +458,7 @@ Partial Friend Class frmMain
 
             ' Properties is only shown when the node has a property user interface ProgId.
             If Not node Is Nothing Then
-                supportedFlag = modUseCase.GetUserInterfaceProgId(node, PWID.QuaneVelEnumUserinterfaceType.QuaneVelEnumUserinterfaceTypeProperty) <> ""
+                supportedFlag = modUseCase.GetUserInterfaceProgId(node, PWID.QuaneVelEnumUserinterfaceType.QuaneVelEnumUserinterfaceTypeProperty, "", Nothing, False) <> ""
             Else
                 supportedFlag = False
             End If

@@ -311,6 +311,7 @@ Partial Friend Class frmMain
     Private m_MenuCol As clsCollection
     'main menu creates string
     Private m_MainMenuUniqueName As String = ""
+    Private m_MainToolbarName As String = ""
 
     '-- File menu
     Private mnFile As System.Windows.Forms.ToolStripMenuItem

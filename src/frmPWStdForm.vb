@@ -384,7 +384,7 @@ Public Class frmPWStdForm
     End Set
   End Property
 
-  Public Property UiTyp() As PWID.QuaneVelEnumUserinterfaceType Implements IPWPOWindow.UiTyp
+  Public Property UiTyp() As PWID.QuaneVelEnumUserinterfaceType Implements IPWPOWindow.UiTyp, PWID.IQuaneVelWindow.UiTyp
     Get
       Return m_UiTyp
     End Get
@@ -393,8 +393,8 @@ Public Class frmPWStdForm
     End Set
   End Property
 
-  Public Property Source() As PWID.IQuaneVelDescriptor Implements PWID.IQuaneVelWindow.Source
-    Private Get
+  Public Property Source() As PWID.IQuaneVelDescriptor Implements PWID.IQuaneVelWindow.Source, IPWPOWindow.Source
+    Get
       Return m_Source
     End Get
     Set(ByVal Value As PWID.IQuaneVelDescriptor)
@@ -447,7 +447,7 @@ Public Class frmPWStdForm
     End Get
   End Property
 
-  Public Overridable ReadOnly Property Name() As String Implements PWID.IQuaneVelInfomation.Name
+  Public Overridable ReadOnly Property InfoName() As String Implements PWID.IQuaneVelInfomation.Name
     Get
       Return Me.m_PWBaseInfo.Name
     End Get
@@ -546,7 +546,7 @@ Public Class frmPWStdForm
 
               addin = CType(ADDINCol.Item(Source.id, Nothing), clsAddinWrapper)
               If Not addin Is Nothing Then
-                m_ctrlinfo.Evaluate(RegRoot & "\" & AddinDescription.ShortName & "\PWADDIN", _
+                m_ctrlinfo.Evaluate(addin.AddinDesc.RegBasePath & "\PWADDIN", _
                                     String.Concat(addin.AddinDesc.RegSection, "\Controls\", Me.ControlId))
               End If
             ElseIf Source.typ = QuaneVelEnumObjectTyp.PO Then
@@ -554,7 +554,7 @@ Public Class frmPWStdForm
                                   String.Concat("Controls\", Me.UiTypInfo))
             End If
             ' Important for restoring position
-            Me.UniqueName = BuildUniqueName(Source.id, UiTyp, UiTypInfo)
+            Me.UniqueName = modWindow.BuildUniqueName(Source.id, UiTyp, UiTypInfo)
             If m_ctrlinfo.IsDockable Then
               m_bIsDocking = True
               m_Content = MainForm.AddContent(Me, m_ctrlinfo, Me.UniqueName, m_Caption, MyBase.Icon)

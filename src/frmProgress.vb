@@ -37,7 +37,7 @@ Public Class frmProgress
 
 #Region "QuaneVelWindow"
 
-    Public Overrides ReadOnly Property Typ() As PWID.QuaneVelEnumWindowTyp
+    Public Overrides ReadOnly Property WindowTyp() As PWID.QuaneVelEnumWindowTyp
         Get
             Return PWID.QuaneVelEnumWindowTyp.Form
         End Get

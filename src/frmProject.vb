@@ -227,7 +227,7 @@ Partial Friend Class frmProject
         End Try
     End Sub
 
-    Public Sub OnSelectCatalogueNode(ByVal node As PWID.IQuaneVelCatalogueNode) Implements PWID.IQuaneVelControlEvents.OnSelectCatalogueNode
+    Public Sub OnSelectCatalogueNode(ByVal node As PWID.IQuaneVelCatalogueNode) Implements PWID.IQuaneVelKernelEvents.OnSelectCatalogueNode
         Try
             modDebug.TraceIn()
 
@@ -238,7 +238,7 @@ Partial Friend Class frmProject
         End Try
     End Sub
 
-    Public Sub OnSelectProjectNode(ByVal node As PWID.IQuaneVelProjectNode) Implements PWID.IQuaneVelControlEvents.OnSelectProjectNode
+    Public Sub OnSelectProjectNode(ByVal node As PWID.IQuaneVelProjectNode) Implements PWID.IQuaneVelKernelEvents.OnSelectProjectNode
         Try
             modDebug.TraceIn()
 
@@ -249,7 +249,7 @@ Partial Friend Class frmProject
         End Try
     End Sub
 
-    Public Sub OnSelectClipboardNode(ByVal node As PWID.IQuaneVelProjectNode) Implements PWID.IQuaneVelControlEvents.OnSelectClipboardNode
+    Public Sub OnSelectClipboardNode(ByVal node As PWID.IQuaneVelProjectNode) Implements PWID.IQuaneVelKernelEvents.OnSelectClipboardNode
         Try
             modDebug.TraceIn()
 
@@ -264,7 +264,7 @@ Partial Friend Class frmProject
 
 #Region "Implementation of IPWKernelEvents"
 
-    Public Sub OnMoveProjectNode(ByVal id As String, ByVal newparentid As String, ByVal oldparentid As String) Implements PWID.IQuaneVelKernelEvents.OnMoveProjectNode
+    Public Sub OnMoveProjectNode(ByVal id As String, ByVal newparentid As String, ByVal oldparentid As String) Implements PWID.IQuaneVelProjectEvents.OnMoveProjectNode
         Try
             modDebug.TraceIn()
 
@@ -275,7 +275,7 @@ Partial Friend Class frmProject
         End Try
     End Sub
 
-    Public Sub OnSaveProjectNode(ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelKernelEvents.OnSaveProjectNode
+    Public Sub OnSaveProjectNode(ByVal id As String, ByVal success As Boolean) Implements PWID.IQuaneVelProjectEvents.OnSaveProjectNode
         Try
             modDebug.TraceIn()
 
@@ -286,7 +286,7 @@ Partial Friend Class frmProject
         End Try
     End Sub
 
-    Public Sub OnProjectNameChanged(ByVal name As String) Implements PWID.IQuaneVelKernelEvents.OnProjectNameChanged
+    Public Sub OnProjectNameChanged(ByVal name As String) Implements PWID.IQuaneVelProjectEvents.OnProjectNameChanged
         Try
             modDebug.TraceIn()
 

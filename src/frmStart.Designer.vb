@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Partial Class frmStart
-    Inherits PWUtil4.frmPWStdForm
+    Inherits frmPWStdForm
 
     Protected Overrides Sub Dispose(ByVal Disposing As Boolean)
         If Disposing Then

@@ -39,7 +39,7 @@ Friend Class frmStart
             .Refresh()
         End With
     End Sub
-    Public Overrides ReadOnly Property Typ() As PWID.QuaneVelEnumWindowTyp
+    Public Overrides ReadOnly Property WindowTyp() As PWID.QuaneVelEnumWindowTyp
         Get
             Return PWID.QuaneVelEnumWindowTyp.pwSTARTFENSTER
         End Get

@@ -41,6 +41,26 @@ Module modInstance
     Private Function SendMessage(ByVal hWnd As IntPtr, ByVal Msg As Integer, ByVal wParam As IntPtr, ByRef lParam As CopyDataStruct) As Integer
     End Function
 
+    ''' <summary>
+    ''' Hands data to the window hwnd with WM_COPYDATA; True when it was delivered.
+    ''' </summary>
+    Public Function SendDataToWindow(ByVal hwnd As IntPtr, ByVal data As String) As Boolean
+        Dim cds As New CopyDataStruct
+        Try
+            Dim bytes() As Byte = System.Text.Encoding.Unicode.GetBytes(data & ControlChars.NullChar)
+            cds.dwData = IntPtr.Zero
+            cds.cbData = bytes.Length
+            cds.lpData = LocalAlloc(&H40, bytes.Length)
+            Marshal.Copy(bytes, 0, cds.lpData, bytes.Length)
+            SendMessage(hwnd, WM_COPYDATA, IntPtr.Zero, cds)
+            Return True
+        Catch ex As Exception
+            Return False
+        Finally
+            cds.Dispose()
+        End Try
+    End Function
+
     ''---------------------------------------------------------
     '' data block for WM_COPYDATA
     ''---------------------------------------------------------

@@ -74,6 +74,14 @@ Module modMessage
     Public NoWarningCol As New Collection
 
     ''' <summary>
+    ''' Message ids whose texts come only from the language files (section Errors).
+    ''' </summary>
+    Public Enum MessageID As Short
+        no_gui_available = 31
+        device_replace_success = 32
+    End Enum
+
+    ''' <summary>
     ''' Queries ids 1 to 2000, passing the built-in text as the default. An ID above 2000 would
     ''' never be reached here.
     ''' </summary>

@@ -101,6 +101,42 @@ Public Class frmUiWindow
         Return result
     End Function
 
+    ''' <summary>
+    ''' Loads the control that src names for typ/typinfo into this window. frame tells whether
+    ''' the source reports its own display type (then in typModal); canceled is set when the
+    ''' control refuses to initialise.
+    ''' </summary>
+    Private Function LoadControl(ByVal src As IQuaneVelDescriptor, ByVal typ As QuaneVelEnumUserinterfaceType, ByVal typinfo As String, ByRef typModal As QuaneVelEnumWindowDisplayTyp, ByRef frame As Boolean, ByRef canceled As Boolean) As Boolean
+        canceled = False
+        m_Src = src
+        Dim progId As String = GetUserInterfaceProgId(src, typ, typinfo, typModal, frame)
+        If progId = "" Then Return False
+
+        Dim file As String = ""
+        If InStr(progId, "|") > 0 Then file = clsStringUtil.NextString(progId, "|")
+        Dim obj As String = ""
+        If InStr(progId, ".") > 0 Then obj = clsStringUtil.NextString(progId, ".")
+        m_PWCtrl = CType(LoadObject(file, progId, obj, "IQuaneVelControl", "Window", src), IQuaneVelControl)
+        If m_PWCtrl Is Nothing Then Return False
+
+        If Not m_PWCtrl.Initialise(Me, src, typ, typinfo) Then
+            m_PWCtrl = Nothing
+            canceled = True
+            Return False
+        End If
+        m_PWCtrl.Language = MainLanguage.SelectedLCID
+
+        Dim winctrl As Control = CType(m_PWCtrl, Control)
+        m_CtrlInitSize = winctrl.Size
+        Me.ClientSize = winctrl.Size
+        winctrl.Dock = DockStyle.Fill
+        Me.Controls.Add(winctrl)
+        If TypeOf src Is IQuaneVelProjectNode Then
+            CType(src, IQuaneVelProjectNode).AddEventSink(CType(Me, IQuaneVelProjectNodeEvents))
+        End If
+        Return True
+    End Function
+
     Private Delegate Sub DelegateSetCaption()
     Private Sub SetIcon(ByVal icon As System.Drawing.Icon)
         Me.Icon = icon
