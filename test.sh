@@ -6,6 +6,7 @@ cd "$(dirname "$0")"
 dotnet build QuaneVel.sln -nologo -v q
 packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
 export MONO_REGISTRY_PATH=$(mktemp -d)
+trap 'rm -rf "$MONO_REGISTRY_PATH"' EXIT
 out=$(mktemp)
 status=0
 xvfb-run -a mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \

@@ -43,8 +43,11 @@ Public Class clsLanguage
         End If
     End Sub
 
+    ''' <summary>Registers obj for language switches and brings it to the selected language now.</summary>
     Public Sub Add(ByVal obj As IPWLanguage)
-        If Not m_Objects.Contains(obj) Then m_Objects.Add(obj)
+        If m_Objects.Contains(obj) Then Return
+        m_Objects.Add(obj)
+        obj.Update()
     End Sub
 
     Public Sub Remove(ByVal obj As IPWLanguage)

@@ -801,6 +801,9 @@ Partial Friend Class frmMain
             ToolStripManager.RenderMode = ToolStripManagerRenderMode.Professional
         End If
 
+        'Initialize Language Helper (the menus below take their captions from it)
+        m_Language = New clsControlLanguageHelper(MainLanguage, Me, Nothing)
+
         ' Setup UI
         SetupStatusbar()
         SetupMenus()
@@ -832,9 +835,6 @@ Partial Friend Class frmMain
         PWBO.Project.AddEventSink(Me)
 
         CType(PWPO, IQuaneVelProgramParameter).AddEventSink(Me)
-
-        'Initialize Language Helper
-        m_Language = New clsControlLanguageHelper(MainLanguage, Me, Nothing)
 
         MainLanguage.Add(Me)
 

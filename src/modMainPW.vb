@@ -47,8 +47,8 @@ Module modMainPW
                 ' multi threaded apartment --> wird z.B. von Moeller Communicator DTMs benötigt
                 Thread.CurrentThread.SetApartmentState(ApartmentState.MTA)
             Else
-                ' default = SingleThreadApartment
-                Thread.CurrentThread.SetApartmentState(ApartmentState.STA)
+                ' default = SingleThreadApartment (already so by STAThread; a started thread cannot change it)
+                If Thread.CurrentThread.GetApartmentState() <> ApartmentState.STA Then Thread.CurrentThread.SetApartmentState(ApartmentState.STA)
             End If
 
             ''================================================================================

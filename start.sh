@@ -1,0 +1,48 @@
+#!/bin/bash
+# Starts QuaneVel under Mono: builds if needed, writes into the (Mono) registry what an installer
+# would (the kernel stand-in under <LocalMachineRegistryPath>PWBO), then runs the program with the
+# arguments given. Without a display it starts a virtual one (Xvfb).
+# Settings: QUANEVEL_REGISTRY (registry folder, default ~/.quanevel/registry),
+# QUANEVEL_USERROLE (1..5, default 4 = administrator), QUANEVEL_USERNAME.
+set -eo pipefail
+root=$(cd "$(dirname "$0")" && pwd)
+bin="$root/src/bin/Debug/net48"
+dotnet build "$root/QuaneVel.sln" -nologo -v q >&2 || exit 1
+export MONO_REGISTRY_PATH="${QUANEVEL_REGISTRY:-$HOME/.quanevel/registry}"
+export MONO_IOMAP=all
+
+# regkey PATH NAME=VALUE ... : writes the values of one key (Mono keeps a key as a folder, its
+# values in values.xml; names of folders are lower case).
+regkey() {
+    local dir="$MONO_REGISTRY_PATH/LocalMachine/$(echo "$1" | tr '\\' '/' | tr 'A-Z' 'a-z')"
+    shift
+    mkdir -p "$dir"
+    {
+        echo "<values>"
+        for pair in "$@"; do
+            local name="${pair%%=*}" value="${pair#*=}"
+            value=$(printf '%s' "$value" | sed 's/&/\&amp;/g; s/</\&lt;/g; s/>/\&gt;/g')
+            echo "<value name=\"$name\" type=\"string\">$value</value>"
+        done
+        echo "</values>"
+    } > "$dir/values.xml"
+}
+
+regkey 'Software\QuaneVel\QuaneVel\PWBO' \
+    "=Kernel" \
+    "PATH=$root/stubs/PWBO/bin/Debug/net48/PWBO.dll" \
+    "OBJECT=Kernel.PWBO" \
+    "UserRole=${QUANEVEL_USERROLE:-4}" \
+    "UserName=${QUANEVEL_USERNAME:-$USER}"
+
+# The project window (left) and the device catalogue window (right) are docked windows.
+regkey 'Software\QuaneVel\QuaneVel\PWPO\Controls\{6CFE2534-1F78-4b30-AC8F-0A89CAAD974E}' \
+    "Dockable=1" "Position=260x400+0+0;3" "Resizable=1"
+regkey 'Software\QuaneVel\QuaneVel\PWPO\Controls\{4D7C5625-6687-4dc5-A7F8-B6D5EBDF045C}' \
+    "Dockable=1" "Position=300x400+0+0;4" "Resizable=1"
+
+cd "$bin"
+if [ -z "$DISPLAY" ]; then
+    exec xvfb-run -a -s "-screen 0 1280x1024x24" mono QuaneVel.exe "$@"
+fi
+exec mono QuaneVel.exe "$@"
