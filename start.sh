@@ -33,7 +33,7 @@ regkey 'Software\QuaneVel\QuaneVel\PWBO' \
     "PATH=$root/stubs/PWBO/bin/Debug/net48/PWBO.dll" \
     "OBJECT=Kernel.PWBO" \
     "UserRole=${QUANEVEL_USERROLE:-4}" \
-    "UserName=${QUANEVEL_USERNAME:-$USER}"
+    "UserName=${QUANEVEL_USERNAME:-${USER:-$(id -un)}}"
 
 # The project window (left) and the device catalogue window (right) are docked windows.
 regkey 'Software\QuaneVel\QuaneVel\PWPO\Controls\{6CFE2534-1F78-4b30-AC8F-0A89CAAD974E}' \

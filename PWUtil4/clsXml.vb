@@ -136,11 +136,23 @@ Namespace ButtonLibrary
             PerformLayout()
         End Sub
 
+        Private m_InLayout As Boolean
+
         Protected Overrides Sub OnLayout(ByVal levent As LayoutEventArgs)
             MyBase.OnLayout(levent)
+            If m_InLayout Then Return
+            m_InLayout = True
+            Try
+                ArrangeButtons()
+            Finally
+                m_InLayout = False
+            End Try
+        End Sub
+
+        Private Sub ArrangeButtons()
             Dim visible As New List(Of Control)
-            For i As Integer = Controls.Count - 1 To 0 Step -1
-                If Controls(i).Visible Then visible.Add(Controls(i))
+            For Each ctrl As Control In Controls
+                If ctrl.Visible Then visible.Add(ctrl)
             Next
             Dim widths As New List(Of Integer)
             Dim total As Integer = 0

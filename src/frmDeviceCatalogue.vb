@@ -244,7 +244,7 @@ Friend Class frmDeviceCatalogue
 	Public ReadOnly Property ID() As String Implements IPWLanguage.ID
 		Get
 			' The descriptor id identifies this form to the language registry.
-			Return CType(Me, IQuaneVelDescriptor).id
+			Return MyBase.id
 		End Get
 	End Property
 

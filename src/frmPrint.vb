@@ -230,7 +230,7 @@ Friend Class frmPrint
 
     Public ReadOnly Property ID() As String Implements IPWLanguage.ID
         Get
-            Return CType(Me, IQuaneVelDescriptor).id
+            Return MyBase.id
         End Get
     End Property
 

@@ -165,7 +165,7 @@ Public Class frmUiWindow
 
     Public ReadOnly Property ID() As String Implements PWUtil4.IPWLanguage.ID
         Get
-            Return CType(Me, PWID.IQuaneVelDescriptor).id
+            Return MyBase.id
         End Get
     End Property
 

@@ -58,6 +58,8 @@ Namespace Crownwood.DotNetMagic.Docking
             m_Close.Width = 20
             m_Close.Dock = DockStyle.Right
             m_Close.FlatStyle = FlatStyle.Flat
+            m_Close.BackColor = SystemColors.Control
+            m_Close.ForeColor = SystemColors.ControlText
             m_Caption.Controls.Add(m_Close)
             AddHandler m_Close.Click, Sub(sender As Object, e As EventArgs) manager.CloseRequest(m_Content)
             Controls.Add(m_Caption)
