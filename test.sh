@@ -10,7 +10,7 @@ trap 'rm -rf "$MONO_REGISTRY_PATH"' EXIT
 out=$(mktemp)
 status=0
 xvfb-run -a mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
-    tests/QuaneVel.Tests/bin/Debug/net48/QuaneVel.Tests.dll 2>&1 | tee "$out" || status=$?
+    tests/QuaneVel.Tests/bin/Debug/net48/QuaneVel.Tests.dll -noshadow 2>&1 | tee "$out" || status=$?
 total=$(sed -n 's/.*Total: \([0-9]*\),.*/\1/p' "$out" | tail -1)
 failed=$(sed -n 's/.*Errors: \([0-9]*\), Failed: \([0-9]*\),.*/\1 \2/p' "$out" | tail -1 | awk '{print $1+$2}')
 echo "$((${total:-0} - ${failed:-0})) passed, ${failed:-0} failed"
