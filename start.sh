@@ -28,12 +28,28 @@ regkey() {
     } > "$dir/values.xml"
 }
 
+# regkey_once PATH NAME=VALUE ... : the same, only if the key is not there yet (the program may
+# change what an installer wrote, e.g. disable an add-in whose load failed).
+regkey_once() {
+    [ -f "$MONO_REGISTRY_PATH/LocalMachine/$(echo "$1" | tr '\\' '/' | tr 'A-Z' 'a-z')/values.xml" ] || regkey "$@"
+}
+
 regkey 'Software\QuaneVel\QuaneVel\PWBO' \
     "=Kernel" \
-    "PATH=$root/stubs/PWBO/bin/Debug/net48/PWBO.dll" \
+    'PATH=$(QuaneVelPath)PWBO.dll' \
     "OBJECT=Kernel.PWBO" \
     "UserRole=${QUANEVEL_USERROLE:-4}" \
     "UserName=${QUANEVEL_USERNAME:-${USER:-$(id -un)}}"
+
+# The stand-in add-in that supplies the project tree and the catalogue list.
+regkey_once 'Software\QuaneVel\PWADDIN\Views' \
+    "=Ansichten" \
+    'PATH=$(QuaneVelPath)PWAddin.dll' \
+    "OBJECT=AddinKernel.PWAddin" \
+    "State=1" \
+    "Key=Views" \
+    "QuaneVelVersion=4.1.0.54" \
+    "Manufacturer=QuaneVel"
 
 # The project window (left) and the device catalogue window (right) are docked windows.
 regkey 'Software\QuaneVel\QuaneVel\PWPO\Controls\{6CFE2534-1F78-4b30-AC8F-0A89CAAD974E}' \

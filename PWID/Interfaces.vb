@@ -101,7 +101,11 @@ Namespace PWID
         Function RemoveEventSink4(ByVal sink As IQuaneVelUIKernelEvents4) As Boolean
     End Interface
 
+    ' Asks the frame to show its device or plant context menu, or to rebuild an add-in menu.
     Public Interface IQuaneVelUIKernelAction
+        Sub ShowDeviceMenu(ByVal node As IQuaneVelProjectNode)
+        Sub ShowPlantMenu(ByVal node As IQuaneVelPlantNode3)
+        Sub UpdateAddinMenu(ByVal typ As QuaneVelEnumMenuTyp)
     End Interface
 
     Public Interface IQuaneVelUIKernelEvents

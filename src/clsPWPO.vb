@@ -44,6 +44,23 @@ Public Class clsPWPO
   Private Delegate Sub UpdateAddinMenuDelegate(ByVal typ As QuaneVelEnumMenuTyp)
   Private Delegate Sub ShowDeviceMenuDelegate(ByVal node As IQuaneVelProjectNode)
 
+
+  ''' <summary>
+  ''' The frame's device menu for node, its plant menu for a plant node, and the rebuild of the
+  ''' add-in entries of a menu; each runs on the GUI thread.
+  ''' </summary>
+  Public Sub ShowDeviceMenu(ByVal node As IQuaneVelProjectNode) Implements IQuaneVelUIKernelAction.ShowDeviceMenu
+    MainForm.BeginInvoke(New ShowDeviceMenuDelegate(AddressOf MainForm.ShowDevicePopup), New Object() {node})
+  End Sub
+
+  Public Sub ShowPlantMenu(ByVal node As IQuaneVelPlantNode3) Implements IQuaneVelUIKernelAction.ShowPlantMenu
+    MainForm.BeginInvoke(New ShowPlantPopupDelegate(AddressOf MainForm.ShowPlantPopup), New Object() {node})
+  End Sub
+
+  Public Sub UpdateAddinMenu(ByVal typ As QuaneVelEnumMenuTyp) Implements IQuaneVelUIKernelAction.UpdateAddinMenu
+    MainForm.BeginInvoke(New UpdateAddinMenuDelegate(AddressOf MainForm.UpdateAddinMenu), New Object() {typ})
+  End Sub
+
 #End Region
 #Region "Overrides"
   ''' <summary>

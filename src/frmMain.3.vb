@@ -823,7 +823,6 @@ Partial Friend Class frmMain
       frm.FormBorderStyle = FormBorderStyle.None
       frm.Dock = DockStyle.Fill
       host.Controls.Add(frm)
-      frm.Visible = True
 
       Dim leaf As Crownwood.DotNetMagic.Controls.TabGroupLeaf = tabgrpMain.ActiveLeaf
       If leaf Is Nothing Then leaf = tabgrpMain.FirstLeaf
@@ -835,6 +834,8 @@ Partial Friend Class frmMain
       leaf.TabControl.TabPages.Add(tbPage)
       tbPage.Selected = True
       UpdateTabManager(False)
+      ' Shown only once its page is on screen.
+      frm.Visible = True
 
       TraceOut()
 

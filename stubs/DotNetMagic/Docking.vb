@@ -220,13 +220,10 @@ Namespace Crownwood.DotNetMagic.Docking
             End Get
         End Property
 
+        ''' <summary>Brings a floating content's window to the front; a docked content keeps its
+        ''' place in the docking order.</summary>
         Public Sub BringToFront()
-            If Window Is Nothing Then Return
-            If Window.FloatForm IsNot Nothing Then
-                Window.FloatForm.BringToFront()
-            Else
-                Window.BringToFront()
-            End If
+            If Window IsNot Nothing AndAlso Window.FloatForm IsNot Nothing Then Window.FloatForm.BringToFront()
         End Sub
     End Class
 

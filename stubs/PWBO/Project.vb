@@ -2,7 +2,7 @@
 ' devices: connecting, reading and writing change the node's state and report success.
 
 Public Class ProjectNode
-    Implements IQuaneVelProjectNode, IQuaneVelProjectNode3, IQuaneVelProjectNodeInt, IQuaneVelProjectNodeDiagnosis2
+    Implements IQuaneVelProjectNode, IQuaneVelProjectNode3, IQuaneVelProjectNodeInt, IQuaneVelProjectNodeDiagnosis2, IQuaneVelControlInformation
 
     Private ReadOnly m_Id As String
     Friend Catalogue As IQuaneVelCatalogueNode
@@ -85,9 +85,18 @@ Public Class ProjectNode
         End Get
     End Property
 
-    ''' <summary>A device without a device tool offers no menus of its own.</summary>
+    ''' <summary>The device menu offers the device's parameter window.</summary>
     Public Function GetMenu(ByVal typ As QuaneVelEnumMenuTyp) As IQuaneVelMenu Implements IQuaneVelProjectNode.GetMenu
-        Return Nothing
+        If typ <> QuaneVelEnumMenuTyp.QuaneVelEnumMenuTypDevice Then Return Nothing
+        Dim menu As New ItemList(Of IQuaneVelMenuItem)
+        menu.Items.Add(New MenuItem(m_Id & "/parameter", "Parameter", QuaneVelEnumUserinterfaceType.cintUIT_EditWindow))
+        Return menu
+    End Function
+
+    ''' <summary>The parameter and properties windows of a node are shown by DeviceView.</summary>
+    Public Function GetUserInterfaceProgId(ByVal typ As QuaneVelEnumUserinterfaceType, ByVal typinfo As String) As String Implements IQuaneVelControlInformation.GetUserInterfaceProgId
+        If typ = QuaneVelEnumUserinterfaceType.cintUIT_EditWindow OrElse typ = QuaneVelEnumUserinterfaceType.cintUIT_PropertiesWindow Then Return "PWBO.DeviceView"
+        Return ""
     End Function
 
     Public Function AddEventSink(ByVal sink As IQuaneVelProjectNodeEvents) As Boolean Implements IQuaneVelProjectNode.AddEventSink
