@@ -42,12 +42,12 @@ regkey 'Software\QuaneVel\QuaneVel\PWBO' \
     "UserName=${QUANEVEL_USERNAME:-${USER:-$(id -un)}}"
 
 # The stand-in add-in that supplies the project tree and the catalogue list.
-regkey_once 'Software\QuaneVel\PWADDIN\Views' \
+regkey_once 'Software\QuaneVel\PWADDIN\{A7C1D2E3-0000-4F00-9A00-000000000000}' \
     "=Ansichten" \
     'PATH=$(QuaneVelPath)PWAddin.dll' \
     "OBJECT=AddinKernel.PWAddin" \
     "State=1" \
-    "Key=Views" \
+    "Key={A7C1D2E3-0000-4F00-9A00-000000000000}" \
     "QuaneVelVersion=4.1.0.54" \
     "Manufacturer=QuaneVel"
 
