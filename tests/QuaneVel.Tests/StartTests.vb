@@ -8,33 +8,12 @@ Imports PWID
 ''' </summary>
 Public Class StartTests
 
-    Private ReadOnly m_Messages As New List(Of String)
-
-    Public Sub New()
-        modGlobalVariables.QuaneVel = New clsQuaneVel()
-        MainLanguage = New clsLanguage(QuaneVel, "PWLNG", "PWHLPGER.CHM", "GER", "Deutsch", 1031)
-        PWPO = New clsPWPO
-        PWPOUiKernel = PWPO
-        ' Messages are recorded instead of shown.
-        AddHandler CType(PWPO, IQuaneVelUIKernel).ShowMessageBoxAllowed,
-            Sub(sender As Object, e As IShowMessageBoxAllowedEventArgs)
-                m_Messages.Add(e.Message)
-                e.Allowed = False
-            End Sub
-    End Sub
+    Private ReadOnly m_Messages As List(Of String) = New TestHost().Messages
+    Private Shared ReadOnly KernelPath As String = TestHost.BinPath("PWBO.dll")
 
     Private Shared Sub RegisterKernel(ByVal path As String, ByVal obj As String)
-        Using key As RegistryKey = Registry.LocalMachine.CreateSubKey(QuaneVel.LocalMachineRegistryPath & "PWBO")
-            key.SetValue("PATH", path)
-            key.SetValue("OBJECT", obj)
-        End Using
+        TestHost.WriteKey(QuaneVel.LocalMachineRegistryPath & "PWBO", "PATH", path, "OBJECT", obj)
     End Sub
-
-    Private Shared ReadOnly Property KernelPath() As String
-        Get
-            Return Path.Combine(Path.GetDirectoryName(GetType(StartTests).Assembly.Location), "PWBO.dll")
-        End Get
-    End Property
 
     <Fact>
     Public Sub TheKernelNamedInTheRegistryIsLoadedAndInitialised()
