@@ -57,8 +57,7 @@ regkey 'Software\QuaneVel\QuaneVel\PWPO\Controls\{6CFE2534-1F78-4b30-AC8F-0A89CA
 regkey 'Software\QuaneVel\QuaneVel\PWPO\Controls\{4D7C5625-6687-4dc5-A7F8-B6D5EBDF045C}' \
     "Dockable=1" "Position=300x400+0+0;4" "Resizable=1"
 
-cd "$bin"
 if [ -z "$DISPLAY" ]; then
-    exec xvfb-run -a -s "-screen 0 1280x1024x24" mono QuaneVel.exe "$@"
+    exec xvfb-run -a -s "-screen 0 1280x1024x24" mono "$bin/QuaneVel.exe" "$@"
 fi
-exec mono QuaneVel.exe "$@"
+exec mono "$bin/QuaneVel.exe" "$@"
