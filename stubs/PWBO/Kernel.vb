@@ -362,7 +362,8 @@ Public Class Kernel
                 filename = dlg.FileName
             End Using
         End If
-        Return Load(filename, filename)
+        ' A template opened by name (e.g. from the command line) gives an unnamed project.
+        Return Load(filename, If(filename.EndsWith(".tpw", StringComparison.OrdinalIgnoreCase), "", filename))
     End Function
 
     Public Function OpenTemplate(ByVal mode As QuaneVelEnumSaveMode) As Boolean Implements IQuaneVelAction.OpenTemplate

@@ -1,0 +1,81 @@
+Imports PWID
+
+''' <summary>
+''' The program as modMainPW.MainPW builds it (options, PWPO, the kernel stand-in loaded from
+''' the registry, profiles, main window), without the message loop. Message boxes are answered
+''' with Answer and recorded.
+''' </summary>
+Public Class AppSession
+    Implements IDisposable
+
+    Public ReadOnly Messages As List(Of String)
+    Public Answer As QuaneVelEnumMessageReturn = QuaneVelEnumMessageReturn.MessageNo
+
+    Public Sub New(ByVal commandline As String)
+        Dim host As New TestHost
+        Messages = host.Messages
+        RemoveAllShowHandlers()
+        AddHandler CType(PWPO, IQuaneVelUIKernel).ShowMessageBoxAllowed,
+            Sub(sender As Object, e As IShowMessageBoxAllowedEventArgs)
+                Messages.Add(e.Message)
+                e.MessageReturn = Answer
+                e.Allowed = False
+            End Sub
+        TestHost.WriteKey(QuaneVel.LocalMachineRegistryPath & "PWBO", "PATH", TestHost.BinPath("PWBO.dll"), "OBJECT", "Kernel.PWBO")
+        Dim cmdline As New clsCmdLine(commandline, False)
+        modOptions.LoadOptions()
+        PWPOPrivUiKernel = PWPO
+        PWBO = CType(modAssemby.LoadObjectByReg(QuaneVel.LocalMachineRegistryPath, "PWBO", "PWID.IQuaneVelKernel"), IQuaneVelKernel)
+        PWBOError = CType(PWBO, IQuaneVelErrorHandler)
+        PWBOLog = CType(PWBO, IQuaneVelLog)
+        PWBOInt = CType(PWBO, IQuaneVelKernelInt)
+        PWBOAction = CType(PWBO, IQuaneVelAction)
+        PWBO3 = CType(PWBO, IQuaneVelKernel3)
+        PWBOInt.Initialise(PWPO)
+        PWUA = PWBO.UserAuthentication
+        PWUACtrlInf = CType(PWUA, IQuaneVelControlInformation)
+        PWDB = PWBO.Database
+        PWPO.Initialize()
+        ProfileCol = New clsProfileCollection
+        cmdline.Validate()
+        SandboxMode = cmdline.GetCmdLineEntry("SANDBOX") IsNot Nothing
+        TempFiles = New clsTempFile
+        PWPO.Update()
+        MainForm = New frmMain(cmdline)
+        MainForm.Show()
+    End Sub
+
+    ' TestHost registered a handler that answers OK; this session answers with Answer instead.
+    Private Shared Sub RemoveAllShowHandlers()
+        Dim field As Reflection.FieldInfo = GetType(clsPWPO).GetField("ShowMessageBoxAllowedEvent", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        field.SetValue(PWPO, Nothing)
+    End Sub
+
+    ''' <summary>A device from the catalogue under parent ("" = at the top); returns its id.</summary>
+    Public Function AddDevice(ByVal parentid As String, ByVal catalogueIndex As Integer) As String
+        Dim before As Integer = PWBO.Project.Collection.Count
+        Assert.True(PWBO.Project.AddProjectNode(parentid, "", PWBO.Catalogue.Item(catalogueIndex).id, clsGuid.GetGuid()))
+        Dim all As IQuaneVelProjectNodeCollection = PWBO.Project.Collection
+        For i As Integer = 1 To all.Count
+            If all.Item(i).CatalogueObject Is PWBO.Catalogue.Item(catalogueIndex) AndAlso all.Item(i).Childs.Count = 0 AndAlso all.Item(i).Parents.Count = If(parentid = "", 0, 1) Then
+                If PWBO.Project.Collection.Count = before + 1 Then Return all.Item(i).id
+            End If
+        Next
+        Return all.Item(all.Count).id
+    End Function
+
+    ''' <summary>Closes the main window as File > Exit does.</summary>
+    Public Sub Close()
+        If MainForm IsNot Nothing AndAlso Not MainForm.IsDisposed Then MainForm.Close()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Close()
+        If PWBOInt IsNot Nothing Then PWBOInt.Terminate()
+        MainForm = Nothing
+    End Sub
+
+    Public Shared Function UserSetting(ByVal section As String, ByVal key As String) As String
+        Return PWUtil4.clsRegistry.GetSettingExt(QuaneVel.LocalMachineRegistryPath, section, key, "")
+    End Function
+End Class
