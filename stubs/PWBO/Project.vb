@@ -447,8 +447,15 @@ Public Class Project
         Return ConnectNode(id, recursive, False)
     End Function
 
-    ''' <summary>Connects a node; its parents are connected first, as a real connection needs them.</summary>
+    ''' <summary>Connects a node ("" = every device of the project); its parents are connected
+    ''' first, as a real connection needs them.</summary>
     Public Function ConnectNode(ByVal id As String, ByVal recursive As Boolean, ByVal verbose As Boolean) As Boolean Implements IQuaneVelProject4.ConnectNode
+        If id = "" Then
+            For Each root As IQuaneVelProjectNode In Roots.Items.ToArray()
+                ConnectNode(root.id, True, verbose)
+            Next
+            Return True
+        End If
         Dim n As ProjectNode = Node(id)
         If n Is Nothing Then Return False
         If n.Parent IsNot Nothing AndAlso n.Parent.State <> QuaneVelEnumNodeOnlineState.Connected Then ConnectNode(n.Parent.id, False, verbose)
@@ -473,8 +480,14 @@ Public Class Project
         Return DisconnectNode(id, True)
     End Function
 
-    ''' <summary>Disconnects a node and the children that hang on its connection.</summary>
+    ''' <summary>Disconnects a node ("" = every device) and the children that hang on its connection.</summary>
     Public Function DisconnectNode(ByVal id As String, ByVal recursive As Boolean) As Boolean Implements IQuaneVelProject4.DisconnectNode
+        If id = "" Then
+            For Each root As IQuaneVelProjectNode In Roots.Items.ToArray()
+                DisconnectNode(root.id, True)
+            Next
+            Return True
+        End If
         Dim n As ProjectNode = Node(id)
         If n Is Nothing Then Return False
         For Each sink As IQuaneVelProjectEvents In Sinks()

@@ -53,15 +53,15 @@ Public Class AppSession
 
     ''' <summary>A device from the catalogue under parent ("" = at the top); returns its id.</summary>
     Public Function AddDevice(ByVal parentid As String, ByVal catalogueIndex As Integer) As String
-        Dim before As Integer = PWBO.Project.Collection.Count
-        Assert.True(PWBO.Project.AddProjectNode(parentid, "", PWBO.Catalogue.Item(catalogueIndex).id, clsGuid.GetGuid()))
-        Dim all As IQuaneVelProjectNodeCollection = PWBO.Project.Collection
-        For i As Integer = 1 To all.Count
-            If all.Item(i).CatalogueObject Is PWBO.Catalogue.Item(catalogueIndex) AndAlso all.Item(i).Childs.Count = 0 AndAlso all.Item(i).Parents.Count = If(parentid = "", 0, 1) Then
-                If PWBO.Project.Collection.Count = before + 1 Then Return all.Item(i).id
-            End If
+        Dim known As New List(Of String)
+        For i As Integer = 1 To PWBO.Project.Collection.Count
+            known.Add(PWBO.Project.Collection.Item(i).id)
         Next
-        Return all.Item(all.Count).id
+        Assert.True(PWBO.Project.AddProjectNode(parentid, "", PWBO.Catalogue.Item(catalogueIndex).id, clsGuid.GetGuid()))
+        For i As Integer = 1 To PWBO.Project.Collection.Count
+            If Not known.Contains(PWBO.Project.Collection.Item(i).id) Then Return PWBO.Project.Collection.Item(i).id
+        Next
+        Return ""
     End Function
 
     ''' <summary>Closes the main window as File > Exit does.</summary>

@@ -1,0 +1,104 @@
+Imports PWID
+
+''' <summary>Device jobs through the running frame and the kernel stand-in.</summary>
+Public Class DeviceJobTests
+
+    Private Shared Function CatalogueWindow() As frmDeviceCatalogue
+        For i As Integer = 1 To PWPOWindowCol.Count
+            If TypeOf PWPOWindowCol.Item(i) Is frmDeviceCatalogue Then Return CType(PWPOWindowCol.Item(i), frmDeviceCatalogue)
+        Next
+        Return Nothing
+    End Function
+
+    ' What the catalogue view does when the user picks an entry.
+    Private Shared Sub PickCatalogueEntry(ByVal index As Integer)
+        CType(PWBO, PWBO.Kernel).SelectCatalogueNode(PWBO.Catalogue.Item(index))
+    End Sub
+
+    <Fact>
+    Public Sub TheCatalogueWindowAddsDevicesWhereTheirProtocolFits()
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            Dim catalogue As frmDeviceCatalogue = CatalogueWindow()
+            Assert.NotNull(catalogue)
+
+            ' A field device needs a parent that supports its protocol.
+            PickCatalogueEntry(2)
+            Assert.False(catalogue.btAdd.Enabled)
+
+            ' The communication device needs none: it goes to the top.
+            PickCatalogueEntry(1)
+            Assert.True(catalogue.btAdd.Enabled)
+            catalogue.btAdd.PerformClick()
+            Dim hart As IQuaneVelProjectNode = PWBO.Project.Collection.Item(1)
+
+            PWBO.SelectedProjectNode = hart
+            PickCatalogueEntry(2)
+            Assert.True(catalogue.btAdd.Enabled)
+            catalogue.btAdd.PerformClick()
+            Assert.Equal(1, hart.Childs.Count)
+
+            ' A field device supports no protocol, so nothing fits under it.
+            PWBO.SelectedProjectNode = hart.Childs.Item(1)
+            Assert.False(catalogue.btAdd.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AReadOnlyUserCannotAddFromTheCatalogue()
+        TestHost.WriteKey(QuaneVel.LocalMachineRegistryPath & "PWBO", "UserRole", "1")
+        Try
+            Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+                PickCatalogueEntry(1)
+                Assert.False(CatalogueWindow().btAdd.Enabled)
+            End Using
+        Finally
+            TestHost.WriteKey(QuaneVel.LocalMachineRegistryPath & "PWBO", "UserRole", "4")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AConnectedDeviceIsNotRemovedAndTheWholeProjectConnects()
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            Dim hart As String = app.AddDevice("", 1)
+            Dim pt As IQuaneVelProjectNode = PWBO.Project.GetProjectNode(app.AddDevice(hart, 2))
+            app.Answer = QuaneVelEnumMessageReturn.MessageOK
+
+            modUseCase.ConnectDevice(Nothing)
+            Assert.Equal(QuaneVelEnumNodeOnlineState.Connected, pt.OnlineState)
+            modUseCase.DeleteDevice(pt, True)
+            Assert.Equal(2, app.Messages.Count)
+            Assert.NotNull(PWBO.Project.GetProjectNode(pt.id))
+
+            modUseCase.DisconnectDevice(PWBO.Project.GetProjectNode(hart))
+            Assert.Equal(QuaneVelEnumNodeOnlineState.NotConnected, pt.OnlineState)
+            modUseCase.DeleteDevice(pt, True)
+            Assert.Null(PWBO.Project.GetProjectNode(pt.id))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ACopiedDeviceIsPastedUnderAnotherParent()
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            Dim first As String = app.AddDevice("", 1)
+            Dim second As String = app.AddDevice("", 1)
+            Dim pt As IQuaneVelProjectNode = PWBO.Project.GetProjectNode(app.AddDevice(first, 2))
+
+            Assert.True(DirectCast(PWBO.Clipboard, IQuaneVelProjectInt).AddProjectNode(pt))
+            modUseCase.AddClipboardDevice(PWBO.Project.GetProjectNode(second), PWBO.SelectedClipboardNode)
+
+            Assert.Equal(1, PWBO.Project.GetProjectNode(second).Childs.Count)
+            Assert.Equal(pt.CatalogueObject.id, PWBO.Project.GetProjectNode(second).Childs.Item(1).CatalogueObject.id)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnErrorMakesTheIndicatorBlinkUntilAcknowledged()
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            Assert.False(MainForm.timError.Enabled)
+            PWBOError.Add(PWPO, "device does not answer")
+            Assert.True(MainForm.timError.Enabled)
+            PWBOError.Acknowledge()
+            Assert.False(MainForm.timError.Enabled)
+        End Using
+    End Sub
+End Class
