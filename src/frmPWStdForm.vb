@@ -671,10 +671,10 @@ Public Class frmPWStdForm
   Private Delegate Sub OnLoadDelegate(ByVal wnd As IQuaneVelWindow)
 
   ''' <summary>
-  ''' Only the first activation starts the load notification. Later activations, for example after
-  ''' switching tabs, return early.
+  ''' Only the first activation (or first showing, where the platform raises no activation) starts
+  ''' the load notification. Later activations, for example after switching tabs, return early.
   ''' </summary>
-  Private Sub frmPWStdForm_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+  Private Sub frmPWStdForm_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated, MyBase.Shown
     If m_Initialized Then
       Return
     End If
