@@ -6,7 +6,13 @@ Public Class clsQuaneVel
 
     Private Const CREGISTRYPATH As String = "Software\QuaneVel\QuaneVel\"
 
-    Private ReadOnly m_Path As String = AppDomain.CurrentDomain.BaseDirectory
+    Private ReadOnly m_Path As String = ProgramFolder()
+
+    Private Shared Function ProgramFolder() As String
+        Dim folder As String = AppDomain.CurrentDomain.BaseDirectory
+        If Not folder.EndsWith(IO.Path.DirectorySeparatorChar) Then folder &= IO.Path.DirectorySeparatorChar
+        Return folder
+    End Function
 
     Public ReadOnly Property Path() As String
         Get

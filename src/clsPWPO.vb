@@ -168,7 +168,8 @@ Public Class clsPWPO
           End With
         End If
 
-        Dim cl As New clsCmdLine(commandline)
+        ' The command line arrives without the program's name (modMain joins the arguments only).
+        Dim cl As New clsCmdLine(commandline, False)
         Dim cle As clsCmdLineEntry
         cle = Nothing
         Dim projfile As String
