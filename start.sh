@@ -51,6 +51,20 @@ regkey_once 'Software\QuaneVel\PWADDIN\{A7C1D2E3-0000-4F00-9A00-000000000000}' \
     "QuaneVelVersion=4.1.0.54" \
     "Manufacturer=QuaneVel"
 
+# The device tools the catalogue scanner finds (what their installers would register).
+regkey_once 'Software\QuaneVel\DeviceTools\QuaneVel.HartComm' "Id={6A1F3C20-0001-4B7E-9C10-000000000001}" \
+    "Name=HART Communication" "Vendor=QuaneVel" "Group=Communication" "Description=Modem for HART field devices" \
+    "Supports=HART" "UseCases=1,2,3,4,5,6"
+regkey_once 'Software\QuaneVel\DeviceTools\Acme.PT100' "Id={6A1F3C20-0002-4B7E-9C10-000000000002}" \
+    "Name=Pressure Transmitter PT 100" "Vendor=Acme" "Group=Pressure" "Description=Pressure transmitter with HART" \
+    "Requires=HART" "UseCases=1,2,3,4,5,6"
+regkey_once 'Software\QuaneVel\DeviceTools\Acme.TT200' "Id={6A1F3C20-0003-4B7E-9C10-000000000003}" \
+    "Name=Temperature Transmitter TT 200" "Vendor=Acme" "Group=Temperature" "Description=Temperature transmitter with HART" \
+    "Requires=HART" "UseCases=1,2,3,4,5,6"
+regkey_once 'Software\QuaneVel\DeviceTools\QuaneVel.Service' "Id={6A1F3C20-0004-4B7E-9C10-000000000004}" \
+    "Name=Service Tool" "Vendor=QuaneVel" "Group=Service" "Description=Hidden service entry" \
+    "Requires=HART" "UseCases=1,2,3" "Private=1"
+
 # The project window (left) and the device catalogue window (right) are docked windows.
 regkey 'Software\QuaneVel\QuaneVel\PWPO\Controls\{6CFE2534-1F78-4b30-AC8F-0A89CAAD974E}' \
     "Dockable=1" "Position=260x400+0+0;3" "Resizable=1"

@@ -1,5 +1,5 @@
 ' Part of the stand-in for the business kernel "PWBO": the device catalogue, read from the file
-' Catalogue.xml beside this assembly (or the one the catalogue scanner writes).
+' Catalogue.xml that the catalogue scanner writes (one ships beside the program).
 
 Public Class Protocol
     Implements IQuaneVelProtocol
@@ -72,7 +72,7 @@ Public Class ItemList(Of T)
 End Class
 
 Public Class CatalogueNode
-    Implements IQuaneVelCatalogueNode
+    Implements IQuaneVelCatalogueNode, IQuaneVelControlInformation
 
     Private ReadOnly m_Id As String
     Private ReadOnly m_Name As String
@@ -181,6 +181,12 @@ Public Class CatalogueNode
         End Get
     End Property
 
+    ''' <summary>The entry's information window.</summary>
+    Public Function GetUserInterfaceProgId(ByVal typ As QuaneVelEnumUserinterfaceType, ByVal typinfo As String) As String Implements IQuaneVelControlInformation.GetUserInterfaceProgId
+        If typ = QuaneVelEnumUserinterfaceType.QuaneVelEnumUserinterfaceTypeCatalogueInfo Then Return "PWBO.CatalogueInfoView"
+        Return ""
+    End Function
+
     Public ReadOnly Property Description() As String Implements IQuaneVelCatalogueNode.Description
         Get
             Return m_Description
@@ -190,11 +196,9 @@ End Class
 
 ''' <summary>The catalogue file: read at start and after a scan, saved with the visibility set.</summary>
 Friend Class CatalogueFile
+    ' The file the catalogue scanner writes.
     Friend Shared Function FileName() As String
-        Dim dir As String = IO.Path.GetDirectoryName(GetType(CatalogueFile).Assembly.Location)
-        Dim setting As String = Environment.GetEnvironmentVariable("QUANEVEL_CATALOGUE")
-        If Not String.IsNullOrEmpty(setting) Then Return setting
-        Return IO.Path.Combine(dir, "Catalogue.xml")
+        Return PWDO_FDT12_CatalogScanner.clsCreateCatalogueHelper.CatalogueFile
     End Function
 
     Friend Shared Function Load() As ItemList(Of IQuaneVelCatalogueNode)

@@ -163,3 +163,59 @@ Public Class MenuItem
         End Get
     End Property
 End Class
+
+''' <summary>The information window of a catalogue entry: what the device tool says of it.</summary>
+Public Class CatalogueInfoView
+    Inherits UserControl
+    Implements IQuaneVelControl, IQuaneVelDescriptor
+
+    Private ReadOnly m_Id As String = Guid.NewGuid().ToString("B").ToUpper()
+    Private m_Language As Integer
+
+    Public Function Initialise(ByVal events As IQuaneVelControlEvents, ByVal source As IQuaneVelDescriptor, ByVal uityp As QuaneVelEnumUserinterfaceType, ByVal uitypinfo As String) As Boolean Implements IQuaneVelControl.Initialise
+        Dim node As IQuaneVelCatalogueNode = TryCast(source, IQuaneVelCatalogueNode)
+        If node Is Nothing Then Return False
+        events.Caption = node.Name
+        Dim text As String = "Gerät: " & node.Name & vbCrLf & "Hersteller: " & node.Vendor & vbCrLf & "Gruppe: " & node.Group & vbCrLf & node.Description
+        For i As Integer = 1 To node.SupportedProtocols.Count
+            text &= vbCrLf & "Unterstützt: " & node.SupportedProtocols.Item(i).Name
+        Next
+        For i As Integer = 1 To node.RequiredProtocols.Count
+            text &= vbCrLf & "Benötigt: " & node.RequiredProtocols.Item(i).Name
+        Next
+        Size = New Drawing.Size(320, 140)
+        Controls.Add(New Label With {.Dock = DockStyle.Fill, .Padding = New Padding(8), .Text = text})
+        Return True
+    End Function
+
+    Public Function Unload() As Boolean Implements IQuaneVelControl.Unload
+        Return True
+    End Function
+
+    Public Property Language() As Integer Implements IQuaneVelControl.Language
+        Get
+            Return m_Language
+        End Get
+        Set(ByVal value As Integer)
+            m_Language = value
+        End Set
+    End Property
+
+    Public ReadOnly Property id() As String Implements IQuaneVelDescriptor.id
+        Get
+            Return m_Id
+        End Get
+    End Property
+
+    Public ReadOnly Property typ() As QuaneVelEnumObjectTyp Implements IQuaneVelDescriptor.typ
+        Get
+            Return QuaneVelEnumObjectTyp.Window
+        End Get
+    End Property
+
+    Public ReadOnly Property version() As String Implements IQuaneVelDescriptor.version
+        Get
+            Return "1.0"
+        End Get
+    End Property
+End Class

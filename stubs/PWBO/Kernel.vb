@@ -458,7 +458,9 @@ Public Class Kernel
         Return IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TEMPLATES")
     End Function
 
-    ''' <summary>Reads the catalogue again (the scanner may have rewritten it). Every sink may refuse.</summary>
+    ''' <summary>Rebuilds the catalogue with the catalogue scanner, in this process or (frame option
+    ''' "external catalogue scanner") in its own process, shown in the frame's progress window, and
+    ''' reads it again. Every sink may refuse.</summary>
     Public Function ScanDeviceCatalogue() As Boolean Implements IQuaneVelAction.ScanDeviceCatalogue
         For Each sink As IQuaneVelActionEvents In m_ActionSinks.ToArray()
             If Not sink.ScanDeviceCatalogueValid() Then Return False
@@ -466,12 +468,72 @@ Public Class Kernel
         For Each sink As IQuaneVelActionEvents2 In Sinks2()
             sink.BeforeScanDeviceCatalogue()
         Next
+        Dim scan As New CatalogueScan
+        m_UiKernel.ShowProgressWindow(scan, "Gerätekatalog wird erstellt")
         m_Catalogue = CatalogueFile.Load()
         For Each sink As IQuaneVelActionEvents In m_ActionSinks.ToArray()
-            sink.OnScanDeviceCatalgue(True)
+            sink.OnScanDeviceCatalgue(scan.Success)
         Next
-        Return True
+        Return scan.Success
     End Function
+
+    ''' <summary>The scan, run when its progress window has loaded; the window closes at the end.</summary>
+    Private Class CatalogueScan
+        Implements IQuaneVelWindowEvents, IQuaneVelDescriptor
+
+        Friend Success As Boolean
+
+        Public Sub OnLoad(ByVal wnd As IQuaneVelWindow) Implements IQuaneVelWindowEvents.OnLoad
+            wnd.OnProgress(10, "Gerätetreiber werden gesucht")
+            Try
+                Dim external As Object = Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\QuaneVel\QuaneVel\Settings", "CatalogScanner", "")
+                If CStr(If(external, "")).ToUpper() = "EXTERNAL" Then
+                    Dim exe As String = Reflection.Assembly.GetEntryAssembly().Location
+                    Dim start As New Diagnostics.ProcessStartInfo(exe, "/CATALOGSCAN=1") With {.UseShellExecute = False}
+                    ' Under Mono the program runs through the mono launcher.
+                    If Type.GetType("Mono.Runtime") IsNot Nothing Then start = New Diagnostics.ProcessStartInfo("mono", """" & exe & """ /CATALOGSCAN=1") With {.UseShellExecute = False}
+                    Using scanner As Diagnostics.Process = Diagnostics.Process.Start(start)
+                        scanner.WaitForExit()
+                        Success = (scanner.ExitCode = 0)
+                    End Using
+                Else
+                    Dim helper As New PWDO_FDT12_CatalogScanner.clsCreateCatalogueHelper(1, "")
+                    helper.CreateCatalogue()
+                    Success = True
+                End If
+            Catch ex As Exception
+                Success = False
+            End Try
+            wnd.OnProgress(100, "Fertig")
+            wnd.Unload()
+        End Sub
+
+        Public Function UnloadValid(ByVal wnd As IQuaneVelWindow) As Boolean Implements IQuaneVelWindowEvents.UnloadValid
+            Return True
+        End Function
+
+        Public Sub OnUnload(ByVal wnd As IQuaneVelWindow) Implements IQuaneVelWindowEvents.OnUnload
+        End Sub
+
+        ' The frame shows the progress of this source in its start window.
+        Public ReadOnly Property id() As String Implements IQuaneVelDescriptor.id
+            Get
+                Return "{3BB26ABA-F49F-4264-B610-39E402402986}"
+            End Get
+        End Property
+
+        Public ReadOnly Property typ() As QuaneVelEnumObjectTyp Implements IQuaneVelDescriptor.typ
+            Get
+                Return QuaneVelEnumObjectTyp.PWIDKERNEL
+            End Get
+        End Property
+
+        Public ReadOnly Property version() As String Implements IQuaneVelDescriptor.version
+            Get
+                Return "1.0"
+            End Get
+        End Property
+    End Class
 #End Region
 
 #Region "Plant"
