@@ -85,11 +85,17 @@ Public Class ProjectNode
         End Get
     End Property
 
-    ''' <summary>The device menu offers the device's parameter window.</summary>
+    ''' <summary>The device menu offers the device's parameter window; the print menu (type 12,
+    ''' as the frame asks for it) its parameter print.</summary>
     Public Function GetMenu(ByVal typ As QuaneVelEnumMenuTyp) As IQuaneVelMenu Implements IQuaneVelProjectNode.GetMenu
-        If typ <> QuaneVelEnumMenuTyp.QuaneVelEnumMenuTypDevice Then Return Nothing
         Dim menu As New ItemList(Of IQuaneVelMenuItem)
-        menu.Items.Add(New MenuItem(m_Id & "/parameter", "Parameter", QuaneVelEnumUserinterfaceType.cintUIT_EditWindow))
+        If typ = QuaneVelEnumMenuTyp.QuaneVelEnumMenuTypDevice Then
+            menu.Items.Add(New MenuItem(m_Id & "/parameter", "Parameter", QuaneVelEnumUserinterfaceType.cintUIT_EditWindow))
+        ElseIf typ = 12 Then
+            menu.Items.Add(New MenuItem(m_Id & "/print", "Parameter", QuaneVelEnumUserinterfaceType.cintUIT_DevicePrintModeless))
+        Else
+            Return Nothing
+        End If
         Return menu
     End Function
 
@@ -139,9 +145,20 @@ Public Class ProjectNode
         End Get
     End Property
 
-    ''' <summary>Without a device tool there is no device print data.</summary>
+    ''' <summary>The print document of the node's data, as a device tool writes its parameters
+    ''' (FDT/Device/ParameterGroup/Parameter) for DTMSTYLE.XSL.</summary>
     Public Function GetPrintStream(ByVal uityp As QuaneVelEnumUserinterfaceType, ByVal typinfo As String) As String Implements IQuaneVelProjectNode.GetPrintStream
-        Return ""
+        Dim stateText As String = If(State = QuaneVelEnumNodeOnlineState.Connected, "verbunden", "nicht verbunden")
+        Return <FDT>
+                   <DTMStyleForCompleteDocument/>
+                   <Device name=<%= Catalogue.Name %> tag=<%= Tag %> manufacturer=<%= Catalogue.Vendor %> version=<%= Catalogue.version %>>
+                       <ParameterGroup name="Identifikation">
+                           <Parameter name="Tag" value=<%= Tag %> unit="" status=<%= stateText %> lower="" upper="" description="Kennzeichen der Messstelle"/>
+                           <Parameter name="Adresse" value=<%= NodeAddress %> unit="" status=<%= stateText %> lower="" upper="" description="Busadresse"/>
+                           <Parameter name="Kommentar" value=<%= NodeComment %> unit="" status=<%= stateText %> lower="" upper="" description="Freier Text"/>
+                       </ParameterGroup>
+                   </Device>
+               </FDT>.ToString()
     End Function
 
     Public ReadOnly Property Loaded() As Boolean Implements IQuaneVelProjectNode.Loaded

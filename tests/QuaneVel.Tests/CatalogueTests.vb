@@ -26,6 +26,7 @@ Public Class CatalogueTests
 
     <Fact>
     Public Sub OnlyTheHighWriteRoleMayRebuildTheCatalogue()
+        Dim host As New TestHost
         For Each role As String In New String() {"3", "4"}
             TestHost.WriteKey(QuaneVel.LocalMachineRegistryPath & "PWBO", "UserRole", role)
             Using app As New AppSession("/SANDBOX /DEFAULTVIEW")

@@ -45,6 +45,7 @@ Public Class DeviceJobTests
 
     <Fact>
     Public Sub AReadOnlyUserCannotAddFromTheCatalogue()
+        Dim host As New TestHost
         TestHost.WriteKey(QuaneVel.LocalMachineRegistryPath & "PWBO", "UserRole", "1")
         Try
             Using app As New AppSession("/SANDBOX /DEFAULTVIEW")

@@ -1,0 +1,79 @@
+Imports PWID
+
+''' <summary>Project and device print through the print window, and the print settings' rules.</summary>
+Public Class PrintTests
+
+    Private Shared Function PrintWindow() As frmPrint
+        For i As Integer = PWPOWindowCol.Count To 1 Step -1
+            If TypeOf PWPOWindowCol.Item(i) Is frmPrint Then Return CType(PWPOWindowCol.Item(i), frmPrint)
+        Next
+        Return Nothing
+    End Function
+
+    ' Print on the stand-in printer and return what it wrote.
+    Private Shared Function Printed(ByVal window As frmPrint) As String
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "qv-printer-" & Guid.NewGuid().ToString("N"))
+        Environment.SetEnvironmentVariable("QUANEVEL_PRINTER_DIR", dir)
+        window.btPrint.PerformClick()
+        Return File.ReadAllText(Directory.GetFiles(dir)(0))
+    End Function
+
+    Private Shared Sub PrintSetting(ByVal name As String, ByVal value As String)
+        PWUtil4.clsRegistry.SaveSettingExt(QuaneVel.LocalMachineRegistryPath, "Settings\Print", name, value)
+    End Sub
+
+    <Fact>
+    Public Sub AProjectPrintListsEveryDeviceIndentedUnderItsParent()
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            Dim hart As String = app.AddDevice("", 1)
+            app.AddDevice(hart, 2)
+            app.AddDevice(hart, 2)
+            PrintProject()
+            Dim html As String = Printed(PrintWindow())
+            For i As Integer = 1 To PWBO.Project.Collection.Count
+                Assert.Contains(PWBO.Project.Collection.Item(i).Tagname, html)
+            Next
+            Assert.Contains("HOST PC", html)
+            Assert.Contains("padding-left:40px", html)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ADevicePrintShowsTheDevicesParameters()
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            app.AddDevice("", 1)
+            Dim node As IQuaneVelProjectNode = PWBO.Project.Collection.Item(1)
+            DevicePrint(node, QuaneVelEnumUserinterfaceType.cintUIT_DevicePrintModeless, "")
+            Dim html As String = Printed(PrintWindow())
+            Assert.Contains(node.Tagname, html)
+            Assert.Contains("Busadresse", html)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ASettingThatIsOffLeavesItsPartOut()
+        Dim host As New TestHost
+        Dim xsl As New clsXsl
+        Dim project As String = "<DocNodes><Title>T</Title><DocNode depth=""1""><Tag>T1</Tag><DeviceType>TYPE_X</DeviceType><Icon/></DocNode></DocNodes>"
+        Dim projectStyle As String = xsl.LoadXslFile(QuaneVel.XSLTemplatePath & "QuaneVelSTYLE.XSL", "")
+        Dim device As String = "<FDT><Device tag=""T1""><ParameterGroup name=""G""><Parameter name=""P"" value=""V"" description=""DESCR_X""/></ParameterGroup></Device></FDT>"
+        Dim deviceStyle As String = xsl.LoadXslFile(QuaneVel.XSLTemplatePath & "DTMSTYLE.XSL", "")
+        Try
+            Assert.Contains("TYPE_X", xsl.TransformPrintDoc(project, projectStyle, False))
+            Assert.Contains("<table", xsl.TransformPrintDoc(device, deviceStyle, True))
+            Assert.Contains("DESCR_X", xsl.TransformPrintDoc(device, deviceStyle, True))
+
+            PrintSetting("PrintDeviceType", "0")
+            PrintSetting("PrintDescription", "0")
+            PrintSetting("PrintParsView", "list")
+            Assert.DoesNotContain("TYPE_X", xsl.TransformPrintDoc(project, projectStyle, False))
+            Dim html As String = xsl.TransformPrintDoc(device, deviceStyle, True)
+            Assert.DoesNotContain("DESCR_X", html)
+            Assert.DoesNotContain("<table", html.Substring(html.IndexOf("<h3>")))
+        Finally
+            PrintSetting("PrintDeviceType", "1")
+            PrintSetting("PrintDescription", "1")
+            PrintSetting("PrintParsView", "table")
+        End Try
+    End Sub
+End Class
