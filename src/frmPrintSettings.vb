@@ -30,7 +30,7 @@ Friend Class frmPrintSettings
 
     Private WithEvents btOK As New Button
     Private WithEvents btCancel As New Button
-    Private ReadOnly m_Panel As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .FlowDirection = FlowDirection.TopDown, .AutoScroll = True, .Padding = New Padding(8)}
+    Private ReadOnly m_Panel As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .FlowDirection = FlowDirection.TopDown, .WrapContents = False, .AutoScroll = True, .Padding = New Padding(8)}
     Private ReadOnly m_DepthIndent As New NumericUpDown With {.Name = "PrintDepthIndent", .Maximum = 200, .Width = 60}
 
     Public Sub New()
@@ -40,7 +40,7 @@ Friend Class frmPrintSettings
         Me.StartPosition = FormStartPosition.CenterParent
         Me.MinimizeBox = False
         Me.MaximizeBox = False
-        Me.ClientSize = New Size(300, 360)
+        Me.ClientSize = New Size(300, 480)
         btOK.Name = "btOK"
         btOK.Text = "OK"
         btOK.DialogResult = DialogResult.OK

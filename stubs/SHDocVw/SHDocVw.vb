@@ -97,6 +97,8 @@ Namespace AxSHDocVw
 
         Private Shared Function HtmlToText(ByVal html As String) As String
             Dim result As String = System.Text.RegularExpressions.Regex.Replace(html, "<(script|style)[^>]*>.*?</\1>", "", System.Text.RegularExpressions.RegexOptions.Singleline Or System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            ' Line breaks in the source are blanks on the page.
+            result = System.Text.RegularExpressions.Regex.Replace(result, "\s+", " ")
             result = System.Text.RegularExpressions.Regex.Replace(result, "<(br|/p|/tr|/h\d|/div|/li)[^>]*>", ControlChars.Lf, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             result = System.Text.RegularExpressions.Regex.Replace(result, "</t[dh]>", ControlChars.Tab, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             result = System.Text.RegularExpressions.Regex.Replace(result, "<[^>]+>", "")
