@@ -396,7 +396,7 @@ Public Class Kernel
             Ask("Das Projekt <" & file & "> konnte nicht geöffnet werden." & vbCrLf & failure, CType(48, QuaneVelEnumMessageTypes))
         Else
             m_Project.AnnounceAll()
-            m_Project.SetName(name)
+            m_Project.SetName(If(name = "", name, IO.Path.GetFullPath(name)))
             m_Database.SetData(data)
         End If
         m_Project.SetChanged(False)
