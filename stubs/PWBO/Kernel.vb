@@ -646,8 +646,8 @@ Public Class Kernel
 #End Region
 End Class
 
-''' <summary>The user of the stand-in: name and role from its settings; it offers no user
-''' management window of its own.</summary>
+''' <summary>The user of the stand-in: name and role from its settings; its user management
+''' window (UserView) only shows them.</summary>
 Public Class UserAuthentication
     Implements IQuaneVelUserAuthentication, IQuaneVelControlInformation, IQuaneVelDescriptor
 
@@ -658,6 +658,7 @@ Public Class UserAuthentication
     End Property
 
     Public Function GetUserInterfaceProgId(ByVal typ As QuaneVelEnumUserinterfaceType, ByVal typinfo As String) As String Implements IQuaneVelControlInformation.GetUserInterfaceProgId
+        If typ = QuaneVelEnumUserinterfaceType.pwutPreDefFunc_UserManagement Then Return "PWBO.UserView"
         Return ""
     End Function
 
@@ -670,6 +671,54 @@ Public Class UserAuthentication
     Public ReadOnly Property typ() As QuaneVelEnumObjectTyp Implements IQuaneVelDescriptor.typ
         Get
             Return QuaneVelEnumObjectTyp.PWIDKERNEL
+        End Get
+    End Property
+
+    Public ReadOnly Property version() As String Implements IQuaneVelDescriptor.version
+        Get
+            Return "1.0"
+        End Get
+    End Property
+End Class
+
+''' <summary>The user management window of the stand-in: the current user and role.</summary>
+Public Class UserView
+    Inherits UserControl
+    Implements IQuaneVelControl, IQuaneVelDescriptor
+
+    Private ReadOnly m_Id As String = Guid.NewGuid().ToString("B").ToUpper()
+    Private m_Language As Integer
+
+    Public Function Initialise(ByVal events As IQuaneVelControlEvents, ByVal source As IQuaneVelDescriptor, ByVal uityp As QuaneVelEnumUserinterfaceType, ByVal uitypinfo As String) As Boolean Implements IQuaneVelControl.Initialise
+        events.Caption = "Benutzerverwaltung"
+        Controls.Add(New Label With {.Dock = DockStyle.Fill, .Padding = New Padding(8),
+            .Text = "Benutzer: " & CStr(Kernel.Setting("UserName", Environment.UserName)) & vbCrLf &
+                    "Rolle: " & CInt(Kernel.Setting("UserRole", 4))})
+        Return True
+    End Function
+
+    Public Function Unload() As Boolean Implements IQuaneVelControl.Unload
+        Return True
+    End Function
+
+    Public Property Language() As Integer Implements IQuaneVelControl.Language
+        Get
+            Return m_Language
+        End Get
+        Set(ByVal value As Integer)
+            m_Language = value
+        End Set
+    End Property
+
+    Public ReadOnly Property id() As String Implements IQuaneVelDescriptor.id
+        Get
+            Return m_Id
+        End Get
+    End Property
+
+    Public ReadOnly Property typ() As QuaneVelEnumObjectTyp Implements IQuaneVelDescriptor.typ
+        Get
+            Return QuaneVelEnumObjectTyp.Window
         End Get
     End Property
 
