@@ -51,6 +51,14 @@ regkey_once 'Software\QuaneVel\PWADDIN\{A7C1D2E3-0000-4F00-9A00-000000000000}' \
     "QuaneVelVersion=4.1.0.54" \
     "Manufacturer=QuaneVel"
 
+# An entry point into the stand-in add-in's info window (start wizard, /EP=...).
+regkey_once 'Software\QuaneVel\QuaneVel\EntryPoints\{A7C1D2E3-0003-4F00-9A00-000000000003}' \
+    "=Ansichten im Fenster" \
+    "ADDIN={A7C1D2E3-0000-4F00-9A00-000000000000}" \
+    "UITYPE=7" \
+    "CONFIGSTRING=Einstiegspunkt" \
+    "WINDOWTYPE=MDI"
+
 # The device tools the catalogue scanner finds (what their installers would register).
 regkey_once 'Software\QuaneVel\DeviceTools\QuaneVel.HartComm' "Id={6A1F3C20-0001-4B7E-9C10-000000000001}" \
     "Name=HART Communication" "Vendor=QuaneVel" "Group=Communication" "Description=Modem for HART field devices" \

@@ -125,7 +125,7 @@ Friend Class clsStartupWizard
                    If ACmdLineEntry IsNot Nothing Then
                        Dim toEntryPointDesc As New clsEntryPointDesc(ACmdLineEntry.Value)
                        m_CmdLine.AddCmdLineEntry("ADDIN", toEntryPointDesc.AddinId)
-                       m_CmdLine.AddCmdLineEntry("UITYPE", toEntryPointDesc.UiTyp.ToString)
+                       m_CmdLine.AddCmdLineEntry("UITYPE", CInt(toEntryPointDesc.UiTyp).ToString)
                        m_CmdLine.AddCmdLineEntry("CONFIGSTRING", toEntryPointDesc.UiTypInfo)
                        m_CmdLine.AddCmdLineEntry("TEMPLATE", toEntryPointDesc.Template)
                        m_CmdLine.AddCmdLineEntry("EPAPROFILE", toEntryPointDesc.EpaProfile)
@@ -206,8 +206,8 @@ Friend Class clsStartupWizard
                        Next i
                    End If
 
-                   Dim AddinCol As New clsCollection
-                   ' AddinCol and NodeCol grow together, so one index gives both an item's add-in
+                   Dim MenuAddinCol As New clsCollection
+                   ' MenuAddinCol and NodeCol grow together, so one index gives both an item's add-in
                    ' and its menu entry; the "Addi:" branch relies on this.
                    Dim NodeCol As New clsCollection
                    For i = 1 To ADDINCol.Count
@@ -240,7 +240,7 @@ Friend Class clsStartupWizard
                                        End If
                                    Next
                                    If bCheck = True Then
-                                       AddinCol.Add(AddinWrapper.Addin, Nothing, Nothing, Nothing)
+                                       MenuAddinCol.Add(AddinWrapper.Addin, Nothing, Nothing, Nothing)
                                        NodeCol.Add(Menu.Item(j), Nothing, Nothing, Nothing)
                                    End If
                                Next j
@@ -271,7 +271,7 @@ Friend Class clsStartupWizard
                        ElseIf ActionKz = "Addi:" Then
                            ' m_Addin stays Nothing on this path, so the instance is disposed
                            ' below.
-                           addinco = CType(AddinCol.Item(Val(sRet), Nothing), PWID.IQuaneVelAddinKernel)
+                           addinco = CType(MenuAddinCol.Item(Val(sRet), Nothing), PWID.IQuaneVelAddinKernel)
                            Dim AMenuItem As PWID.IQuaneVelMenuItem = CType(NodeCol.Item(Val(sRet), Nothing), PWID.IQuaneVelMenuItem)
                            PWPOUiKernel.ShowModalWindow(CType(addinco, PWID.IQuaneVelDescriptor), AMenuItem.UiTyp, AMenuItem.UiTypInfo)
                        ElseIf ActionKz = "Epa :" Then

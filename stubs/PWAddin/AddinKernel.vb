@@ -46,7 +46,7 @@ Public Class AddinKernel
     ''' for the info window.</summary>
     Public Function GetMenu(ByVal typ As QuaneVelEnumMenuTyp, ByVal node As IQuaneVelProjectNode) As IQuaneVelMenu Implements IQuaneVelAddinKernel.GetMenu
         Select Case typ
-            Case QuaneVelEnumMenuTyp.pwmmExtras
+            Case QuaneVelEnumMenuTyp.pwmmExtras, QuaneVelEnumMenuTyp.MNU_Toolbar
                 Return New Menu(New AddinMenuItem("{A7C1D2E3-0001-4F00-9A00-000000000001}", "Ansichten-Info...", QuaneVelEnumUserinterfaceType.UT_INFO))
             Case QuaneVelEnumMenuTyp.QuaneVelAddin
                 Return New Menu(New AddinMenuItem("{A7C1D2E3-0002-4F00-9A00-000000000002}", "Ansichten", QuaneVelEnumUserinterfaceType.UT_INFO))

@@ -43,6 +43,9 @@ Public Class AppSession
         PWPO.Update()
         MainForm = New frmMain(cmdline)
         MainForm.Show()
+        ' Takes up the quit message an earlier session's exit left, which would end the next
+        ' modal loop at once.
+        Application.DoEvents()
     End Sub
 
     ' TestHost registered a handler that answers OK; this session answers with Answer instead.

@@ -11,10 +11,10 @@ Public Class TestHost
     Public Sub New()
         modGlobalVariables.QuaneVel = New clsQuaneVel()
         MainLanguage = New clsLanguage(QuaneVel, "PWLNG", "PWHLPGER.CHM", "GER", "Deutsch", 1031)
+        ADDINCol = New clsCollection
         PWPO = New clsPWPO
         PWPOUiKernel = PWPO
         PWPOWindowCol = PWPO
-        ADDINCol = New clsCollection
         AddHandler CType(PWPO, IQuaneVelUIKernel).ShowMessageBoxAllowed,
             Sub(sender As Object, e As IShowMessageBoxAllowedEventArgs)
                 Messages.Add(e.Message)
