@@ -119,10 +119,71 @@ Partial Public Class clsProfileLayoutHelper
         Return m_IntProcessActionResult
     End Function
 
+    ''' <summary>
+    ''' Restores the current profile on the GUI thread: windows of the kinds a profile captures that
+    ''' it does not hold are closed, then its MDI mode, tool strips and layouts are set and its
+    ''' windows opened. A window that fails is logged and reported by EndAction.
+    ''' </summary>
     Private Sub IntProcessAction()
+        Dim profile As clsProfile = ProfileCol.CurrentProfile
+        Dim elements As Collection = profile.GetProfileWindowData()
+        Try
+            MainForm.LayoutIsLoading = True
+            For i As Integer = PWPOWindowCol.Count To 1 Step -1
+                Dim window As PWID.IQuaneVelWindow = PWPOWindowCol.Item(i)
+                If Not m_Cancel AndAlso IsProfileWindow(window) AndAlso FindElement(elements, window) Is Nothing Then
+                    OnProgress(window.Caption)
+                    If Not window.Unload() Then LogOutput(window.Caption, False)
+                End If
+            Next
+            MainForm.SetClassicView(Not profile.IsTabbedMDI)
+            MainForm.LayoutIsLoading = True
+            profile.RestoreProfileToolStrips()
+            profile.RestoreProfileDockingWindows()
+            If profile.IsTabbedMDI Then
+                profile.RestoreProfileTabbedWindows()
+            Else
+                profile.PreRestoreProfileClassicMDIWindows()
+            End If
+            For Each element As clsProfileElement In elements
+                If m_Cancel Then Exit For
+                OnProgress(element.ElementName)
+                If Not OpenWindow(element) Then LogOutput(element.ElementName, True)
+            Next
+            profile.LoadAddinProfileInformation()
+        Catch ex As Exception
+            ShowExeption(ex)
+        Finally
+            MainForm.LayoutIsLoading = False
+        End Try
         m_IntProcessActionResult = True
         EndAction()
     End Sub
+
+    ' The windows CaptureProfile writes: device windows, add-in windows and the two frame windows.
+    Private Shared Function IsProfileWindow(ByVal window As PWID.IQuaneVelWindow) As Boolean
+        If window.Source Is Nothing Then Return False
+        Return TypeOf window.Source Is PWID.IQuaneVelProjectNode OrElse TypeOf window.Source Is PWID.IQuaneVelAddinKernel _
+            OrElse window.UiTypInfo = "{6CFE2534-1F78-4b30-AC8F-0A89CAAD974E}" OrElse window.UiTypInfo = "{4D7C5625-6687-4dc5-A7F8-B6D5EBDF045C}"
+    End Function
+
+    Private Shared Function FindElement(ByVal elements As Collection, ByVal window As PWID.IQuaneVelWindow) As clsProfileElement
+        For Each element As clsProfileElement In elements
+            If element.SourceId = window.Source.id And element.UITyp = window.UiTyp And element.TypInfo = window.UiTypInfo Then Return element
+        Next
+        Return Nothing
+    End Function
+
+    ' Device windows are opened through their node as the device menu does; the others as the
+    ' classic layout loads them.
+    Private Shared Function OpenWindow(ByVal element As clsProfileElement) As Boolean
+        If Not element.IsDTMWindow Then Return clsProfile.LoadProfileWindow(element)
+        For i As Integer = 1 To PWPOWindowCol.Count
+            If IsProfileWindow(PWPOWindowCol.Item(i)) AndAlso FindElement(New Collection From {element}, PWPOWindowCol.Item(i)) IsNot Nothing Then Return True
+        Next
+        Dim node As PWID.IQuaneVelProjectNode = PWBO.Project.GetProjectNode(element.SourceId)
+        Return node Is Nothing OrElse PWPOUiKernel.DoProjectNodeAction(node, element.UITyp, element.TypInfo) <> ""
+    End Function
 
     Private Sub OnProgress(ByVal msg As String)
         Try

@@ -384,7 +384,7 @@ Partial Friend Class frmMain
 
 #Region " Methods "
 
-    Private Sub SetClassicView(ByVal classicview As Boolean)
+    Friend Sub SetClassicView(ByVal classicview As Boolean)
         Dim colAttachedToTab As Collection
         Try
 

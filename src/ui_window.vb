@@ -392,6 +392,12 @@ Public Class frmUnloadControl
     End Sub
 
 
+    ' Where the platform raises no activation for a new dialog, showing it starts the unload.
+    Protected Overrides Sub OnShown(ByVal e As System.EventArgs)
+        OnActivated(e)
+        MyBase.OnShown(e)
+    End Sub
+
     Private Sub btOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btOK.Click
         ' This lets the user stop waiting, and it counts as a successful unload.
         m_Cancel = False

@@ -40,7 +40,12 @@ Public Class DeviceView
     Public Function Unload() As Boolean Implements IQuaneVelControl.Unload
         If m_Node IsNot Nothing Then m_Node.RemoveEventSink(Me)
         m_Node = Nothing
-        If m_Events IsNot Nothing AndAlso IsHandleCreated Then BeginInvoke(New MethodInvoker(AddressOf m_Events.OnUnload))
+        If m_Events Is Nothing Then Return True
+        If IsHandleCreated Then
+            BeginInvoke(New MethodInvoker(AddressOf m_Events.OnUnload))
+        Else
+            m_Events.OnUnload()
+        End If
         Return True
     End Function
 
