@@ -1630,7 +1630,7 @@ Public Class clsProfile
             Dim xAttr As XmlAttribute
             Dim Ver As clsVersion
             Try
-                xAttr = xNode.Attributes.Item(CFORMATVERSIONATTR)
+                xAttr = xNode.Attributes(CFORMATVERSIONATTR)
                 Ver = New clsVersion(xAttr.Value)
                 Return Ver.IsSupportable(CCURADDINSDATAVERSION)
             Catch ex As Exception

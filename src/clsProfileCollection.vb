@@ -576,7 +576,7 @@ Public Class clsProfileCollection
                     Try
                         ' A missing FormatVersion attribute throws here and is treated as an
                         ' unsupported version.
-                        attr = node.Attributes.Item(CFORMATVERSIONATTR)
+                        attr = node.Attributes(CFORMATVERSIONATTR)
                         m_FormatVersion = New clsVersion(attr.Value)
                         'disallow loading of unsupported version
                         If IsInvalidProjectData Then

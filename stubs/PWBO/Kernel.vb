@@ -745,8 +745,8 @@ Public Class Database
         Return m_Objects.Remove(obj)
     End Function
 
+    ' By type: an object's descriptor id is made anew in every session.
     Private Shared Function Key(ByVal obj As IQuaneVelPersistentData) As String
-        If TypeOf obj Is IQuaneVelDescriptor Then Return CType(obj, IQuaneVelDescriptor).id
         Return obj.GetType().FullName
     End Function
 

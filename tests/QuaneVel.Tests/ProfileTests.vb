@@ -10,30 +10,37 @@ Public Class ProfileTests
         Return Nothing
     End Function
 
+    ' Lets the frame's queued work run until condition holds (at most two seconds).
+    Private Shared Sub WaitFor(ByVal condition As Func(Of Boolean))
+        For i As Integer = 1 To 100
+            If condition() Then Exit For
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Next
+    End Sub
+
     <Fact>
-    Public Sub ALoadedProfileReopensItsWindowsAndConnectsItsDevices()
+    Public Sub AProfileSavedWithTheProjectReopensItsWindowsAndConnectsItsDevices()
+        Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".pw4")
         Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
             ' Tabbed windows: capturing the classic layout needs a call Mono does not offer.
             MainForm.SetClassicView(False)
             app.AddDevice("", 1)
             Dim node As IQuaneVelProjectNode = PWBO.Project.Collection.Item(1)
-            Dim project As IQuaneVelProject4 = CType(PWBO.Project, IQuaneVelProject4)
             PWPOUiKernel.DoProjectNodeAction(node, QuaneVelEnumUserinterfaceType.cintUIT_EditWindow, "")
-            project.ConnectNode(node.id, False, False)
+            CType(PWBO.Project, IQuaneVelProject4).ConnectNode(node.id, False, False)
             Assert.NotNull(DeviceWindow(node))
             ProfileCol.Add("P1").CaptureProfile()
-
-            DeviceWindow(node).Unload()
-            project.DisconnectNode(node.id, False)
-            Application.DoEvents()
+            Assert.True(PWBOAction.SaveProject(file))
+        End Using
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            MainForm.SetClassicView(False)
+            Assert.True(PWBOAction.OpenProject(file, QuaneVelEnumSaveMode.VersionMode_Login))
+            Dim node As IQuaneVelProjectNode = PWBO.Project.Collection.Item(1)
             Assert.Null(DeviceWindow(node))
 
             Assert.True(ProfileCol.LoadProfile("P1"))
-            For i As Integer = 1 To 100
-                If DeviceWindow(node) IsNot Nothing AndAlso node.OnlineState = QuaneVelEnumNodeOnlineState.Connected Then Exit For
-                Application.DoEvents()
-                Threading.Thread.Sleep(20)
-            Next
+            WaitFor(Function() DeviceWindow(node) IsNot Nothing AndAlso node.OnlineState = QuaneVelEnumNodeOnlineState.Connected)
             Assert.NotNull(DeviceWindow(node))
             Assert.Equal(QuaneVelEnumNodeOnlineState.Connected, node.OnlineState)
         End Using
