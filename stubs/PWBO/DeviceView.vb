@@ -178,8 +178,17 @@ Public Class CatalogueInfoView
     Private m_Language As Integer
 
     Public Function Initialise(ByVal events As IQuaneVelControlEvents, ByVal source As IQuaneVelDescriptor, ByVal uityp As QuaneVelEnumUserinterfaceType, ByVal uitypinfo As String) As Boolean Implements IQuaneVelControl.Initialise
+        Dim text As String = Describe(source, events)
+        If text Is Nothing Then Return False
+        Size = New Drawing.Size(320, 140)
+        Controls.Add(New Label With {.Dock = DockStyle.Fill, .Padding = New Padding(8), .Text = text})
+        Return True
+    End Function
+
+    ''' <summary>The text shown for source (Nothing: not shown), and the window's caption.</summary>
+    Protected Overridable Function Describe(ByVal source As IQuaneVelDescriptor, ByVal events As IQuaneVelControlEvents) As String
         Dim node As IQuaneVelCatalogueNode = TryCast(source, IQuaneVelCatalogueNode)
-        If node Is Nothing Then Return False
+        If node Is Nothing Then Return Nothing
         events.Caption = node.Name
         Dim text As String = "Gerät: " & node.Name & vbCrLf & "Hersteller: " & node.Vendor & vbCrLf & "Gruppe: " & node.Group & vbCrLf & node.Description
         For i As Integer = 1 To node.SupportedProtocols.Count
@@ -188,9 +197,7 @@ Public Class CatalogueInfoView
         For i As Integer = 1 To node.RequiredProtocols.Count
             text &= vbCrLf & "Benötigt: " & node.RequiredProtocols.Item(i).Name
         Next
-        Size = New Drawing.Size(320, 140)
-        Controls.Add(New Label With {.Dock = DockStyle.Fill, .Padding = New Padding(8), .Text = text})
-        Return True
+        Return text
     End Function
 
     Public Function Unload() As Boolean Implements IQuaneVelControl.Unload

@@ -683,50 +683,13 @@ End Class
 
 ''' <summary>The user management window of the stand-in: the current user and role.</summary>
 Public Class UserView
-    Inherits UserControl
-    Implements IQuaneVelControl, IQuaneVelDescriptor
+    Inherits CatalogueInfoView
 
-    Private ReadOnly m_Id As String = Guid.NewGuid().ToString("B").ToUpper()
-    Private m_Language As Integer
-
-    Public Function Initialise(ByVal events As IQuaneVelControlEvents, ByVal source As IQuaneVelDescriptor, ByVal uityp As QuaneVelEnumUserinterfaceType, ByVal uitypinfo As String) As Boolean Implements IQuaneVelControl.Initialise
+    Protected Overrides Function Describe(ByVal source As IQuaneVelDescriptor, ByVal events As IQuaneVelControlEvents) As String
         events.Caption = "Benutzerverwaltung"
-        Controls.Add(New Label With {.Dock = DockStyle.Fill, .Padding = New Padding(8),
-            .Text = "Benutzer: " & CStr(Kernel.Setting("UserName", Environment.UserName)) & vbCrLf &
-                    "Rolle: " & CInt(Kernel.Setting("UserRole", 4))})
-        Return True
+        Return "Benutzer: " & CStr(Kernel.Setting("UserName", Environment.UserName)) & vbCrLf &
+               "Rolle: " & CInt(Kernel.Setting("UserRole", 4))
     End Function
-
-    Public Function Unload() As Boolean Implements IQuaneVelControl.Unload
-        Return True
-    End Function
-
-    Public Property Language() As Integer Implements IQuaneVelControl.Language
-        Get
-            Return m_Language
-        End Get
-        Set(ByVal value As Integer)
-            m_Language = value
-        End Set
-    End Property
-
-    Public ReadOnly Property id() As String Implements IQuaneVelDescriptor.id
-        Get
-            Return m_Id
-        End Get
-    End Property
-
-    Public ReadOnly Property typ() As QuaneVelEnumObjectTyp Implements IQuaneVelDescriptor.typ
-        Get
-            Return QuaneVelEnumObjectTyp.Window
-        End Get
-    End Property
-
-    Public ReadOnly Property version() As String Implements IQuaneVelDescriptor.version
-        Get
-            Return "1.0"
-        End Get
-    End Property
 End Class
 
 ''' <summary>The persistent objects whose data is saved with the project, by their ids.</summary>
