@@ -1,7 +1,7 @@
 ' Stand-in for an add-in of the frame (loaded by reflection from the registry, HKLM
 ' Software\QuaneVel\PWADDIN\<section>): it supplies the views of the project window (a tree of
 ' the kernel's project nodes) and of the device catalogue window (a list of the catalogue), an
-' info and an options window, and an entry in the Extras menu and on its own toolbar.
+' info and an options window, a plant view, and entries in the Extras menu and on its own toolbar.
 
 Public Class AddinKernel
     Implements IQuaneVelAddinKernel, IQuaneVelControlInformation, IQuaneVelInfomation
@@ -46,7 +46,10 @@ Public Class AddinKernel
     ''' for the info window.</summary>
     Public Function GetMenu(ByVal typ As QuaneVelEnumMenuTyp, ByVal node As IQuaneVelProjectNode) As IQuaneVelMenu Implements IQuaneVelAddinKernel.GetMenu
         Select Case typ
-            Case QuaneVelEnumMenuTyp.pwmmExtras, QuaneVelEnumMenuTyp.MNU_Toolbar
+            Case QuaneVelEnumMenuTyp.pwmmExtras
+                Return New Menu(New AddinMenuItem("{A7C1D2E3-0001-4F00-9A00-000000000001}", "Ansichten-Info...", QuaneVelEnumUserinterfaceType.UT_INFO),
+                                New AddinMenuItem("{A7C1D2E3-0004-4F00-9A00-000000000004}", "Anlage", QuaneVelEnumUserinterfaceType.CTRL_Window, "PLANT"))
+            Case QuaneVelEnumMenuTyp.MNU_Toolbar
                 Return New Menu(New AddinMenuItem("{A7C1D2E3-0001-4F00-9A00-000000000001}", "Ansichten-Info...", QuaneVelEnumUserinterfaceType.UT_INFO))
             Case QuaneVelEnumMenuTyp.QuaneVelAddin
                 Return New Menu(New AddinMenuItem("{A7C1D2E3-0002-4F00-9A00-000000000002}", "Ansichten", QuaneVelEnumUserinterfaceType.UT_INFO))
@@ -65,6 +68,7 @@ Public Class AddinKernel
             Case QuaneVelEnumUserinterfaceType.QuaneVelEnumUserinterfaceTypeCatalogue : Return "PWAddin.CatalogueView"
             Case QuaneVelEnumUserinterfaceType.UT_INFO : Return "PWAddin.InfoView"
             Case QuaneVelEnumUserinterfaceType.UT_OPTIONS : Return "PWAddin.OptionsView"
+            Case QuaneVelEnumUserinterfaceType.CTRL_Window : If typinfo = "PLANT" Then Return "PWAddin.PlantView"
         End Select
         Return ""
     End Function
@@ -140,11 +144,13 @@ Public Class AddinMenuItem
     Private ReadOnly m_Id As String
     Private ReadOnly m_Caption As String
     Private ReadOnly m_UiTyp As QuaneVelEnumUserinterfaceType
+    Private ReadOnly m_UiTypInfo As String
 
-    Friend Sub New(ByVal id As String, ByVal caption As String, ByVal uityp As QuaneVelEnumUserinterfaceType)
+    Friend Sub New(ByVal id As String, ByVal caption As String, ByVal uityp As QuaneVelEnumUserinterfaceType, Optional ByVal uitypinfo As String = "")
         m_Id = id
         m_Caption = caption
         m_UiTyp = uityp
+        m_UiTypInfo = uitypinfo
     End Sub
 
     Public ReadOnly Property id() As String Implements IQuaneVelDescriptor.id
@@ -203,7 +209,7 @@ Public Class AddinMenuItem
 
     Public ReadOnly Property UiTypInfo() As String Implements IQuaneVelMenuItem.UiTypInfo
         Get
-            Return ""
+            Return m_UiTypInfo
         End Get
     End Property
 End Class

@@ -301,6 +301,95 @@ Public Class CatalogueView
     End Sub
 End Class
 
+''' <summary>The plant view: the kernel's plant nodes, read again when they change. Selecting a
+''' node selects it in the kernel; a right click asks the frame for the plant menu.</summary>
+Public Class PlantView
+    Inherits ViewBase
+
+    Private ReadOnly m_Tree As New TreeView With {.Dock = DockStyle.Fill, .HideSelection = False}
+    Private ReadOnly m_Timer As New Timer With {.Interval = 500}
+    Private ReadOnly m_Images As New ImageList
+    Private m_Shown As String = Nothing
+
+    Public Sub New()
+        m_Tree.ImageList = m_Images
+        Controls.Add(m_Tree)
+        AddHandler m_Tree.AfterSelect, AddressOf Tree_AfterSelect
+        AddHandler m_Tree.MouseUp, AddressOf Tree_MouseUp
+        AddHandler m_Timer.Tick, AddressOf Timer_Tick
+    End Sub
+
+    Private ReadOnly Property Plant() As IQuaneVelPlant
+        Get
+            Return CType(Kernel, IQuaneVelKernel3).Plant
+        End Get
+    End Property
+
+    Protected Overrides Sub Start()
+        Events.Caption = "Anlage"
+        Timer_Tick(Nothing, EventArgs.Empty)
+        m_Timer.Start()
+    End Sub
+
+    Protected Overrides Sub [Stop]()
+        m_Timer.Stop()
+    End Sub
+
+    ' The tree is filled again when a caption, an icon, a connection or the structure changed.
+    Private Sub Timer_Tick(ByVal sender As Object, ByVal e As EventArgs)
+        Dim text As New System.Text.StringBuilder
+        Describe(Plant.Collection, text)
+        If text.ToString() = m_Shown Then Return
+        m_Shown = text.ToString()
+        m_Tree.BeginUpdate()
+        m_Tree.Nodes.Clear()
+        m_Images.Images.Clear()
+        AddTree(Plant.Collection, m_Tree.Nodes)
+        m_Tree.ExpandAll()
+        m_Tree.EndUpdate()
+    End Sub
+
+    Private Shared Sub Describe(ByVal list As IQuaneVelPlantNodeCollection, ByVal text As System.Text.StringBuilder)
+        For i As Integer = 1 To list.Count
+            Dim node As IQuaneVelPlantNode3 = list.Item(i)
+            text.Append("(").Append(NodeText(node)).Append(node.Icon IsNot Nothing)
+            Describe(node.Children, text)
+            text.Append(")")
+        Next
+    End Sub
+
+    Private Sub AddTree(ByVal list As IQuaneVelPlantNodeCollection, ByVal items As TreeNodeCollection)
+        For i As Integer = 1 To list.Count
+            Dim node As IQuaneVelPlantNode3 = list.Item(i)
+            Dim item As TreeNode = items.Add(NodeText(node))
+            item.Tag = node
+            If node.Icon IsNot Nothing Then
+                m_Images.Images.Add(node.Icon)
+                item.ImageIndex = m_Images.Images.Count - 1
+                item.SelectedImageIndex = item.ImageIndex
+            End If
+            AddTree(node.Children, item.Nodes)
+        Next
+    End Sub
+
+    Private Shared Function NodeText(ByVal node As IQuaneVelPlantNode3) As String
+        If node.ProjectNode IsNot Nothing AndAlso node.ProjectNode.OnlineState = QuaneVelEnumNodeOnlineState.Connected Then Return node.Caption & " [online]"
+        Return node.Caption
+    End Function
+
+    Private Sub Tree_AfterSelect(ByVal sender As Object, ByVal e As TreeViewEventArgs)
+        CType(Kernel, IQuaneVelKernel3).SelectedPlantNode = CType(e.Node.Tag, IQuaneVelPlantNode3)
+    End Sub
+
+    Private Sub Tree_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
+        Dim item As TreeNode = m_Tree.GetNodeAt(e.Location)
+        If item IsNot Nothing AndAlso e.Button = MouseButtons.Right Then
+            m_Tree.SelectedNode = item
+            CType(Addin.UiKernel, IQuaneVelUIKernelAction).ShowPlantMenu(CType(item.Tag, IQuaneVelPlantNode3))
+        End If
+    End Sub
+End Class
+
 ''' <summary>What the add-in is.</summary>
 Public Class InfoView
     Inherits ViewBase

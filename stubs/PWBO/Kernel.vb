@@ -582,7 +582,8 @@ Public Class Kernel
     Private Shared Sub AddNode(ByVal list As List(Of IQuaneVelProjectNode), ByVal n As IQuaneVelProjectNode, ByVal recursive As Boolean)
         If n Is Nothing OrElse list.Contains(n) Then Return
         list.Add(n)
-        If recursive Then
+        ' The devices under a communication device are scanned through it.
+        If recursive OrElse n.CatalogueObject.SupportedProtocols.Count > 0 Then
             For i As Integer = 1 To n.Childs.Count
                 AddNode(list, n.Childs.Item(i), True)
             Next
@@ -742,6 +743,7 @@ Public Class PlantNode
 
     Public ReadOnly Property Caption() As String Implements IQuaneVelPlantNode3.Caption
         Get
+            If Node IsNot Nothing Then Return Node.Tagname
             Return NodeCaption
         End Get
     End Property
@@ -768,7 +770,8 @@ Public Class PlantNode
     End Property
 End Class
 
-''' <summary>The plant structure: a tree of named nodes that may point at project nodes.</summary>
+''' <summary>The plant structure: a tree of named nodes that may point at project nodes. Every
+''' device of the project stands in it under the node of its parent device.</summary>
 Public Class Plant
     Implements IQuaneVelPlant
 
@@ -801,4 +804,24 @@ Public Class Plant
     Friend Sub Clear()
         m_Roots.Items.Clear()
     End Sub
+
+    Friend Sub Place(ByVal device As IQuaneVelProjectNode, ByVal parent As IQuaneVelProjectNode)
+        Dim n As New PlantNode With {.Node = device}
+        Dim owner As PlantNode = If(parent Is Nothing, Nothing, Find(m_Roots, parent))
+        If owner Is Nothing Then m_Roots.Items.Add(n) Else owner.NodeChildren.Items.Add(n)
+    End Sub
+
+    Friend Sub Forget(ByVal device As IQuaneVelProjectNode)
+        Dim n As PlantNode = Find(m_Roots, device)
+        If n IsNot Nothing Then Remove(m_Roots, n)
+    End Sub
+
+    Private Shared Function Find(ByVal list As ItemList(Of IQuaneVelPlantNode3), ByVal device As IQuaneVelProjectNode) As PlantNode
+        For Each n As PlantNode In list.Items
+            If n.Node Is device Then Return n
+            Dim found As PlantNode = Find(n.NodeChildren, device)
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
 End Class

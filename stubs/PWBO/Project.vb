@@ -65,8 +65,11 @@ Public Class ProjectNode
         End Get
     End Property
 
+    ' A field device (one that needs a protocol of its parent) is a part of the plant; a
+    ' communication device is a device of the project.
     Public ReadOnly Property NodeTyp() As QuaneVelEnumProjectNodeTyp Implements IQuaneVelProjectNode.Typ
         Get
+            If Catalogue.RequiredProtocols.Count > 0 Then Return QuaneVelEnumProjectNodeTyp.QuaneVelEnumProjectNodeTypPlantPart
             Return QuaneVelEnumProjectNodeTyp.pwfProjectDevice
         End Get
     End Property
@@ -398,6 +401,7 @@ Public Class Project
     Friend Sub Attach(ByVal n As ProjectNode, ByVal parent As ProjectNode)
         n.Parent = parent
         If parent Is Nothing Then Roots.Items.Add(n) Else parent.Children.Items.Add(n)
+        If Me Is m_Kernel.Project Then CType(m_Kernel.Plant, Plant).Place(n, parent)
     End Sub
 
     ' Tells the sinks of a new node and of each of its children.
@@ -441,6 +445,7 @@ Public Class Project
             Return False
         End If
         If n.Parent Is Nothing Then Roots.Items.Remove(n) Else n.Parent.Children.Items.Remove(n)
+        CType(m_Kernel.Plant, Plant).Forget(n)
         If m_Kernel.SelectedNode Is n Then m_Kernel.SelectedProjectNode = Nothing
         For Each sink As IQuaneVelProjectEvents In Sinks()
             sink.OnRemoveProjectNode(refid, id)

@@ -102,4 +102,69 @@ Public Class DeviceJobTests
             Assert.False(MainForm.timError.Enabled)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub WritingToADeviceAsksFirstAndCancelLeavesItAlone()
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            Dim hart As IQuaneVelProjectNode = PWBO.Project.GetProjectNode(app.AddDevice("", 1))
+            app.Answer = QuaneVelEnumMessageReturn.cintMR_Cancel
+            modUseCase.DownloadDevice(hart, True)
+            Assert.Single(app.Messages)
+            Assert.Equal(QuaneVelEnumNodeOnlineState.NotConnected, hart.OnlineState)
+
+            app.Answer = QuaneVelEnumMessageReturn.MessageOK
+            modUseCase.DownloadDevice(hart, True)
+            Assert.Equal(QuaneVelEnumNodeOnlineState.Connected, hart.OnlineState)
+        End Using
+    End Sub
+
+    ' The menu the frame builds when the add-in's plant view asks for it (ShowPlantMenu).
+    Private Shared Function PlantMenu(ByVal node As IQuaneVelPlantNode3) As ToolStripItemCollection
+        Dim menu As New ContextMenuStrip
+        GetType(frmMain).GetMethod("SetPlantNodeMenu", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(MainForm, New Object() {menu.Items, node})
+        Return menu.Items
+    End Function
+
+    <Fact>
+    Public Sub ThePlantMenuConnectsTheDevicesOfANodeAndAddsANode()
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            Dim pt As IQuaneVelProjectNode = PWBO.Project.GetProjectNode(app.AddDevice(app.AddDevice("", 1), 2))
+            Dim hart As IQuaneVelPlantNode3 = PWBO3.Plant.Collection.Item(1)
+
+            PlantMenu(hart)(0).PerformClick()
+            Assert.Equal(QuaneVelEnumNodeOnlineState.Connected, pt.OnlineState)
+            Assert.False(PlantMenu(hart)(0).Enabled)
+
+            Dim items As ToolStripItemCollection = PlantMenu(hart)
+            items(items.Count - 2).PerformClick()
+            Assert.Equal(2, hart.Children.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnExchangedDeviceTakesTheEntryPickedForItsParent()
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            Dim pt As IQuaneVelProjectNode = PWBO.Project.GetProjectNode(app.AddDevice(app.AddDevice("", 1), 2))
+            Dim timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick,
+                Sub()
+                    For Each f As Form In Application.OpenForms
+                        Dim picker As frmNewModule = TryCast(f, frmNewModule)
+                        If picker IsNot Nothing AndAlso picker.lsvDevice.Items.Count = 2 Then
+                            timer.Stop()
+                            picker.lsvDevice.Items(1).Selected = True
+                            picker.btOk.PerformClick()
+                            Exit For
+                        End If
+                    Next
+                End Sub
+            timer.Start()
+            ' Takes up a quit message the session's start left, which would end the picker at once.
+            Application.DoEvents()
+
+            Assert.True(PWPO.ExchangeProjectNode(pt, clsGuid.GetGuid()))
+            Assert.Equal(PWBO.Catalogue.Item(3).id, pt.CatalogueObject.id)
+            Assert.Single(app.Messages)
+        End Using
+    End Sub
 End Class
