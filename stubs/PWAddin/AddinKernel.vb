@@ -9,6 +9,7 @@ Public Class AddinKernel
     Friend Shared Current As AddinKernel
     Friend UiKernel As IQuaneVelUIKernel
     Private m_Language As Integer
+    Private m_Calls As InterfaceCalls
 
     Friend ReadOnly Property Kernel() As IQuaneVelKernel
         Get
@@ -47,8 +48,11 @@ Public Class AddinKernel
     Public Function GetMenu(ByVal typ As QuaneVelEnumMenuTyp, ByVal node As IQuaneVelProjectNode) As IQuaneVelMenu Implements IQuaneVelAddinKernel.GetMenu
         Select Case typ
             Case QuaneVelEnumMenuTyp.pwmmExtras
-                Return New Menu(New AddinMenuItem("{A7C1D2E3-0001-4F00-9A00-000000000001}", "Ansichten-Info...", QuaneVelEnumUserinterfaceType.UT_INFO),
-                                New AddinMenuItem("{A7C1D2E3-0004-4F00-9A00-000000000004}", "Anlage", QuaneVelEnumUserinterfaceType.CTRL_Window, "PLANT"))
+                Dim items As New List(Of IQuaneVelMenuItem) From {
+                    New AddinMenuItem("{A7C1D2E3-0001-4F00-9A00-000000000001}", "Ansichten-Info...", QuaneVelEnumUserinterfaceType.UT_INFO),
+                    New AddinMenuItem("{A7C1D2E3-0004-4F00-9A00-000000000004}", "Anlage", QuaneVelEnumUserinterfaceType.CTRL_Window, "PLANT")}
+                items.AddRange(InterfaceCalls.MenuItems())
+                Return New Menu(items.ToArray())
             Case QuaneVelEnumMenuTyp.MNU_Toolbar
                 Return New Menu(New AddinMenuItem("{A7C1D2E3-0001-4F00-9A00-000000000001}", "Ansichten-Info...", QuaneVelEnumUserinterfaceType.UT_INFO))
             Case QuaneVelEnumMenuTyp.QuaneVelAddin
@@ -57,8 +61,10 @@ Public Class AddinKernel
         Return Nothing
     End Function
 
-    ''' <summary>Every window of the add-in is a view the frame opens itself.</summary>
+    ''' <summary>The entries of the "Schnittstelle" submenu, which have no view of their own.</summary>
     Public Function StartApplication(ByVal uityp As QuaneVelEnumUserinterfaceType, ByVal uitypinfo As String) As String Implements IQuaneVelAddinKernel.StartApplication
+        If m_Calls Is Nothing Then m_Calls = New InterfaceCalls(Me)
+        m_Calls.Run(uitypinfo)
         Return ""
     End Function
 
@@ -145,12 +151,14 @@ Public Class AddinMenuItem
     Private ReadOnly m_Caption As String
     Private ReadOnly m_UiTyp As QuaneVelEnumUserinterfaceType
     Private ReadOnly m_UiTypInfo As String
+    Private ReadOnly m_Parent As IQuaneVelMenuItem
 
-    Friend Sub New(ByVal id As String, ByVal caption As String, ByVal uityp As QuaneVelEnumUserinterfaceType, Optional ByVal uitypinfo As String = "")
+    Friend Sub New(ByVal id As String, ByVal caption As String, ByVal uityp As QuaneVelEnumUserinterfaceType, Optional ByVal uitypinfo As String = "", Optional ByVal parent As IQuaneVelMenuItem = Nothing)
         m_Id = id
         m_Caption = caption
         m_UiTyp = uityp
         m_UiTypInfo = uitypinfo
+        m_Parent = parent
     End Sub
 
     Public ReadOnly Property id() As String Implements IQuaneVelDescriptor.id
@@ -197,7 +205,7 @@ Public Class AddinMenuItem
 
     Public ReadOnly Property Parent() As IQuaneVelMenuItem Implements IQuaneVelMenuItem.Parent
         Get
-            Return Nothing
+            Return m_Parent
         End Get
     End Property
 
