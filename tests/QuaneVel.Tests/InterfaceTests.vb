@@ -156,24 +156,38 @@ Public Class InterfaceTests
 
     <Fact>
     Public Sub SetParameterIsSavedUnlessASinkRefuses()
-        Using app As New AppSession("/DEFAULTVIEW")
-            Dim caller As New Caller With {.Refuse = True}
-            Dim parameters As IQuaneVelProgramParameter = PWPO
-            parameters.AddEventSink(caller)
-            Dim before As Boolean = CBool(ProgramParameterShowProgressWindow.Value)
-            Dim original As String = parameters.GetParameter()
-            Dim changed As String = original.Replace("showProgressWindow=""" & If(before, "1", "0"), "showProgressWindow=""" & If(before, "0", "1"))
-
-            Assert.False(parameters.SetParameter(changed))
-            Assert.Equal(before, CBool(ProgramParameterShowProgressWindow.Value))
-
-            caller.Refuse = False
-            Assert.True(parameters.SetParameter(changed))
-            Assert.Equal(Not before, CBool(ProgramParameterShowProgressWindow.Value))
-            Assert.Equal(If(before, "NO", "YES"), CType(PWPO, IQuaneVelRegistry).KeySettings.GetValue("ShowProgressWindow"))
-            parameters.SetParameter(original)
-            parameters.RemoveEventSink(caller)
+        ' Saving writes every parameter; the user's settings are put back afterwards.
+        Dim settingsPath As String = New clsQuaneVel().CurrentUserRegistryPath & "Settings"
+        Dim saved As New Dictionary(Of String, Object)
+        Using key As RegistryKey = Registry.CurrentUser.CreateSubKey(settingsPath)
+            For Each name As String In key.GetValueNames()
+                saved(name) = key.GetValue(name)
+            Next
         End Using
+        Try
+            Using app As New AppSession("/DEFAULTVIEW")
+                Dim caller As New Caller With {.Refuse = True}
+                Dim parameters As IQuaneVelProgramParameter = PWPO
+                parameters.AddEventSink(caller)
+                Dim before As Boolean = CBool(ProgramParameterShowProgressWindow.Value)
+                Dim changed As String = parameters.GetParameter().Replace("showProgressWindow=""" & If(before, "1", "0"), "showProgressWindow=""" & If(before, "0", "1"))
+
+                Assert.False(parameters.SetParameter(changed))
+                Assert.Equal(before, CBool(ProgramParameterShowProgressWindow.Value))
+
+                caller.Refuse = False
+                Assert.True(parameters.SetParameter(changed))
+                Assert.Equal(Not before, CBool(ProgramParameterShowProgressWindow.Value))
+                Assert.Equal(If(before, "NO", "YES"), CType(PWPO, IQuaneVelRegistry).KeySettings.GetValue("ShowProgressWindow"))
+                parameters.RemoveEventSink(caller)
+            End Using
+        Finally
+            Using key As RegistryKey = Registry.CurrentUser.CreateSubKey(settingsPath)
+                For Each name As String In key.GetValueNames()
+                    If saved.ContainsKey(name) Then key.SetValue(name, saved(name)) Else key.DeleteValue(name)
+                Next
+            End Using
+        End Try
     End Sub
 
     <Fact>

@@ -1,0 +1,104 @@
+Imports PWID
+
+''' <summary>Window layouts the frame saves at exit and profile names (frmProfile).</summary>
+Public Class WindowLayoutTests
+
+    Private Const ProjectWindow As String = "{6CFE2534-1F78-4b30-AC8F-0A89CAAD974E}"
+
+    Private Shared Function ProjectWindowOpen() As IQuaneVelWindow
+        For i As Integer = 1 To PWPOWindowCol.Count
+            If PWPOWindowCol.Item(i).UiTypInfo = ProjectWindow Then Return PWPOWindowCol.Item(i)
+        Next
+        Return Nothing
+    End Function
+
+    Private Shared Sub DeleteLayoutFiles()
+        For Each file As String In Directory.GetFiles(Path.GetDirectoryName(Windows.Forms.Application.UserAppDataPath), "*Config.xml")
+            IO.File.Delete(file)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub TheDockingLayoutSavedAtExitComesBackUnlessTheDefaultViewIsAsked()
+        ' Starts from the default layout, whatever an earlier session left.
+        DeleteLayoutFiles()
+        Try
+            Using app As New AppSession("")
+                MainForm.SetClassicView(False)
+                ' What the close box of the docked panel does.
+                Assert.True(ProjectWindowOpen().Unload())
+                Assert.Null(ProjectWindowOpen())
+            End Using
+            Using app As New AppSession("")
+                Assert.Null(ProjectWindowOpen())
+            End Using
+            Using app As New AppSession("/DEFAULTVIEW")
+                Assert.NotNull(ProjectWindowOpen())
+            End Using
+        Finally
+            DeleteLayoutFiles()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AProfileNeedsANameAndReplacesAnotherOnlyWhenTheUserAgrees()
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            ProfileCol.Add("Mit PT101")
+            Dim dialog As New frmProfile(ProfileDialogType.prfdAddModify)
+            Dim okWithoutName As Boolean = True
+            Dim stillOpen As Boolean = False
+            Dim timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick,
+                Sub()
+                    If Not dialog.Visible Then Return
+                    timer.Stop()
+                    dialog.txtEditProfile.Text = ""
+                    okWithoutName = dialog.btOk.Enabled
+                    dialog.txtEditProfile.Text = "mit pt101"
+                    dialog.btOk.PerformClick()
+                    stillOpen = dialog.Visible
+                    dialog.btCancel.PerformClick()
+                End Sub
+            timer.Start()
+            Application.DoEvents()
+
+            Dim name As String = "unchanged"
+            Assert.False(dialog.ShowProfileDialog(name))
+            Assert.False(okWithoutName)
+            Assert.True(stillOpen)
+            Assert.Single(app.Messages)
+            Assert.Equal("unchanged", name)
+        End Using
+    End Sub
+
+    Private Shared Function DeviceWindows(ByVal style As frmPWStdForm.PWWinStyle) As Integer
+        Dim count As Integer = 0
+        For i As Integer = 1 To PWPOWindowCol.Count
+            Dim window As frmPWStdForm = TryCast(PWPOWindowCol.Item(i), frmPWStdForm)
+            If window IsNot Nothing AndAlso TypeOf window.Source Is IQuaneVelProjectNode AndAlso window.CurrentPWWinStyle = style Then count += 1
+        Next
+        Return count
+    End Function
+
+    <Fact>
+    Public Sub TheWindowMenuSwitchesDeviceWindowsBetweenTabsAndClassicWindowsAndClosesThem()
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            MainForm.SetClassicView(False)
+            app.AddDevice(app.AddDevice("", 1), 2)
+            For i As Integer = 1 To PWBO.Project.Collection.Count
+                PWPOUiKernel.DoProjectNodeAction(PWBO.Project.Collection.Item(i), QuaneVelEnumUserinterfaceType.cintUIT_EditWindow, "")
+            Next
+            Assert.Equal(2, DeviceWindows(frmPWStdForm.PWWinStyle.pwsTabbedMDI))
+
+            MainForm.mnMDISwitch_Click(Nothing, EventArgs.Empty)
+            Assert.Equal(2, DeviceWindows(frmPWStdForm.PWWinStyle.pwsClassicMDI))
+            MainForm.mnMDISwitch_Click(Nothing, EventArgs.Empty)
+            Assert.Equal(2, DeviceWindows(frmPWStdForm.PWWinStyle.pwsTabbedMDI))
+
+            ' Takes up a quit message the session's start left, which would end the unload dialogs.
+            Application.DoEvents()
+            MainForm.mnCloseAll_Click(Nothing, EventArgs.Empty)
+            Assert.Equal(0, DeviceWindows(frmPWStdForm.PWWinStyle.pwsTabbedMDI))
+        End Using
+    End Sub
+End Class
