@@ -824,14 +824,24 @@ Partial Friend Class frmMain
       frm.Dock = DockStyle.Fill
       host.Controls.Add(frm)
 
-      Dim leaf As Crownwood.DotNetMagic.Controls.TabGroupLeaf = tabgrpMain.ActiveLeaf
-      If leaf Is Nothing Then leaf = tabgrpMain.FirstLeaf
-      tbPage = New Crownwood.DotNetMagic.Controls.TabPage
+      ' A page a restored layout keeps for this window (OnLoadTabPage tags it with the unique
+      ' name) takes it; otherwise a new page goes to the active leaf.
+      Dim leaf As Crownwood.DotNetMagic.Controls.TabGroupLeaf = Nothing
+      While tbPage Is Nothing AndAlso GetNextLeaf(leaf)
+        For Each page As Crownwood.DotNetMagic.Controls.TabPage In leaf.TabControl.TabPages
+          If page.Control Is Nothing AndAlso UniqueName.Equals(page.Tag) Then tbPage = page
+        Next
+      End While
+      If tbPage Is Nothing Then
+        leaf = tabgrpMain.ActiveLeaf
+        If leaf Is Nothing Then leaf = tabgrpMain.FirstLeaf
+        tbPage = New Crownwood.DotNetMagic.Controls.TabPage
+        leaf.TabControl.TabPages.Add(tbPage)
+      End If
       tbPage.Name = UniqueName
       tbPage.Title = title
       tbPage.Icon = formIcon
       tbPage.Control = host
-      leaf.TabControl.TabPages.Add(tbPage)
       tbPage.Selected = True
       UpdateTabManager(False)
       ' Shown only once its page is on screen.
