@@ -133,4 +133,24 @@ Public Class OptionsTests
             Setting("Language", "GER")
         End Try
     End Sub
+
+    <Fact>
+    Public Sub TheViewTogglesHideTheStatusBarAToolStripAndTheMenuBar()
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            Dim status As Boolean = MainForm.stripStatus.Visible
+            MainForm.mnStatusBar_Click(Nothing, EventArgs.Empty)
+            Assert.Equal(Not status, MainForm.stripStatus.Visible)
+
+            Dim toolbar As clsProgramParameterToolbar = CType(ProgramParameterToolbarCol.Item(1, Nothing), clsProgramParameterToolbar)
+            Dim strip As ToolStrip = ToolStripManager.FindToolStrip(toolbar.ToolbarName)
+            Dim shown As Boolean = strip.Visible
+            MainForm.mnToolbar_Click(New ToolStripMenuItem With {.Tag = toolbar.ToolbarName}, EventArgs.Empty)
+            Assert.Equal(Not shown, strip.Visible)
+
+            ' The menu bar has no entry of its own; an add-in switches it through the parameters.
+            Dim parameters As IQuaneVelProgramParameter = PWPO
+            Assert.True(parameters.SetParameter(parameters.GetParameter().Replace("showMenuBar=""1""", "showMenuBar=""0""")))
+            Assert.False(MainForm.stripMenu.Visible)
+        End Using
+    End Sub
 End Class
