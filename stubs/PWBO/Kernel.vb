@@ -8,7 +8,7 @@ Imports System.Windows.Forms
 
 Public Class Kernel
     Implements IQuaneVelKernel, IQuaneVelKernelInt, IQuaneVelErrorHandler, IQuaneVelLog, IQuaneVelAction,
-        IQuaneVelKernel3, IQuaneVelDiagnosis, IQuaneVelLoadAction, IQuaneVelDescriptor
+        IQuaneVelKernel3, IQuaneVelDiagnosis, IQuaneVelLoadAction, IQuaneVelDescriptor, IQuaneVelUIKernelEvents3
 
     Private Const CREGPATH As String = "Software\QuaneVel\QuaneVel\PWBO"
     Private Const CFILTER As String = "QuaneVel-Projekt (*.pw4)|*.pw4|Alle Dateien (*.*)|*.*"
@@ -400,12 +400,10 @@ Public Class Kernel
             m_Database.SetData(data)
         End If
         m_Project.SetChanged(False)
+        If failure = "" AndAlso m_Providers.Count > 0 Then RunLoadActions()
         For Each sink As IQuaneVelActionEvents In m_ActionSinks.ToArray()
             sink.OnOpenProject(failure = "")
         Next
-        If failure = "" AndAlso m_Providers.Count > 0 Then
-            CType(m_UiKernel, IQuaneVelUIKernel3).StartAsyncAction(Guid.NewGuid().ToString("B"), "Projekt laden", New ProviderList(m_Providers))
-        End If
         Return failure = ""
     End Function
 
@@ -634,6 +632,32 @@ Public Class Kernel
             Return m_List(CInt(index) - 1)
         End Function
     End Class
+
+    Private m_LoadAction As String
+
+    ''' <summary>The project counts as open (OnOpenProject) once its load actions have ended: the
+    ''' frame runs them in its action window, and the message loop turns until it reports their
+    ''' end.</summary>
+    Private Sub RunLoadActions()
+        Dim ui As IQuaneVelUIKernel3 = CType(m_UiKernel, IQuaneVelUIKernel3)
+        m_LoadAction = Guid.NewGuid().ToString("B")
+        ui.AddEventSink3(Me)
+        If ui.StartAsyncAction(m_LoadAction, "Projekt laden", New ProviderList(m_Providers)) Then
+            Do While m_LoadAction IsNot Nothing
+                Application.DoEvents()
+                Threading.Thread.Sleep(10)
+            Loop
+        End If
+        ui.RemoveEventSink3(Me)
+        m_LoadAction = Nothing
+    End Sub
+
+    Public Sub OnStartAsyncAction(ByVal refid As String, ByVal success As Boolean) Implements IQuaneVelUIKernelEvents3.OnStartAsyncAction
+        If refid = m_LoadAction Then m_LoadAction = Nothing
+    End Sub
+
+    Public Sub OnShowPlantNodeMenu(ByVal seqid As String, ByVal item As IQuaneVelMenuItem) Implements IQuaneVelUIKernelEvents3.OnShowPlantNodeMenu
+    End Sub
 
     Public Function AddActionProvider(ByVal provider As IQuaneVelAsyncActionProvider) As Boolean Implements IQuaneVelLoadAction.AddActionProvider
         If m_Providers.Contains(provider) Then Return False

@@ -74,8 +74,19 @@ Public Class AppSession
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Close()
+        ' Work the closing frame queued runs against this session's kernel, not the next one's.
+        Application.DoEvents()
         If PWBOInt IsNot Nothing Then PWBOInt.Terminate()
         MainForm = Nothing
+    End Sub
+
+    ''' <summary>Tabbed windows and no saved layout, whatever an earlier session left: on Mono,
+    ''' capturing a classic layout (at save, open or exit) needs a call Mono does not offer.</summary>
+    Public Shared Sub UseDefaultLayout()
+        PWUtil4.clsRegistry.SaveSettingExt(New clsQuaneVel().LocalMachineRegistryPath, "Settings", "ClassicView", "NO")
+        For Each file As String In Directory.GetFiles(Path.GetDirectoryName(Windows.Forms.Application.UserAppDataPath), "*Config.xml")
+            IO.File.Delete(file)
+        Next
     End Sub
 
     Public Shared Function UserSetting(ByVal section As String, ByVal key As String) As String

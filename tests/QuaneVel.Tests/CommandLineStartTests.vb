@@ -3,6 +3,10 @@ Imports PWID
 ''' <summary>What the command line changes at start and at exit.</summary>
 Public Class CommandLineStartTests
 
+    Public Sub New()
+        AppSession.UseDefaultLayout()
+    End Sub
+
     Private Shared Function SavedProject(ByVal name As String, ByVal devices As Integer) As String
         Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & "-" & name)
         Using app As New AppSession("/SANDBOX")

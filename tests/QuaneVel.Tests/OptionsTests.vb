@@ -67,9 +67,7 @@ Public Class OptionsTests
             Setting("SingleInstance", "YES")
             ' Applying the options turned the frame to classic windows, which its layout at exit
             ' keeps; the other tests start from the default layout.
-            For Each file As String In Directory.GetFiles(Path.GetDirectoryName(Windows.Forms.Application.UserAppDataPath), "*Config.xml")
-                IO.File.Delete(file)
-            Next
+            AppSession.UseDefaultLayout()
         End Try
     End Sub
 

@@ -12,16 +12,9 @@ Public Class WindowLayoutTests
         Return Nothing
     End Function
 
-    Private Shared Sub DeleteLayoutFiles()
-        For Each file As String In Directory.GetFiles(Path.GetDirectoryName(Windows.Forms.Application.UserAppDataPath), "*Config.xml")
-            IO.File.Delete(file)
-        Next
-    End Sub
-
     <Fact>
     Public Sub TheDockingLayoutSavedAtExitComesBackUnlessTheDefaultViewIsAsked()
-        ' Starts from the default layout, whatever an earlier session left.
-        DeleteLayoutFiles()
+        AppSession.UseDefaultLayout()
         Try
             Using app As New AppSession("")
                 MainForm.SetClassicView(False)
@@ -36,7 +29,7 @@ Public Class WindowLayoutTests
                 Assert.NotNull(ProjectWindowOpen())
             End Using
         Finally
-            DeleteLayoutFiles()
+            AppSession.UseDefaultLayout()
         End Try
     End Sub
 
