@@ -344,6 +344,8 @@ Public Class PlantView
         m_Tree.BeginUpdate()
         m_Tree.Nodes.Clear()
         m_Images.Images.Clear()
+        ' Nodes without an icon of their own show the first image: an empty one.
+        m_Images.Images.Add(New Bitmap(16, 16))
         AddTree(Plant.Collection, m_Tree.Nodes)
         m_Tree.ExpandAll()
         m_Tree.EndUpdate()
