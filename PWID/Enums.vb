@@ -61,11 +61,12 @@ Namespace PWID
         PACTreeToolsProject = 22
         MNT_TOOLBAR_VIEW = 23
         PACTreeToolsCatalog = 23
-        QuaneVelServicesForProject = 24
-        QuaneVelTools = 25
-        QuaneVelTreeProject = 26
-        QuaneVelTreeCatalog = 27
-        QuaneVelTreeDatamgr = 28
+        ' The menus an add-in fills, as clsAddinWrapper.UnloadAddin names them.
+        QuaneVelServicesForProject = 2
+        QuaneVelTools = 3
+        QuaneVelTreeProject = 1
+        QuaneVelTreeCatalog = 5
+        QuaneVelTreeDatamgr = 6
     End Enum
 
     Public Enum QuaneVelEnumUserinterfaceType

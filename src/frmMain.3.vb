@@ -463,6 +463,8 @@ Partial Friend Class frmMain
     If Not IsNothing(ToolStripManager.FindToolStrip(uniqueName)) Then
       Dim tsd = ToolStripManager.FindToolStrip(uniqueName)
       tsd.Parent.Controls.Remove(tsd)
+      ' Disposed, so that ToolStripManager no longer finds it under its name.
+      tsd.Dispose()
       Return True
     Else
       Return False

@@ -29,6 +29,7 @@ Public Class frmPWStdForm
   ''' </summary>
   Private m_bIsClosed As Boolean = True
   Private m_bIsLoaded As Boolean = False
+  Private m_bClosingRaised As Boolean
   Private m_MDIChild As frmMDIChild
   Private m_TabPage As Crownwood.DotNetMagic.Controls.TabPage
   Private m_Content As Crownwood.DotNetMagic.Docking.Content
@@ -197,7 +198,15 @@ Public Class frmPWStdForm
       ' that was never loaded is only disposed. m_bIsClosed starts True and Load has not cleared
       ' it, so such a form counts as closed.
       If m_bIsLoaded Then
+        m_bClosingRaised = False
         Me.Close()
+        ' Mono ignores Close while another form is shown modally and raises nothing; the form is
+        ' then closed as Close closes it.
+        If Not m_bClosingRaised AndAlso Not IsDisposed Then
+          Dim ce As New CancelEventArgs(False)
+          OnClosing(ce)
+          If Not ce.Cancel Then OnClosed(EventArgs.Empty) : Dispose()
+        End If
       Else
         Me.Dispose()
       End If
@@ -690,6 +699,7 @@ Public Class frmPWStdForm
 
     Dim iCount As Long
     Dim cb As IQuaneVelWindowEvents
+    m_bClosingRaised = True
     If Not m_ValidatedFlag Then
       For iCount = 1 To m_CallbackCol.Count
         cb = CType(m_CallbackCol.Item(iCount), IQuaneVelWindowEvents)

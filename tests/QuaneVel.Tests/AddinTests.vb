@@ -84,4 +84,52 @@ Public Class AddinTests
             manager.Close()
         End Using
     End Sub
+    Private Shared Function ExtrasEntries(ByVal caption As String) As Integer
+        Dim count As Integer = 0
+        For Each item As ToolStripItem In MainForm.MainMenu(QuaneVelEnumMenuTyp.pwmmExtras).DropDownItems
+            If item.Text = caption Then count += 1
+        Next
+        Return count
+    End Function
+
+    <Fact>
+    Public Sub TheManagerUnloadsAnAddinWithItsWindowAndMenuEntriesAndLoadsItAgain()
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            MainForm.SetClassicView(False)
+            Dim wrapper As clsAddinWrapper = modAddins.LoadAddin(Register(AddinId, TestHost.BinPath("PWAddin.dll")))
+            MainForm.UpdateAddinMenu(QuaneVelEnumMenuTyp.pwmmExtras)
+            MainForm.UpdateAddinMenu(QuaneVelEnumMenuTyp.MNT_TOOLBARS)
+            Dim errors As Integer = PWBOError.ErrorCount
+            Dim window As String = PWPO.ShowWindow(wrapper.Addin, QuaneVelEnumUserinterfaceType.UT_INFO, "")
+            Dim unloaded As String = "", entriesUnloaded As Integer = -1, windowLeft As Boolean = True
+            Dim timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick,
+                Sub()
+                    Dim manager As frmAddinManager = Nothing
+                    For Each form As Form In Application.OpenForms
+                        If TypeOf form Is frmAddinManager AndAlso form.Visible Then manager = CType(form, frmAddinManager)
+                    Next
+                    If manager Is Nothing Then Return
+                    timer.Stop()
+                    For Each item As ListViewItem In manager.lsvAddins.Items
+                        item.Selected = String.Compare(CType(item.Tag, clsAddinDesc).Id, AddinId, True) = 0
+                    Next
+                    manager.btUnload.PerformClick()
+                    unloaded = manager.lsvAddins.SelectedItems(0).SubItems(2).Text
+                    entriesUnloaded = ExtrasEntries("Ansichten-Info...")
+                    windowLeft = PWPOWindowCol.Item(window) IsNot Nothing
+                    manager.btLoad.PerformClick()
+                    manager.btOK.PerformClick()
+                End Sub
+            timer.Start()
+            MainForm.mnAddins_Click(Nothing, EventArgs.Empty)
+
+            Assert.Equal("entladen", unloaded)
+            Assert.False(windowLeft)
+            Assert.Equal(0, entriesUnloaded)
+            Assert.Equal(1, ExtrasEntries("Ansichten-Info..."))
+            app.Close()
+            Assert.Equal(errors, PWBOError.ErrorCount)
+        End Using
+    End Sub
 End Class

@@ -45,4 +45,31 @@ Public Class ProfileTests
             Assert.Equal(QuaneVelEnumNodeOnlineState.Connected, node.OnlineState)
         End Using
     End Sub
+    <Fact>
+    Public Sub LoadingAProfileClosesTheWindowsItDoesNotHold()
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            MainForm.SetClassicView(False)
+            Dim hart As IQuaneVelProjectNode = PWBO.Project.GetProjectNode(app.AddDevice("", 1))
+            Dim pressure As IQuaneVelProjectNode = PWBO.Project.GetProjectNode(app.AddDevice(hart.id, 2))
+            Dim temperature As IQuaneVelProjectNode = PWBO.Project.GetProjectNode(app.AddDevice(hart.id, 3))
+            PWPOUiKernel.DoProjectNodeAction(temperature, QuaneVelEnumUserinterfaceType.cintUIT_EditWindow, "")
+            ProfileCol.Add("Zwei").CaptureProfile()
+            Assert.True(DeviceWindow(temperature).Unload())
+            PWPOUiKernel.DoProjectNodeAction(pressure, QuaneVelEnumUserinterfaceType.cintUIT_EditWindow, "")
+            CType(PWBO.Project, IQuaneVelProject4).ConnectNode(hart.id, False, False)
+            ProfileCol.Add("Eins").CaptureProfile()
+            CType(PWBO.Project, IQuaneVelProject4).DisconnectNode(hart.id, False)
+
+            Assert.True(ProfileCol.LoadProfile("Zwei"))
+            WaitFor(Function() DeviceWindow(temperature) IsNot Nothing AndAlso DeviceWindow(pressure) Is Nothing)
+            Assert.Null(DeviceWindow(pressure))
+            Assert.NotNull(DeviceWindow(temperature))
+            Assert.Empty(app.Messages)
+
+            Assert.True(ProfileCol.LoadProfile("Eins"))
+            WaitFor(Function() DeviceWindow(pressure) IsNot Nothing AndAlso hart.OnlineState = QuaneVelEnumNodeOnlineState.Connected)
+            Assert.NotNull(DeviceWindow(pressure))
+            Assert.Equal(QuaneVelEnumNodeOnlineState.Connected, hart.OnlineState)
+        End Using
+    End Sub
 End Class
