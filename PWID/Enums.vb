@@ -165,6 +165,7 @@ Namespace PWID
 
     Public Enum QuaneVelEnumProjectNodeDiagnosisSource
         QuaneVelEnumProjectNodeDiagnosisSourceNone = 0
+        QuaneVelEnumProjectNodeDiagnosisSourceDevice = 1
     End Enum
 
     Public Enum QuaneVelEnumNodeChangeState

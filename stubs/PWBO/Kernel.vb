@@ -580,8 +580,9 @@ Public Class Kernel
     Private Shared Sub AddNode(ByVal list As List(Of IQuaneVelProjectNode), ByVal n As IQuaneVelProjectNode, ByVal recursive As Boolean)
         If n Is Nothing OrElse list.Contains(n) Then Return
         list.Add(n)
-        ' The devices under a communication device are scanned through it.
-        If recursive OrElse n.CatalogueObject.SupportedProtocols.Count > 0 Then
+        ' The devices under a communication device are scanned along with it, without an update
+        ' of their own: the frame counts one update per node it handed over.
+        If recursive Then
             For i As Integer = 1 To n.Childs.Count
                 AddNode(list, n.Childs.Item(i), True)
             Next

@@ -183,6 +183,8 @@ Public Class ProjectNode
 
     Public ReadOnly Property DiagnosisSource() As QuaneVelEnumProjectNodeDiagnosisSource Implements IQuaneVelProjectNodeDiagnosis2.DiagnosisSource
         Get
+            ' A field device reports its own state.
+            If NodeTyp = QuaneVelEnumProjectNodeTyp.QuaneVelEnumProjectNodeTypPlantPart Then Return QuaneVelEnumProjectNodeDiagnosisSource.QuaneVelEnumProjectNodeDiagnosisSourceDevice
             Return QuaneVelEnumProjectNodeDiagnosisSource.QuaneVelEnumProjectNodeDiagnosisSourceNone
         End Get
     End Property

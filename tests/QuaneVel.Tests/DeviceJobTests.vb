@@ -167,4 +167,53 @@ Public Class DeviceJobTests
             Assert.Single(app.Messages)
         End Using
     End Sub
+    <Fact>
+    Public Sub TheProjectScanEndsByItselfWhenACommunicationDeviceHasFieldDevices()
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            Dim hart As String = app.AddDevice("", 1)
+            app.AddDevice(hart, 2)
+            app.AddDevice(hart, 3)
+            Dim cancelled As Boolean = False
+            Dim timer As New Timer With {.Interval = 5000}
+            AddHandler timer.Tick, Sub()
+                                       timer.Stop()
+                                       cancelled = modUseCase.CancelDiagnosisUpdate()
+                                   End Sub
+            timer.Start()
+            GetType(frmMain).GetMethod("mnProjDiagnoseScan_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(MainForm, New Object() {Nothing, EventArgs.Empty})
+            timer.Stop()
+            Assert.False(cancelled)
+            Assert.False(PWBO.IsActive)
+        End Using
+    End Sub
+
+    Private Shared Function DeviceStateEntry(ByVal node As IQuaneVelProjectNode) As ToolStripItem
+        Dim menu As New ContextMenuStrip
+        GetType(frmMain).GetMethod("SetDeviceMenu", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(MainForm, New Object() {menu.Items, node, False})
+        For Each item As ToolStripItem In menu.Items
+            If "{17586BB7-2793-444e-B3BD-C76DBC17B585}".Equals(item.Tag) Then Return item
+        Next
+        Return Nothing
+    End Function
+
+    <Fact>
+    Public Sub TheDeviceStateOfAConnectedFieldDeviceIsRead()
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            Dim hart As IQuaneVelProjectNode = PWBO.Project.GetProjectNode(app.AddDevice("", 1))
+            Dim pt As IQuaneVelProjectNode = PWBO.Project.GetProjectNode(app.AddDevice(hart.id, 2))
+            Assert.False(DeviceStateEntry(pt).Enabled)
+
+            CType(PWBO.Project, IQuaneVelProject4).ConnectNode(hart.id, True, False)
+            Dim updated As New List(Of IQuaneVelProjectNode)
+            AddHandler CType(PWBO, IQuaneVelDiagnosis).OnDiagnosisUpdate, Sub(sender As Object, e As IOnDiagnosisUpdateEventArgs) updated.Add(e.Node)
+            DeviceStateEntry(pt).PerformClick()
+            For i As Integer = 1 To 100
+                If Not PWBO.IsActive Then Exit For
+                Application.DoEvents()
+                Threading.Thread.Sleep(10)
+            Next
+            Assert.False(PWBO.IsActive)
+            Assert.Equal({pt}, updated)
+        End Using
+    End Sub
 End Class
