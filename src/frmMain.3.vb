@@ -819,6 +819,9 @@ Partial Friend Class frmMain
     Try
       TraceIn()
 
+      ' A window already in a page keeps it: LoadTabbedLayout attaches the add-in windows it
+      ' reopened, which their Show has already put into the pages kept for them.
+      If frm.TabPage IsNot Nothing Then Return frm.TabPage
       ' The page's control is a panel whose first child is the window (see GetControlForTabPage).
       Dim host As New Panel
       frm.TopLevel = False

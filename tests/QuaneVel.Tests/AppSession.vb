@@ -11,7 +11,9 @@ Public Class AppSession
     Public ReadOnly Messages As List(Of String)
     Public Answer As QuaneVelEnumMessageReturn = QuaneVelEnumMessageReturn.MessageNo
 
-    Public Sub New(ByVal commandline As String)
+    ''' <summary>addin, where given, is loaded before the main window, as MainPW loads the
+    ''' registered add-ins.</summary>
+    Public Sub New(ByVal commandline As String, Optional ByVal addin As clsAddinDesc = Nothing)
         Dim host As New TestHost
         Messages = host.Messages
         RemoveAllShowHandlers()
@@ -40,6 +42,7 @@ Public Class AppSession
         cmdline.Validate()
         SandboxMode = cmdline.GetCmdLineEntry("SANDBOX") IsNot Nothing
         TempFiles = New clsTempFile
+        If addin IsNot Nothing Then modAddins.LoadAddin(addin)
         PWPO.Update()
         MainForm = New frmMain(cmdline)
         MainForm.Show()

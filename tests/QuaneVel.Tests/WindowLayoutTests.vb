@@ -94,4 +94,29 @@ Public Class WindowLayoutTests
             Assert.Equal(0, DeviceWindows(frmPWStdForm.PWWinStyle.pwsTabbedMDI))
         End Using
     End Sub
+    <Fact>
+    Public Sub AddinWindowsOpenAtExitComeBackOnceEachInTheirSavedOrder()
+        AppSession.UseDefaultLayout()
+        Dim basepath As String = New clsQuaneVel().LocalMachineRegistryPath
+        Dim id As String = "{A7C1D2E3-0000-4F00-9A00-000000000000}"
+        TestHost.WriteKey(basepath & "PWADDIN\" & id, "", "Views", "PATH", TestHost.BinPath("PWAddin.dll"), "OBJECT", "AddinKernel.PWAddin", "State", "1")
+        Dim desc As New clsAddinDesc(id, basepath, id, 0)
+        Try
+            Using app As New AppSession("", desc)
+                Dim addin As IQuaneVelAddinKernel = CType(ADDINCol.Item(id), clsAddinWrapper).Addin
+                PWPO.ShowWindow(addin, QuaneVelEnumUserinterfaceType.CTRL_Window, "PLANT")
+                PWPO.ShowWindow(addin, QuaneVelEnumUserinterfaceType.UT_INFO, "")
+            End Using
+            Using app As New AppSession("", desc)
+                Dim pages As New List(Of String)
+                For Each page As Crownwood.DotNetMagic.Controls.TabPage In MainForm.TabbedMDIContainer.FirstLeaf.TabControl.TabPages
+                    Dim window As frmPWStdForm = TryCast(MainForm.GetControlForTabPage(page), frmPWStdForm)
+                    pages.Add(If(window Is Nothing, "none", window.UiTypInfo))
+                Next
+                Assert.Equal({"PLANT", ""}, pages)
+            End Using
+        Finally
+            AppSession.UseDefaultLayout()
+        End Try
+    End Sub
 End Class
