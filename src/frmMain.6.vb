@@ -1003,6 +1003,22 @@ Partial Friend Class frmMain
 
     End Sub
 
+    ' Where the platform raises no activation, the first showing closes the start screen.
+    Protected Overrides Sub OnShown(ByVal e As System.EventArgs)
+        MyBase.OnShown(e)
+        If m_FormInit Then OnActivated(e)
+    End Sub
+
+    ' Mono on X11 gives a window created minimized (the designer's state, which OnLoad sets back)
+    ' the iconic start state, so a window manager would show the main window as an icon.
+    Protected Overrides ReadOnly Property CreateParams() As CreateParams
+        Get
+            Dim cp As CreateParams = MyBase.CreateParams
+            If Environment.OSVersion.Platform = PlatformID.Unix Then cp.Style = cp.Style And Not &H20000000
+            Return cp
+        End Get
+    End Property
+
     Protected Overrides Sub OnActivated(ByVal e As System.EventArgs)
         MyBase.OnActivated(e)
 

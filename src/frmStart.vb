@@ -19,6 +19,13 @@ Friend Class frmStart
     End Sub 'New
 #End Region
 
+    ' The start screen is a window of its own, not one placed in the main window. It is painted at
+    ' once, because the message loop runs only after the start.
+    Public Overrides Sub Show()
+        Visible = True
+        Refresh()
+    End Sub
+
     Friend Overrides ReadOnly Property ControlId() As String
         Get
             Return DirectCast(Me, PWID.IQuaneVelDescriptor).id

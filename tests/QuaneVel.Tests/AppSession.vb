@@ -24,6 +24,8 @@ Public Class AppSession
                 e.Allowed = False
             End Sub
         TestHost.WriteKey(QuaneVel.LocalMachineRegistryPath & "PWBO", "PATH", TestHost.BinPath("PWBO.dll"), "OBJECT", "Kernel.PWBO")
+        StartForm = New frmStart(clsGuid.GetGuid(), False)
+        StartForm.Show()
         Dim cmdline As New clsCmdLine(commandline, False)
         modOptions.LoadOptions()
         PWPOPrivUiKernel = PWPO

@@ -57,4 +57,15 @@ Public Class StartTests
         Assert.Single(m_Messages)
         Assert.Contains("PWID", m_Messages(0))
     End Sub
+    <Fact>
+    Public Sub TheStartScreenShowsUntilTheMainWindowIsUp()
+        Dim screen As New frmStart(clsGuid.GetGuid(), False)
+        screen.Show()
+        Assert.True(screen.Visible)
+        screen.Dispose()
+
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            Assert.Null(StartForm)
+        End Using
+    End Sub
 End Class
