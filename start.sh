@@ -41,8 +41,9 @@ regkey 'Software\QuaneVel\QuaneVel\PWBO' \
     "UserRole=${QUANEVEL_USERROLE:-4}" \
     "UserName=${QUANEVEL_USERNAME:-${USER:-$(id -un)}}"
 
-# The stand-in add-in that supplies the project tree and the catalogue list.
-regkey_once 'Software\QuaneVel\PWADDIN\{A7C1D2E3-0000-4F00-9A00-000000000000}' \
+# The stand-in add-in that supplies the project tree and the catalogue list, under the frame's own
+# add-in key.
+regkey_once 'Software\QuaneVel\QuaneVel\PWADDIN\{A7C1D2E3-0000-4F00-9A00-000000000000}' \
     "=Ansichten" \
     'PATH=$(QuaneVelPath)PWAddin.dll' \
     "OBJECT=AddinKernel.PWAddin" \

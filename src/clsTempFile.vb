@@ -5,11 +5,10 @@ Public Class clsTempFile
 
   Public Sub Add(ByVal file As String)
     Dim fileno As Short
-    ' Paths are uppercased and used as their own key, so a file added twice or in different case
-    ' is stored once. The duplicate-key error is ignored.
-    file = UCase(file)
+    ' The uppercased path is the key, so a file added twice or in different case is stored once;
+    ' the path is kept as given, for deleting it. The duplicate-key error is ignored.
     On Error Resume Next
-    FileCol.Add(file, file)
+    FileCol.Add(file, UCase(file))
     On Error GoTo 0
   End Sub
     Protected Overrides Function Dispose(ByVal disposing As Boolean) As Boolean

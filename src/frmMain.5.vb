@@ -487,9 +487,11 @@ Partial Friend Class frmMain
                         Case "{6CFE2534-1F78-4b30-AC8F-0A89CAAD974E}" ' project window
                             mnProjectWindow.Checked = True
                             ToolbarItemProject.Checked = True
+                            m_WndProject = pwwnd.id
                         Case "{4D7C5625-6687-4dc5-A7F8-B6D5EBDF045C}" ' catalogue window
                             mnCatalogue.Checked = True
                             ToolbarItemDeviceCatalogue.Checked = True
+                            m_WndDeviceCatalogue = pwwnd.id
                     End Select
                 End If
             End If

@@ -253,11 +253,19 @@ Public Class CatalogueView
 
     Protected Overrides Sub Start()
         CType(Kernel, IQuaneVelAction).AddEventSink(Me)
+        AddHandler CType(Kernel, PWBO.Kernel).CatalogueSaved, AddressOf CatalogueSaved
         Fill()
     End Sub
 
     Protected Overrides Sub [Stop]()
-        If Addin IsNot Nothing AndAlso Addin.UiKernel IsNot Nothing Then CType(Kernel, IQuaneVelAction).RemoveEventSink(Me)
+        If Addin IsNot Nothing AndAlso Addin.UiKernel IsNot Nothing Then
+            CType(Kernel, IQuaneVelAction).RemoveEventSink(Me)
+            RemoveHandler CType(Kernel, PWBO.Kernel).CatalogueSaved, AddressOf CatalogueSaved
+        End If
+    End Sub
+
+    Private Sub CatalogueSaved(ByVal sender As Object, ByVal e As EventArgs)
+        Fill()
     End Sub
 
     Friend Sub Fill()

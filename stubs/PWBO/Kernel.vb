@@ -222,8 +222,12 @@ Public Class Kernel
         End Set
     End Property
 
+    ''' <summary>The catalogue was saved (e.g. after devices were hidden), for views of it.</summary>
+    Public Event CatalogueSaved As EventHandler
+
     Public Sub SaveDeviceCatalogue() Implements IQuaneVelKernelInt.SaveDeviceCatalogue
         CatalogueFile.Save(m_Catalogue)
+        RaiseEvent CatalogueSaved(Me, EventArgs.Empty)
     End Sub
 #End Region
 
@@ -466,7 +470,7 @@ Public Class Kernel
         For Each sink As IQuaneVelActionEvents2 In Sinks2()
             sink.BeforeScanDeviceCatalogue()
         Next
-        Dim scan As New CatalogueScan
+        Dim scan As New CatalogueScan With {.Gui = CType(m_UiKernel, IQuaneVelGUIThreadInvoker)}
         m_UiKernel.ShowProgressWindow(scan, "Gerätekatalog wird erstellt")
         m_Catalogue = CatalogueFile.Load()
         For Each sink As IQuaneVelActionEvents In m_ActionSinks.ToArray()
@@ -475,14 +479,21 @@ Public Class Kernel
         Return scan.Success
     End Function
 
-    ''' <summary>The scan, run when its progress window has loaded; the window closes at the end.</summary>
+    ''' <summary>The scan, started off the GUI thread when its progress window has loaded; it drives
+    ''' the window through the frame's GUI thread and closes it at the end.</summary>
     Private Class CatalogueScan
         Implements IQuaneVelWindowEvents, IQuaneVelDescriptor
 
         Friend Success As Boolean
+        Friend Gui As IQuaneVelGUIThreadInvoker
 
         Public Sub OnLoad(ByVal wnd As IQuaneVelWindow) Implements IQuaneVelWindowEvents.OnLoad
-            wnd.OnProgress(10, "Gerätetreiber werden gesucht")
+            Dim worker As New Threading.Thread(Sub() Scan(wnd)) With {.IsBackground = True}
+            worker.Start()
+        End Sub
+
+        Private Sub Scan(ByVal wnd As IQuaneVelWindow)
+            Gui.BeginInvoke(New Func(Of Single, String, Boolean)(AddressOf wnd.OnProgress), New Object() {10.0F, "Gerätetreiber werden gesucht"})
             Try
                 Dim external As Object = Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\QuaneVel\QuaneVel\Settings", "CatalogScanner", "")
                 If CStr(If(external, "")).ToUpper() = "EXTERNAL" Then
@@ -502,8 +513,8 @@ Public Class Kernel
             Catch ex As Exception
                 Success = False
             End Try
-            wnd.OnProgress(100, "Fertig")
-            wnd.Unload()
+            Gui.BeginInvoke(New Func(Of Single, String, Boolean)(AddressOf wnd.OnProgress), New Object() {100.0F, "Fertig"})
+            Gui.BeginInvoke(New Func(Of Boolean)(AddressOf wnd.Unload))
         End Sub
 
         Public Function UnloadValid(ByVal wnd As IQuaneVelWindow) As Boolean Implements IQuaneVelWindowEvents.UnloadValid

@@ -24,6 +24,7 @@ Public Class PrintTests
 
     <Fact>
     Public Sub AProjectPrintListsEveryDeviceIndentedUnderItsParent()
+        Dim before As New List(Of String)(Directory.GetFiles(Path.GetTempPath(), "*.html"))
         Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
             Dim hart As String = app.AddDevice("", 1)
             app.AddDevice(hart, 2)
@@ -36,6 +37,11 @@ Public Class PrintTests
             Assert.Contains("HOST PC", html)
             Assert.Contains("padding-left:40px", html)
         End Using
+        ' At the end MainPW deletes the print's temporary files.
+        Dim made As List(Of String) = New List(Of String)(Directory.GetFiles(Path.GetTempPath(), "*.html")).FindAll(Function(f) Not before.Contains(f))
+        Assert.NotEmpty(made)
+        TempFiles.Dispose()
+        Assert.All(made, Sub(f) Assert.False(File.Exists(f)))
     End Sub
 
     <Fact>

@@ -119,4 +119,12 @@ Public Class WindowLayoutTests
             AppSession.UseDefaultLayout()
         End Try
     End Sub
+    <Fact>
+    Public Sub TheFirstClickOnTheViewEntryClosesTheProjectWindowOpenedAtStart()
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            Assert.NotNull(ProjectWindowOpen())
+            MainForm.mnProjectWindow_Click(Nothing, EventArgs.Empty)
+            Assert.Null(ProjectWindowOpen())
+        End Using
+    End Sub
 End Class
