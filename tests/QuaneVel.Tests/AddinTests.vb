@@ -84,6 +84,7 @@ Public Class AddinTests
             manager.Close()
         End Using
     End Sub
+
     Private Shared Function ExtrasEntries(ByVal caption As String) As Integer
         Dim count As Integer = 0
         For Each item As ToolStripItem In MainForm.MainMenu(QuaneVelEnumMenuTyp.pwmmExtras).DropDownItems

@@ -167,6 +167,7 @@ Public Class DeviceJobTests
             Assert.Single(app.Messages)
         End Using
     End Sub
+
     <Fact>
     Public Sub TheProjectScanEndsByItselfWhenACommunicationDeviceHasFieldDevices()
         Using app As New AppSession("/SANDBOX /DEFAULTVIEW")

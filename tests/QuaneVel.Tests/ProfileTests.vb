@@ -45,6 +45,7 @@ Public Class ProfileTests
             Assert.Equal(QuaneVelEnumNodeOnlineState.Connected, node.OnlineState)
         End Using
     End Sub
+
     <Fact>
     Public Sub LoadingAProfileClosesTheWindowsItDoesNotHold()
         Using app As New AppSession("/SANDBOX /DEFAULTVIEW")

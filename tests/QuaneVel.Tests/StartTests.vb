@@ -57,6 +57,7 @@ Public Class StartTests
         Assert.Single(m_Messages)
         Assert.Contains("PWID", m_Messages(0))
     End Sub
+
     <Fact>
     Public Sub TheStartScreenShowsUntilTheMainWindowIsUp()
         Dim screen As New frmStart(clsGuid.GetGuid(), False)

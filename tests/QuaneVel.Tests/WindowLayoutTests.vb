@@ -94,6 +94,7 @@ Public Class WindowLayoutTests
             Assert.Equal(0, DeviceWindows(frmPWStdForm.PWWinStyle.pwsTabbedMDI))
         End Using
     End Sub
+
     <Fact>
     Public Sub AddinWindowsOpenAtExitComeBackOnceEachInTheirSavedOrder()
         AppSession.UseDefaultLayout()
@@ -119,6 +120,7 @@ Public Class WindowLayoutTests
             AppSession.UseDefaultLayout()
         End Try
     End Sub
+
     <Fact>
     Public Sub TheFirstClickOnTheViewEntryClosesTheProjectWindowOpenedAtStart()
         Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
