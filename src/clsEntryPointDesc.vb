@@ -49,7 +49,7 @@ Public Class clsEntryPointDesc
             ' ADDINCol is 1-based; the first add-in with a matching id supplies the manufacturer.
             For I = 1 To ADDINCol.Count
                 Addin = CType(ADDINCol.Item(I), clsAddinWrapper)
-                If Addin.AddinDesc.Id = AddinId Then
+                If String.Compare(Addin.AddinDesc.Id, AddinId, True) = 0 Then
                     m_Manufacturer = Addin.AddinDesc.Manufacturer
                     Exit For
                 End If

@@ -137,7 +137,7 @@ Friend Class clsStartupWizard
                        ' ADDINCol is 1-based, and the first add-in with a matching Id wins.
                        For i = 1 To ADDINCol.Count
                            AddinWrapper = CType(ADDINCol.Item(i, Nothing), clsAddinWrapper)
-                           If AddinWrapper.AddinDesc.Id = addinID Then
+                           If String.Compare(AddinWrapper.AddinDesc.Id, addinID, True) = 0 Then
                                m_Addin = AddinWrapper.Addin
                                Exit For
                            End If
@@ -216,7 +216,7 @@ Friend Class clsStartupWizard
                        If Manu <> "" Then bCheck = (AddinWrapper.AddinDesc.Manufacturer = Manu)
                        If bCheck = True Then
                            Dim Menu As PWID.IQuaneVelMenu
-                           If AddinWrapper.AddinDesc.Id = "{97FF25D2-9CEE-4CF9-9B6D-23EC61057197}" Then
+                           If String.Compare(AddinWrapper.AddinDesc.Id, "{97FF25D2-9CEE-4CF9-9B6D-23EC61057197}", True) = 0 Then
                                Menu = AddinWrapper.Addin.GetMenu(PWID.QuaneVelEnumMenuTyp.MNU_PlantStructure, Nothing)
                            Else
 
@@ -232,7 +232,7 @@ Friend Class clsStartupWizard
                                    ' Name.
                                    For k = 1 To AddinNodeCol.Count
                                        Dim AProject As clsEntryPointDesc = CType(AddinNodeCol.Item(k, Nothing), clsEntryPointDesc)
-                                       If (AProject.AddinId = AddinWrapper.AddinDesc.Id) And (AProject.UiTyp = Menu.Item(j).UiTyp) _
+                                       If (String.Compare(AProject.AddinId, AddinWrapper.AddinDesc.Id, True) = 0) And (AProject.UiTyp = Menu.Item(j).UiTyp) _
                                         And (AProject.UiTypInfo = Menu.Item(j).UiTypInfo) Then
                                            AProject.Name = Menu.Item(j).Caption
                                            bCheck = False
@@ -279,7 +279,7 @@ Friend Class clsStartupWizard
                            If Not AProject Is Nothing Then
                                For i = 1 To ADDINCol.Count
                                    AddinWrapper = CType(ADDINCol.Item(i, Nothing), clsAddinWrapper)
-                                   If AddinWrapper.AddinDesc.Id = AProject.AddinId Then
+                                   If String.Compare(AddinWrapper.AddinDesc.Id, AProject.AddinId, True) = 0 Then
                                        m_Addin = AddinWrapper.Addin
                                        Exit For
                                    End If

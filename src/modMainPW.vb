@@ -153,7 +153,7 @@ Module modMainPW
                     rtv = 1
                     If Not clentry Is Nothing Then
                         ' exclusive addin
-                        If clentry.Value <> addindesc.Id Then
+                        If String.Compare(clentry.Value, addindesc.Id, True) <> 0 Then
                             rtv = 0
                         End If
                     End If

@@ -90,4 +90,21 @@ Public Class WizardTests
             End Try
         End Using
     End Sub
+
+    <Fact>
+    Public Sub AnEntryPointOnTheCommandLineFindsItsAddinRegisteredUnderTheFramesKey()
+        Dim id As String = "{A7C1D2E3-0000-4F00-9A00-000000000000}"
+        TestHost.WriteKey(QuaneVel.LocalMachineRegistryPath & "PWADDIN\" & id, "", "Views", "PATH", TestHost.BinPath("PWAddin.dll"), "OBJECT", "AddinKernel.PWAddin", "State", "1")
+        TestHost.WriteKey(QuaneVel.LocalMachineRegistryPath & EntryKey, "", "EP", "ADDIN", id, "UITYPE", "7", "CONFIGSTRING", "E", "WINDOWTYPE", "MDI")
+        ' The add-in's id as the frame's discovery takes it: the key's name as the registry gives it back.
+        Dim section As String = Array.Find(Registry.LocalMachine.OpenSubKey(QuaneVel.LocalMachineRegistryPath & "PWADDIN").GetSubKeyNames(), Function(n) String.Compare(n, id, True) = 0)
+        Try
+            Using app As New AppSession("/EP={E1}", New clsAddinDesc(section, QuaneVel.LocalMachineRegistryPath, section, 0))
+                Assert.Equal("Ansichten - Info", PWPOWindowCol.Item(PWPOWindowCol.Count).Caption)
+                Assert.DoesNotContain(app.Messages, Function(m) m.Contains("Addin"))
+            End Using
+        Finally
+            Registry.LocalMachine.DeleteSubKeyTree(QuaneVel.LocalMachineRegistryPath & EntryKey)
+        End Try
+    End Sub
 End Class
