@@ -184,6 +184,7 @@ Public Class frmStartup
         If rc.Width > 0 And rc.Height > 0 Then
             Dim br As New System.Drawing.Drawing2D.LinearGradientBrush(rc, txc, bgc, angle)
             pevent.Graphics.FillRectangle(br, rc)
+            br.Dispose()
         End If
     End Sub
 

@@ -38,7 +38,7 @@ Public Class clsAddinWrapper
 
             Dim i As Long
             For i = 1 To col.Count
-                Dim mItem As ToolStripMenuItem = col.Item(i)
+                Dim mItem As ToolStripItem = col.Item(i)
                 menu.DropDownItems.Remove(mItem)
             Next
         End If

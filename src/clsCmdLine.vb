@@ -146,6 +146,7 @@ Friend Class clsCmdLine
             m_CmdCol.Remove("EPAPROFILE")
         End If
 
+        Return ret
     End Function
 
     ''' <summary>
@@ -245,7 +246,7 @@ Friend Class clsCmdLine
                     Dim cmlentry As clsCmdLineEntry = m_CmdCol.Item(m_CmdCol.Count)
                     If cmlentry.Name = "TCI" AndAlso cmlentry.Value = "" Then
                         m_CmdCol.Remove(m_CmdCol.Count)
-                        m_CmdCol.Add(New clsCmdLineEntry(cmlentry.Name, arg))
+                        m_CmdCol.Add(New clsCmdLineEntry(cmlentry.Name, arg), cmlentry.Name)
                         arg = ""
                     End If
                 End If

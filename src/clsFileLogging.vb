@@ -65,7 +65,7 @@ Public Class clsFileLogging
         nLine = 0
         multiline = False
         Do
-            ' The loop stops at the first empty string NextString returns.
+            ' Empty lines are skipped; the loop stops when the message is used up.
             strLine = clsStringUtil.NextString(strMsg, vbNewLine)
             If strLine <> "" Then
                 PrintLog(prefix & strLine)
@@ -75,7 +75,7 @@ Public Class clsFileLogging
                 ' Continuation lines get spaces of the prefix width. For example, "clsX: " becomes
                 ' 6 spaces, so the text stays aligned.
                 prefix = Space(Len(prefix))
-            Else
+            ElseIf strMsg = "" Then
                 Exit Do
             End If
         Loop

@@ -37,6 +37,9 @@ Public Class clsNonModalProgressWindow
                     m_ProgressCtrl = Nothing
                     Dispose()
                 End If
+            ElseIf m_DestroyProgress AndAlso Not ProgramParameterShowProgressWindow.Value Then
+                ' Unloaded while no control is fetched: there is none to wait for.
+                Dispose()
             ElseIf Not m_Timer Is Nothing Then
                 ' The period is Infinite, so each retry must reschedule itself, here every 1000
                 ' ms.
@@ -243,6 +246,7 @@ Public Class clsNonModalProgressWindow
 
         ' Lets the UI thread paint progress while the caller's long task runs on it.
         DoEvents()
+        Return handled
 
 
     End Function

@@ -1301,7 +1301,9 @@ Public Class clsPWPO
         ' raised during the call is already recognised. The handler removes the entry by its
         ' value, which only works because value equals key. refid must be non-empty, because the
         ' handler reads an empty value as an unknown refid.
-        m_ExchangeProjectNodeRefCol.Add(refid, refid)
+        SyncLock (m_ExchangeProjectNodeRefCol.SyncRoot)
+          m_ExchangeProjectNodeRefCol.Add(refid, refid)
+        End SyncLock
         result = PWBO.Project.ExchangeProjectNode(pnodeId, CType(replacementnode, IQuaneVelDescriptor).id, refid)
         ' When the project refuses the exchange, the entry is removed again so it does not stay in
         ' the collection.

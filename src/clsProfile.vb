@@ -934,7 +934,7 @@ Public Class clsProfile
                 If Not pWindow Is Nothing Then
                     xmlWr.WriteStartElement(CDOCKABLEWINDOWNODE)
                     xmlWr.WriteAttributeString(CUNIQUENAMEATTR, content.UniqueName)
-                    xmlWr.WriteAttributeString(CSRCIDATTR, pWindow.Source.id)
+                    If pWindow.Source IsNot Nothing Then xmlWr.WriteAttributeString(CSRCIDATTR, pWindow.Source.id)
                     xmlWr.WriteAttributeString(CWINUITYPATTR, CStr(pWindow.UiTyp))
                     xmlWr.WriteAttributeString(CWINTYPINFOATTR, pWindow.UiTypInfo)
                     xmlWr.WriteEndElement()

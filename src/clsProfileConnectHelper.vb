@@ -65,7 +65,7 @@ Public Class clsProfileConnectHelper
             m_bRequestInProc = False
             m_bResponseInProc = False
             ' The sink must be added before the first request so completion events reach
-            ' ProcessAction. EndAction removes it.
+            ' ProcessAction. EndAction removes it, or the end below where nothing starts.
             CType(PWBO.Project, PWID.IQuaneVelProject3).AddEventSink3(Me)
 
             If Not ProfileCol.IsInvalidProjectData Then
@@ -91,6 +91,7 @@ Public Class clsProfileConnectHelper
             ' Every path that does not start processing still reports OnEndAction with False. This
             ' includes a missing current profile, which shows no message.
             If Not StartAction Then
+                CType(PWBO.Project, PWID.IQuaneVelProject3).RemoveEventSink3(Me)
                 m_ActionEvents.OnEndAction(refid, False)
                 m_ActionEvents = Nothing
             End If
@@ -165,9 +166,10 @@ Public Class clsProfileConnectHelper
             m_bResponseInProc = False
 
             ' A completion event raised inside ConnectNode/DisconnectNode on the same call stack
-            ' only clears m_bResponseInProc here. The outer call then sees no pending response and
-            ' continues the loop instead of waiting.
+            ' only clears m_bResponseInProc and logs a failure here. The outer call then sees no
+            ' pending response and continues the loop instead of waiting.
             If m_bRequestInProc Then
+                If Not success Then LogOutput(id, m_bConnecting)
                 Exit Sub
             End If
 

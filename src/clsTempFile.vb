@@ -17,9 +17,13 @@ Public Class clsTempFile
         If disposing Then
             Try
                 With FileCol
-                    ' The first delete that fails stops the loop and keeps the collection.
+                    ' A delete that fails is shown and the loop goes on with the next file.
                     For fileno = 1 To .Count
-                        Kill(CStr(.Item(fileno)))
+                        Try
+                            Kill(CStr(.Item(fileno)))
+                        Catch exp As Exception
+                            ShowExeption(exp)
+                        End Try
                     Next
                 End With
                 disposed = True

@@ -77,9 +77,8 @@ Public Class ctrlEmbeddeControlContainer
   Public Overridable ReadOnly Property version() As String Implements PWID.IQuaneVelDescriptor.Version
     Get
       Dim asm As Reflection.Assembly
-      ' GetCallingAssembly gives the assembly of the code reading this property, so the reported
-      ' version depends on the caller.
-      asm = Reflection.Assembly.GetCallingAssembly
+      ' The version of this component's own assembly, whoever reads it.
+      asm = Reflection.Assembly.GetExecutingAssembly
       version = asm.GetName.Version.ToString
     End Get
   End Property
@@ -209,14 +208,17 @@ Public Class ctrlEmbeddeControlContainer
                     End If
                 End If
 
-                callcol = CType(m_CallbackCol.Clone, PWUtil4.clsCollection)
-                For i As Long = 1 To callcol.Count
-                    Dim iwindowevent As PWID.IQuaneVelWindowEvents = CType(callcol.Item(i), PWID.IQuaneVelWindowEvents)
-                    If iwindowevent Is Nothing Then Exit For
-                    iwindowevent.OnUnload(Me)
-                Next
+                ' A hosted control or a user that declines keeps the window: no sink hears of it.
+                If Unload = True Then
+                    callcol = CType(m_CallbackCol.Clone, PWUtil4.clsCollection)
+                    For i As Long = 1 To callcol.Count
+                        Dim iwindowevent As PWID.IQuaneVelWindowEvents = CType(callcol.Item(i), PWID.IQuaneVelWindowEvents)
+                        If iwindowevent Is Nothing Then Exit For
+                        iwindowevent.OnUnload(Me)
+                    Next
 
-                PWPOPrivUiKernel.RemoveWindow(m_Id)
+                    PWPOPrivUiKernel.RemoveWindow(m_Id)
+                End If
             End If
       Else
         ' A container that is already disposed counts as unloaded.

@@ -56,6 +56,7 @@ Public Class ctrlLEDIndicator
         rect = New System.Drawing.Rectangle(0, 0, CInt(m_Diameter), CInt(m_Diameter))
         rect.Offset(CInt(x), CInt(y))
         graphic.FillEllipse(brush, rect)
+        brush.Dispose()
         ' A 1-pixel black ring stays around the inner disc. True fills the disc with the back
         ' color (off); False fills it with green (on).
         If backgroundflag Then
@@ -66,6 +67,7 @@ Public Class ctrlLEDIndicator
         rect = New System.Drawing.Rectangle(0, 0, CInt(m_Diameter - 2), CInt(m_Diameter - 2))
         rect.Offset(CInt(x + 1), CInt(y + 1))
         graphic.FillEllipse(brush, rect)
+        brush.Dispose()
     End Sub
 
 End Class

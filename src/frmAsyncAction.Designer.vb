@@ -52,7 +52,7 @@ Partial Class frmAsyncAction
         '
         Me.btCancel.BackColor = System.Drawing.Color.FromArgb(CType(CType(220, Byte), Integer), CType(CType(217, Byte), Integer), CType(CType(211, Byte), Integer))
         Me.btCancel.Cursor = System.Windows.Forms.Cursors.Arrow
-        Me.btCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.btCancel.DialogResult = System.Windows.Forms.DialogResult.None
         Me.btCancel.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.btCancel.ForeColor = System.Drawing.SystemColors.ControlText
         Me.btCancel.Location = New System.Drawing.Point(316, 48)

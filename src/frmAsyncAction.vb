@@ -170,6 +170,9 @@ Public Class frmAsyncAction
                 timStartAction.Enabled = True
             Else
                 Me.Close()
+                ' Mono drops Close while the cancel question is open; the dialog result then ends
+                ' the dialog once the question is answered.
+                If Me.Visible Then Me.DialogResult = DialogResult.Cancel
             End If
 
             Call TraceOut()

@@ -37,8 +37,8 @@ Friend Class frmDeviceCatalogue
 			Dim ctrl As IQuaneVelControl = CType(m_CtrlCol.Item(tab, Nothing), IQuaneVelControl)
 			' Notify each control for language change
 			ctrl.Language = modGlobalVariables.MainLanguage.SelectedLCID
-			' If more than one tab page exists, update tab captions
-            If m_CtrlCol.Count > 1 Then
+			' If tab pages exist, update tab captions
+            If tabData IsNot Nothing Then
                 Dim addin As IQuaneVelAddinKernel = CType(m_AddinCol.Item(tab, Nothing), IQuaneVelAddinKernel)
                 ' The caption falls back from the control's name to the add-in's name and then to
                 ' the add-in's type name. "PW Object" counts as no name.
@@ -204,8 +204,8 @@ Friend Class frmDeviceCatalogue
                     End If
                 End If
                 ' m_UserFlags is filled only in OnLoad and every entry is False until then, so a
-                ' call made from the constructor always leaves btAdd disabled. After that, adding
-                ' also needs the HighWrite role or higher.
+                ' call made from the constructor leaves btAdd disabled until OnLoad calls this
+                ' again. Adding also needs the HighWrite role or higher.
                 btAdd.Enabled = bEnabled And m_UserFlags(3)
 
             End If
@@ -313,6 +313,7 @@ Friend Class frmDeviceCatalogue
 
         ' Rebuilding the catalogue needs the HighWrite role or higher.
         btInitializeDeviceDatabase.Enabled = m_UserFlags(3)
+        Call SetButtonState()
         ' *** DO NOT DELETE
         ' *****************************
         MyBase.OnLoad(e)

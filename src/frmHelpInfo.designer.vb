@@ -7,6 +7,7 @@
             If Not components Is Nothing Then
                 components.Dispose()
             End If
+            If imgCompany.Image IsNot Nothing Then imgCompany.Image.Dispose()
             m_Language = Nothing
         End If
         MyBase.Dispose(Disposing)

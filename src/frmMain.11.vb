@@ -289,6 +289,7 @@ Partial Friend Class frmMain
 
           rc.Y = rc.Y + spc
           .DrawString(CompanyStr, f, b, rc, sf)
+          sf.Dispose()
 
         End If
 

@@ -650,6 +650,7 @@ Partial Friend Class frmMain
       End If
     Next
 
+    success = True
     Return success
   End Function
 

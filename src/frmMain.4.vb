@@ -329,12 +329,12 @@ Partial Friend Class frmMain
 	End Property
 
 	Friend Function AddContent(ByRef ctrl As Control, ByRef ctrlinfo As ControlInfo, ByVal UniqueName As String, ByVal title As String, ByVal formIcon As System.Drawing.Icon) As Content
-		' m_Thread is compared with the calling thread. Calls from any other thread are queued
-		' with BeginInvoke and do not wait for the content to be added.
+		' m_Thread is compared with the calling thread. Calls from any other thread are run on it
+		' with Invoke, which waits for the content to be added.
 		If System.Object.ReferenceEquals(m_Thread, Thread.CurrentThread) Then
 			Return IntAddContent(ctrl, ctrlinfo, UniqueName, title, formIcon)
 		Else
-			Return Me.BeginInvoke(m_AddContentDelegate, New Object() {ctrl, ctrlinfo, UniqueName, title, formIcon})
+			Return CType(Me.Invoke(m_AddContentDelegate, New Object() {ctrl, ctrlinfo, UniqueName, title, formIcon}), Content)
 		End If
 	End Function
 

@@ -240,13 +240,13 @@ Partial Friend Class frmMain
             If Not menu Is Nothing Then
                 ' With exactly one print entry from the node and none from add-ins, the Print item
                 ' itself carries that entry as its Tag. A click then goes straight to it without a
-                ' submenu.
+                ' submenu. Otherwise the node's entries make the submenu.
                 If menu.Count = 1 And Not bAddPrintsubmenu Then
                     With MenuItemPrint
                         .Tag = menu.Item(1)
                         .Enabled = True
                     End With
-                ElseIf menu.Count > 1 Then
+                ElseIf menu.Count > 0 Then
                     MenuItemPrint.Enabled = True
                     'Cannot just add the menu, as we want to intercept with own event procedure
                     'eigene Liste mit Menüeinträgen und EventHandlern verwenden

@@ -134,7 +134,7 @@ Public Class frmPWStdForm
   ''' </summary>
   Friend Sub TriggerOnload()
     If Not m_OnLoadTriggered Then
-      m_OnLoadTriggered = False
+      m_OnLoadTriggered = True
       ' Trigger in timer!!!
       Me.timLoad.Enabled = True
     End If
@@ -641,10 +641,10 @@ Public Class frmPWStdForm
         End If
       Next
       m_ValidatedFlag = True
-      ' DoClose runs directly on the thread that loaded the form, or when the caller has set
-      ' SynchronizedClose. Otherwise it is posted with BeginInvoke and True is returned before
-      ' the close has happened, so the result does not mean the form is closed.
-      If m_Thread Is Thread.CurrentThread Or m_SynchronizedClose Then
+      ' DoClose runs directly on the thread that loaded the form, for a form never loaded, or when
+      ' the caller has set SynchronizedClose. Otherwise it is posted with BeginInvoke and True is
+      ' returned before the close has happened, so the result does not mean the form is closed.
+      If m_Thread Is Thread.CurrentThread Or m_Thread Is Nothing Or m_SynchronizedClose Then
         ok = DoClose()
       Else
         '  Thread is not the same as the running of this form

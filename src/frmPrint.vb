@@ -202,8 +202,9 @@ Friend Class frmPrint
 
         Dim Project As IQuaneVelProjectNode
         If Not CType(Me, IQuaneVelWindow).Source Is Nothing Then
-            ' The caption is set only when the source is a project node and not the main form.
-            If Not TypeOf CType(Me, IQuaneVelWindow).Source Is frmMain Then
+            ' The caption is set only when the source is a project node, not the main form or
+            ' another descriptor.
+            If TypeOf CType(Me, IQuaneVelWindow).Source Is IQuaneVelProjectNode Then
                 Project = CType(Me, IQuaneVelWindow).Source
                 Me.SetCaptionParts(Project.Tagname, m_Language.GetString("PrintPreview", "Druckansicht"))
                 CType(Me, IQuaneVelWindow).Caption = Project.Tagname & " " & m_Language.GetString("PrintPreview", "Druckansicht")

@@ -57,8 +57,12 @@ Public Class frmProgress
                 If Not Me.InvokeRequired Then
                     Me.DoProgress(progress, state)
                 Else
-                    'Delegate Invoke
-                    Me.BeginInvoke(Me.m_DoProgressDelegate, progress, state)
+                    'Delegate Invoke; a form disposed meanwhile by a cancel reports that cancel
+                    Try
+                        Me.BeginInvoke(Me.m_DoProgressDelegate, progress, state)
+                    Catch ex As InvalidOperationException
+                        Return False
+                    End Try
                 End If
             End If
         End If

@@ -31,7 +31,7 @@ Partial Friend Class frmProject
             ctrlcurr = CType(m_CtrlCol.Item(ctrlLoop), PWID.IQuaneVelControl)
             ctrlcurr.Language = MainLanguage.SelectedLCID
 
-            If m_CtrlCol.Count > 1 Then
+            If tabData IsNot Nothing Then
                 aID = CType(m_AddinCol.Item(ctrlLoop), PWID.IQuaneVelAddinKernel)
 
                 ' Name Laden

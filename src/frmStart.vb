@@ -68,6 +68,7 @@ Friend Class frmStart
                 ' Room for two lines, "supported by" and the company name; if the font cannot be
                 ' created the note is dropped.
                 companyheight = font.GetHeight * 2
+                font.Dispose()
             Catch
                 CompanyStr = ""
             End Try

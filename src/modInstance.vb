@@ -109,7 +109,7 @@ Module modInstance
             ' actually the second instance ist always a new process
             For Each mpr In procs
                 If (mpr.Id <> currentproc.Id) Then
-                    If p_f = clsFile.StripPath(currentproc.MainModule.FileName) Then
+                    If p_f = clsFile.StripPath(mpr.MainModule.FileName) Then
                         proc = mpr
 
                         Exit For

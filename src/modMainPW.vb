@@ -45,7 +45,8 @@ Module modMainPW
             ' selects STA.
             If UCase(Trim(rtv)) = "MTA" Then
                 ' multi threaded apartment --> wird z.B. von Moeller Communicator DTMs benötigt
-                Thread.CurrentThread.SetApartmentState(ApartmentState.MTA)
+                ' (only while the apartment is not fixed; under STAThread the start goes on in STA)
+                If Thread.CurrentThread.GetApartmentState() = ApartmentState.Unknown Then Thread.CurrentThread.SetApartmentState(ApartmentState.MTA)
             Else
                 ' default = SingleThreadApartment (already so by STAThread; a started thread cannot change it)
                 If Thread.CurrentThread.GetApartmentState() <> ApartmentState.STA Then Thread.CurrentThread.SetApartmentState(ApartmentState.STA)

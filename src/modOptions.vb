@@ -269,7 +269,7 @@ Friend Module modOptions
             End If
 
             'show startup wizard
-            returnstr = xmlParser.GetInformation("x:QuaneVel/x:Parameters/x:ShowDialogOnDeviceError/showStartupWizard", Nothing, "")
+            returnstr = xmlParser.GetInformation("x:QuaneVel/x:Parameters/x:ShowStartupWizard/showStartupWizard", Nothing, "")
             If returnstr <> "" Then
                 ProgramParameterShowStartupWizard.ValueFromString = returnstr
             Else

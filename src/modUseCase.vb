@@ -330,7 +330,7 @@ Module modUseCase
                 Loop
                 pathnodes = "HOST PC/" & pathnodes
                 tmp = ResolveString(tmp, "$(FULLPATH)", AnsiToHtml(pathnodes))
-                tmp = ResolveString(tmp, "$(DEVICETYPE)", AnsiToHtml(nod.CatalogueObject.Name))
+                tmp = ResolveString(tmp, "$(DEVICETYPE)", If(nod.CatalogueObject Is Nothing, "", AnsiToHtml(nod.CatalogueObject.Name)))
                 tmp = ResolveString(tmp, "$(GENERATED)", AnsiToHtml(nod.CreationDate.ToString))
                 tmp = ResolveString(tmp, "$(LASTCHANGED)", AnsiToHtml(nod.ChangeDate.ToString))
                 tmp = ResolveString(tmp, "$(COMMENT)", AnsiToHtml(nod.Comment))

@@ -276,6 +276,8 @@ Public Class frmUiWindow
     Private Sub frmUiWindow_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         Dim unload As Boolean
         Dim node As PWID.IQuaneVelProjectNode = Nothing
+        ' The position is kept under the control's id, read while the control is still loaded.
+        Dim ctrlid As String = ControlId
 
         ' If another handler has already cancelled the close, the device is not asked to
         ' unload.
@@ -323,7 +325,7 @@ Public Class frmUiWindow
 
         'Safe Windowstate
         If Me.Modal And Me.FormBorderStyle = Windows.Forms.FormBorderStyle.Sizable Then
-            WindowSavePosition(Me, 0, CType(m_PWCtrl, IQuaneVelDescriptor).id)
+            WindowSavePosition(Me, 0, ctrlid)
         End If
     End Sub
 
@@ -466,7 +468,7 @@ Friend Class frmWindowList
                     End If
                 End If
             Next i
-            lstWindows.SelectedIndex = 0
+            If lstWindows.Items.Count > 0 Then lstWindows.SelectedIndex = 0
 
 
             TraceOut(Nothing)

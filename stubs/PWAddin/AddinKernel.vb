@@ -43,16 +43,20 @@ Public Class AddinKernel
         End Set
     End Property
 
-    ''' <summary>One entry in the Extras menu and one button on the add-in's own toolbar, both
-    ''' for the info window.</summary>
+    ''' <summary>Entries in the Extras menu (the first two set off by a separator), in a device's
+    ''' print menu (type 12, as the frame asks for it) and one button on the add-in's own toolbar,
+    ''' each for the info window.</summary>
     Public Function GetMenu(ByVal typ As QuaneVelEnumMenuTyp, ByVal node As IQuaneVelProjectNode) As IQuaneVelMenu Implements IQuaneVelAddinKernel.GetMenu
         Select Case typ
             Case QuaneVelEnumMenuTyp.pwmmExtras
                 Dim items As New List(Of IQuaneVelMenuItem) From {
                     New AddinMenuItem("{A7C1D2E3-0001-4F00-9A00-000000000001}", "Ansichten-Info...", QuaneVelEnumUserinterfaceType.UT_INFO),
+                    New AddinMenuItem("{A7C1D2E3-0005-4F00-9A00-000000000005}", "-", QuaneVelEnumUserinterfaceType.UT_INFO),
                     New AddinMenuItem("{A7C1D2E3-0004-4F00-9A00-000000000004}", "Anlage", QuaneVelEnumUserinterfaceType.CTRL_Window, "PLANT")}
                 items.AddRange(InterfaceCalls.MenuItems())
                 Return New Menu(items.ToArray())
+            Case CType(12, QuaneVelEnumMenuTyp)
+                Return New Menu(New AddinMenuItem("{A7C1D2E3-0006-4F00-9A00-000000000006}", "Ansichten-Info...", QuaneVelEnumUserinterfaceType.UT_INFO))
             Case QuaneVelEnumMenuTyp.MNU_Toolbar
                 Return New Menu(New AddinMenuItem("{A7C1D2E3-0001-4F00-9A00-000000000001}", "Ansichten-Info...", QuaneVelEnumUserinterfaceType.UT_INFO))
             Case QuaneVelEnumMenuTyp.QuaneVelAddin

@@ -3,10 +3,11 @@ Public Class CmdLineTests
 
     <Fact>
     Public Sub ParsesSwitchesQuotedValuesAndABareProjectFile()
-        Dim cl As New clsCmdLine("""C:\Program Files\QuaneVel.exe"" /PROT -manu=Acme /TEMPLATE=""C:\My Files\a.tpw"" plant.pw4", True)
+        Dim cl As New clsCmdLine("""C:\Program Files\QuaneVel.exe"" /PROT -manu=Acme /TEMPLATE=""C:\My Files\a.tpw"" /TCI tci.xml plant.pw4", True)
         Assert.NotNull(cl.GetCmdLineEntry("PROT"))
         Assert.Equal("Acme", cl.GetCmdLineEntry("MANU").Value)
         Assert.Equal("C:\My Files\a.tpw", cl.GetCmdLineEntry("TEMPLATE").Value)
+        Assert.Equal("tci.xml", cl.GetCmdLineEntry("TCI").Value)
         Assert.Equal("plant.pw4", cl.GetCmdLineEntry("PROJECT").Value)
         Assert.Null(cl.GetCmdLineEntry("ADDIN"))
     End Sub
@@ -15,7 +16,7 @@ Public Class CmdLineTests
     Public Sub ValidateDropsSwitchesThatCannotBeCombined()
         ' MANU wins over TEMPLATE and PROJECT.
         Dim manu As New clsCmdLine("/MANU=Acme /TEMPLATE=a.tpw /PROJECT=p.pw4", False)
-        manu.Validate()
+        Assert.True(manu.Validate())
         Assert.NotNull(manu.GetCmdLineEntry("MANU"))
         Assert.Null(manu.GetCmdLineEntry("TEMPLATE"))
         Assert.Null(manu.GetCmdLineEntry("PROJECT"))

@@ -5,7 +5,7 @@ Public Class InterfaceTests
 
     ''' <summary>A caller of the interface: it records the window collection's and the UI
     ''' kernel's events, refuses parameter changes when told to, and ends each action it is
-    ''' given at once.</summary>
+    ''' given at once unless told to hold it.</summary>
     Private Class Caller
         Implements IQuaneVelDescriptor, IQuaneVelWindowCollectionEvents, IQuaneVelUIKernelEvents3, IQuaneVelProgramParameterEvents,
             IQuaneVelAsyncActionProvider, IQuaneVelAsyncActionProviderCollection
@@ -15,6 +15,8 @@ Public Class InterfaceTests
         Public ReadOnly Actions As New List(Of String)
         Public Refuse As Boolean
         Public Ended As String
+        Public Hold As Boolean
+        Public Events As IQuaneVelAsyncActionEvents
 
         Public ReadOnly Property id() As String Implements IQuaneVelDescriptor.id
             Get
@@ -58,7 +60,8 @@ Public Class InterfaceTests
 
         Public Function StartAction(ByVal refid As String, ByVal events As IQuaneVelAsyncActionEvents) As Boolean Implements IQuaneVelAsyncActionProvider.StartAction
             Actions.Add(refid)
-            events.OnEndAction(refid, True)
+            Me.Events = events
+            If Not Hold Then events.OnEndAction(refid, True)
             Return True
         End Function
 
@@ -136,6 +139,13 @@ Public Class InterfaceTests
             Assert.Equal({CObj(id)}, caller.Added)
             Assert.Equal({CObj(id)}, caller.Removed)
             PWPOWindowCol.RemoveEventSink(caller)
+
+            ' With the progress window off no control comes, and the unloaded window is done with.
+            ProgramParameterShowProgressWindow.Value = False
+            Dim quiet As clsNonModalProgressWindow = CType(PWPOWindowCol.Item(PWPO.ShowNonModalProgressWindow(caller, "Still")), clsNonModalProgressWindow)
+            Assert.True(quiet.Unload())
+            PumpUntil(Function() quiet.IsDisposed)
+            Assert.True(quiet.IsDisposed)
         End Using
     End Sub
 
@@ -170,7 +180,9 @@ Public Class InterfaceTests
                 Dim parameters As IQuaneVelProgramParameter = PWPO
                 parameters.AddEventSink(caller)
                 Dim before As Boolean = CBool(ProgramParameterShowProgressWindow.Value)
-                Dim changed As String = parameters.GetParameter().Replace("showProgressWindow=""" & If(before, "1", "0"), "showProgressWindow=""" & If(before, "0", "1"))
+                Dim wizard As Boolean = CBool(ProgramParameterShowStartupWizard.Value)
+                Dim changed As String = parameters.GetParameter().Replace("showProgressWindow=""" & If(before, "1", "0"), "showProgressWindow=""" & If(before, "0", "1")) _
+                    .Replace("showStartupWizard=""" & If(wizard, "1", "0"), "showStartupWizard=""" & If(wizard, "0", "1"))
 
                 Assert.False(parameters.SetParameter(changed))
                 Assert.Equal(before, CBool(ProgramParameterShowProgressWindow.Value))
@@ -178,6 +190,7 @@ Public Class InterfaceTests
                 caller.Refuse = False
                 Assert.True(parameters.SetParameter(changed))
                 Assert.Equal(Not before, CBool(ProgramParameterShowProgressWindow.Value))
+                Assert.Equal(Not wizard, CBool(ProgramParameterShowStartupWizard.Value))
                 Assert.Equal(If(before, "NO", "YES"), CType(PWPO, IQuaneVelRegistry).KeySettings.GetValue("ShowProgressWindow"))
                 parameters.RemoveEventSink(caller)
             End Using
@@ -201,6 +214,34 @@ Public Class InterfaceTests
 
             Assert.Equal({"{A}", "{A}"}, caller.Actions)
             Assert.Equal("{A} True", caller.Ended)
+
+            ' Cancel answered No: the dialog stays until the running action ends.
+            caller.Hold = True
+            caller.Ended = Nothing
+            Dim asked As Boolean, openAfterNo As Boolean
+            Dim timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick,
+                Sub()
+                    Dim dialog As frmAsyncAction = Nothing
+                    For Each form As Form In Application.OpenForms
+                        If TypeOf form Is frmAsyncAction Then dialog = CType(form, frmAsyncAction)
+                    Next
+                    If Not asked Then
+                        If dialog Is Nothing Then Return
+                        dialog.btCancel.PerformClick()
+                        asked = True
+                    Else
+                        timer.Stop()
+                        openAfterNo = dialog IsNot Nothing AndAlso caller.Ended Is Nothing
+                        caller.Hold = False
+                        caller.Events.OnEndAction("{B}", True)
+                    End If
+                End Sub
+            timer.Start()
+            CType(PWPO, IQuaneVelUIKernel3).StartAsyncAction("{B}", "Zwei", caller)
+            PumpUntil(Function() caller.Ended IsNot Nothing)
+            Assert.True(openAfterNo)
+            Assert.Equal("{B} True", caller.Ended)
             CType(PWPO, IQuaneVelUIKernel3).RemoveEventSink3(caller)
         End Using
     End Sub
@@ -215,6 +256,29 @@ Public Class InterfaceTests
             PumpUntil(Function() Not worker.IsAlive)
 
             Assert.Equal(Threading.Thread.CurrentThread.ManagedThreadId, ran)
+
+            ' A window docked from a worker thread gets its content back.
+            Dim content As Object = Nothing
+            Dim docker As New Threading.Thread(
+                Sub()
+                    Try
+                        content = MainForm.AddContent(Nothing, New ControlInfo(False), "worker", "", Nothing)
+                    Catch ex As Exception
+                        content = ex
+                    End Try
+                End Sub)
+            docker.Start()
+            PumpUntil(Function() Not docker.IsAlive)
+            Assert.IsType(Of Crownwood.DotNetMagic.Docking.Content)(content)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AWindowUnloadedBeforeItWasEverShownIsDisposed()
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            Dim window As New frmUiWindow(clsGuid.GetGuid(), True)
+            Assert.True(window.Unload())
+            Assert.True(window.IsDisposed)
         End Using
     End Sub
 End Class

@@ -53,6 +53,37 @@ Public Class PrintTests
             Dim html As String = Printed(PrintWindow())
             Assert.Contains(node.Tagname, html)
             Assert.Contains("Busadresse", html)
+
+            ' A print handed in by another source (an FDT document) opens without an error.
+            Dim errors As Integer = PWBOError.ErrorCount
+            PWPOUiKernel.ShowWindow(PWBO.Catalogue.Item(2), QuaneVelEnumUserinterfaceType.cintUIT_DevicePrintModeless, "{71A9A3FC-C869-4fa9-BA90-02184542424D}|<FDT><Device tag=""FDT_X""/></FDT>")
+            Assert.Contains("FDT_X", Printed(PrintWindow()))
+            Assert.Equal(errors, PWBOError.ErrorCount)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ADevicesPrintMenuHoldsItsOwnEntryAndTheAddinsEntries()
+        Dim basepath As String = New clsQuaneVel().LocalMachineRegistryPath
+        Dim id As String = "{A7C1D2E3-0000-4F00-9A00-000000000000}"
+        TestHost.WriteKey(basepath & "PWADDIN\" & id, "", "Views", "PATH", TestHost.BinPath("PWAddin.dll"), "OBJECT", "AddinKernel.PWAddin", "State", "1")
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW", New clsAddinDesc(id, basepath, id, 0))
+            Dim node As IQuaneVelProjectNode = PWBO.Project.GetProjectNode(app.AddDevice("", 1))
+            Dim menu As New ContextMenuStrip
+            GetType(frmMain).GetMethod("SetDeviceMenu", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(MainForm, New Object() {menu.Items, node, False})
+            Dim print As ToolStripMenuItem = Nothing
+            For Each item As ToolStripItem In menu.Items
+                If "{AFDEA53D-B303-4c49-8FCC-81E8DA882E87}".Equals(item.Tag) Then print = CType(item, ToolStripMenuItem)
+            Next
+
+            Assert.True(print.Enabled)
+            Dim entries As New List(Of String)
+            For Each item As ToolStripItem In print.DropDownItems
+                entries.Add(item.Text)
+            Next
+            Assert.Equal({"Parameter", "", "Ansichten-Info..."}, entries)
+            print.DropDownItems(0).PerformClick()
+            Assert.Contains(node.Tagname, Printed(PrintWindow()))
         End Using
     End Sub
 

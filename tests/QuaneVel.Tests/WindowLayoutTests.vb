@@ -129,4 +129,22 @@ Public Class WindowLayoutTests
             Assert.Null(ProjectWindowOpen())
         End Using
     End Sub
+
+    <Fact>
+    Public Sub TheDockingDataRecordsADockedWindowWithoutSource()
+        Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
+            Dim errors As Integer = PWBOError.ErrorCount
+            Dim window As Control = New frmPWStdForm(clsGuid.GetGuid(), True, True, False)
+            MainForm.AddContent(window, New ControlInfo(False), "nosource", "", Nothing)
+            Dim text As New StringWriter
+            Using xmlWr As New Xml.XmlTextWriter(text)
+                clsProfile.OnSaveDockingCustomData(xmlWr)
+            End Using
+
+            Assert.Equal(errors, PWBOError.ErrorCount)
+            Dim doc As New Xml.XmlDocument
+            doc.LoadXml(text.ToString())
+            Assert.Equal(MainForm.DockManager.Contents.Count, doc.GetElementsByTagName("DockableWindow").Count)
+        End Using
+    End Sub
 End Class
