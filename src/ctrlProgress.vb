@@ -1,6 +1,3 @@
-Imports QuaneVel.PWUtil
-Imports QuaneVel.PWID
-
 Public Class ctrlProgress
     Inherits System.Windows.Forms.UserControl
 

@@ -11,17 +11,6 @@ Imports Crownwood.DotNetMagic.Common
 #Region " MainForm "
 
 Partial Friend Class frmMain
-  Inherits System.Windows.Forms.Form
-  Implements IQuaneVelDescriptor
-  Implements IQuaneVelWindowCollectionEvents
-  Implements IQuaneVelErrorhandlerEvents
-  Implements IQuaneVelKernelEvents
-  Implements IQuaneVelProjectNodeEvents
-  Implements IQuaneVelActionEvents
-  Implements IQuaneVelProjectEvents
-  Implements IPWLanguage
-  Implements IQuaneVelWindowEvents
-  Implements IQuaneVelProgramParameterEvents
 
 #Region " Private methods implementing the interface "
 

@@ -21,7 +21,6 @@ Imports System.Collections.Generic
 Imports PWDO_FDT12_CatalogScanner
 
 Partial Friend Class frmMain
-    Inherits System.Windows.Forms.Form
 
 #Region " Windows Form-Designer generierter Code "
 

@@ -1,6 +1,5 @@
 #Region " Imports "
 Imports System.Resources
-Imports QuaneVel.frmMain.ApplicationEventsEnum
 Imports PWID.QuaneVelEnumMenuTyp
 Imports PWID.QuaneVelEnumDeviceUseCase
 Imports PWID.QuaneVelEnumNodeOnlineState
@@ -8,7 +7,6 @@ Imports PWID.QuaneVelEnumProjectNodeDiagnosisSource
 Imports PWID.QuaneVelEnumProjectNodeTyp
 Imports PWID.QuaneVelEnumWindowDisplayTyp
 Imports PWID.QuaneVelEnumUserinterfaceType
-Imports QuaneVel.Enumerations
 Imports PWUtil4.clsGuid
 Imports PWUtil4.GlobalUtils
 Imports PWUtil4.Languages
@@ -22,7 +20,6 @@ Imports Microsoft.Win32
 #End Region
 
 Partial Friend Class frmMain
-    Inherits Form
 
 #Region " Devicemenu "
 

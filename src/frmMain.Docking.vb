@@ -4,27 +4,12 @@ Imports System.Runtime.InteropServices
 Imports System.Xml
 Imports System.Threading
 
-Imports PWIDControls
 Imports PWID
 Imports Crownwood.DotNetMagic.Controls
 Imports Crownwood.DotNetMagic.Common
 Imports Crownwood.DotNetMagic.Docking
-Imports Interfaces = PWID.Interfaces
-
-Imports QuaneVel.PWHelp
 
 Partial Friend Class frmMain
-	Inherits System.Windows.Forms.Form
-	Implements PWID.IQuaneVelDescriptor
-	Implements PWID.IQuaneVelWindowCollectionEvents
-	Implements PWID.IQuaneVelErrorhandlerEvents
-	Implements PWID.IQuaneVelKernelEvents
-	Implements PWID.IQuaneVelProjectNodeEvents
-	Implements PWID.IQuaneVelActionEvents
-	Implements PWID.IQuaneVelProjectEvents
-	Implements PWUtil4.IPWLanguage
-	Implements PWID.IQuaneVelWindowEvents
-	Implements PWID.IQuaneVelProgramParameterEvents
 
 	''' <summary>
 	''' Remove all empty tabpages from the tab groups

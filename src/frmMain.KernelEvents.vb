@@ -6,8 +6,6 @@ Imports PWUtil4
 #End Region ' Imports
 
 Partial Friend Class frmMain
-    Inherits System.Windows.Forms.Form
-    Implements PWID.IQuaneVelDescriptor, PWID.IQuaneVelWindowCollectionEvents, PWID.IQuaneVelErrorhandlerEvents, PWID.IQuaneVelKernelEvents, PWID.IQuaneVelProjectNodeEvents, PWID.IQuaneVelActionEvents, PWID.IQuaneVelProjectEvents, PWUtil4.IPWLanguage, PWID.IQuaneVelWindowEvents, PWID.IQuaneVelProgramParameterEvents
 
 #Region "Interface PWID.IQuaneVelDescriptor"
 

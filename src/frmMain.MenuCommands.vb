@@ -7,7 +7,6 @@ Imports System
 Imports System.Runtime.InteropServices
 Imports Crownwood.DotNetMagic.Controls
 Partial Friend Class frmMain
-    Inherits System.Windows.Forms.Form
 
     '********************** Event Handler *************************
 

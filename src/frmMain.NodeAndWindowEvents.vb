@@ -5,18 +5,6 @@ Imports PWID
 Imports System.Threading
 
 Partial Friend Class frmMain
-    Inherits System.Windows.Forms.Form
-    Implements PWID.IQuaneVelDescriptor
-    Implements PWID.IQuaneVelWindowCollectionEvents
-    Implements PWID.IQuaneVelErrorhandlerEvents
-    Implements PWID.IQuaneVelKernelEvents
-    Implements PWID.IQuaneVelProjectNodeEvents
-    Implements PWID.IQuaneVelActionEvents
-    Implements PWID.IQuaneVelProjectEvents
-    Implements PWUtil4.IPWLanguage
-    Implements PWID.IQuaneVelWindowEvents
-    Implements PWID.IQuaneVelProgramParameterEvents
-
 
 #Region "Progress Control"
     Private Delegate Function ShowMdiWindowDelegate(ByVal src As PWID.IQuaneVelDescriptor, ByVal typ As PWID.QuaneVelEnumUserinterfaceType, ByVal typinfo As String, ByVal id As String, ByRef canceled As Boolean) As String

@@ -5,18 +5,6 @@ Imports Microsoft.VisualBasic.ControlChars
 Imports PWID
 
 Partial Friend Class frmMain
-  Inherits System.Windows.Forms.Form
-  Implements PWUtil4.IPWLanguage
-  Implements IQuaneVelErrorhandlerEvents
-  Implements IQuaneVelProjectNodeEvents
-  Implements IQuaneVelProjectEvents
-  Implements IQuaneVelKernelEvents
-  Implements IQuaneVelWindowEvents
-  Implements IQuaneVelWindowCollectionEvents
-  Implements IQuaneVelActionEvents
-  Implements IQuaneVelDescriptor
-  Implements IQuaneVelProgramParameterEvents
-
 
   ' QuaneVel Descriptor Implementation ---------------------------------------------------------
   Private Structure TOOLBAR_DESC

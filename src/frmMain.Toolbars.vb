@@ -19,18 +19,6 @@ Imports CWM = Crownwood.DotNetMagic.Menus
 #End Region
 
 Partial Friend Class frmMain
-  Inherits System.Windows.Forms.Form
-
-  Implements PWID.IQuaneVelDescriptor
-  Implements PWID.IQuaneVelWindowCollectionEvents
-  Implements PWID.IQuaneVelErrorhandlerEvents
-  Implements PWID.IQuaneVelKernelEvents
-  Implements PWID.IQuaneVelProjectNodeEvents
-  Implements PWID.IQuaneVelActionEvents
-  Implements PWID.IQuaneVelProjectEvents
-  Implements PWUtil4.IPWLanguage
-  Implements PWID.IQuaneVelWindowEvents
-  Implements PWID.IQuaneVelProgramParameterEvents
 
 #Region "PrivateForms"
 
