@@ -530,21 +530,21 @@ Public Class clsPWPO
       ' as RightAlign, with the same values.
       If ((msgtype And 1048576) = 1048576) Then
         msgtype = CType(msgtype And (Not 1048576), QuaneVelEnumMessageTypes)
-        options = CType(options + CType(1048576, MessageBoxOptions), MessageBoxOptions)
+        options = options Or MessageBoxOptions.RtlReading
       End If
       If ((msgtype And 524288) = 524288) Then
         msgtype = CType(msgtype And (Not 524288), QuaneVelEnumMessageTypes)
-        options = CType(options + CType(524288, MessageBoxOptions), MessageBoxOptions)
+        options = options Or MessageBoxOptions.RightAlign
       End If
       ' Here the value changes: bit 65536 becomes MessageBoxOptions.DefaultDesktopOnly (131072),
       ' and below, bit 4096 becomes ServiceNotification (2097152).
       If ((msgtype And 65536) = 65536) Then
         msgtype = CType(msgtype And (Not 65536), QuaneVelEnumMessageTypes)
-        options = CType(options + CType(131072, MessageBoxOptions), MessageBoxOptions)
+        options = options Or MessageBoxOptions.DefaultDesktopOnly
       End If
       If ((msgtype And 4096) = 4096) Then
         msgtype = CType(msgtype And (Not 4096), QuaneVelEnumMessageTypes)
-        options = CType(options + CType(2097152, MessageBoxOptions), MessageBoxOptions)
+        options = options Or MessageBoxOptions.ServiceNotification
       End If
       If ((msgtype And 512) = 512) Then
         msgtype = CType(msgtype And (Not 512), QuaneVelEnumMessageTypes)
@@ -585,9 +585,9 @@ Public Class clsPWPO
         ' only handed to the ShowMessageBoxAllowed handlers and never becomes the return value
         ' directly.
         If (DefaultButton = System.Windows.Forms.MessageBoxDefaultButton.Button2) Then
-          actionresult = CType(2, QuaneVelEnumMessageReturn)
+          actionresult = QuaneVelEnumMessageReturn.MessageCancel
         Else
-          actionresult = CType(4, QuaneVelEnumMessageReturn)
+          actionresult = QuaneVelEnumMessageReturn.MessageRetry
         End If
 
       End If
@@ -595,9 +595,9 @@ Public Class clsPWPO
         msgtype = CType(msgtype And (Not 4), QuaneVelEnumMessageTypes)
         buttonSet = CType(buttonSet + 4, System.Windows.Forms.MessageBoxButtons)
         If (DefaultButton = System.Windows.Forms.MessageBoxDefaultButton.Button2) Then
-          actionresult = CType(7, QuaneVelEnumMessageReturn)
+          actionresult = QuaneVelEnumMessageReturn.MessageNo
         Else
-          actionresult = CType(6, QuaneVelEnumMessageReturn)
+          actionresult = QuaneVelEnumMessageReturn.MessageYes
         End If
 
       End If
@@ -605,11 +605,11 @@ Public Class clsPWPO
         msgtype = CType(msgtype And (Not 3), QuaneVelEnumMessageTypes)
         buttonSet = CType(buttonSet + 3, System.Windows.Forms.MessageBoxButtons)
         If (DefaultButton = System.Windows.Forms.MessageBoxDefaultButton.Button3) Then
-          actionresult = CType(2, QuaneVelEnumMessageReturn)
+          actionresult = QuaneVelEnumMessageReturn.MessageCancel
         ElseIf (DefaultButton = System.Windows.Forms.MessageBoxDefaultButton.Button2) Then
-          actionresult = CType(7, QuaneVelEnumMessageReturn)
+          actionresult = QuaneVelEnumMessageReturn.MessageNo
         Else
-          actionresult = CType(6, QuaneVelEnumMessageReturn)
+          actionresult = QuaneVelEnumMessageReturn.MessageYes
         End If
 
       End If
@@ -617,11 +617,11 @@ Public Class clsPWPO
         msgtype = CType(msgtype And (Not 2), QuaneVelEnumMessageTypes)
         buttonSet = CType(buttonSet + 2, System.Windows.Forms.MessageBoxButtons)
         If (DefaultButton = System.Windows.Forms.MessageBoxDefaultButton.Button3) Then
-          actionresult = CType(5, QuaneVelEnumMessageReturn)
+          actionresult = QuaneVelEnumMessageReturn.MessageIgnore
         ElseIf (DefaultButton = System.Windows.Forms.MessageBoxDefaultButton.Button2) Then
-          actionresult = CType(4, QuaneVelEnumMessageReturn)
+          actionresult = QuaneVelEnumMessageReturn.MessageRetry
         Else
-          actionresult = CType(3, QuaneVelEnumMessageReturn)
+          actionresult = QuaneVelEnumMessageReturn.MessageAbort
         End If
 
       End If
@@ -630,9 +630,9 @@ Public Class clsPWPO
 
         buttonSet = CType(buttonSet + 1, System.Windows.Forms.MessageBoxButtons)
         If (DefaultButton = System.Windows.Forms.MessageBoxDefaultButton.Button2) Then
-          actionresult = CType(2, QuaneVelEnumMessageReturn)
+          actionresult = QuaneVelEnumMessageReturn.MessageCancel
         Else
-          actionresult = CType(1, QuaneVelEnumMessageReturn)
+          actionresult = QuaneVelEnumMessageReturn.MessageOK
         End If
 
       End If

@@ -1495,11 +1495,11 @@ Public Class clsProfile
                             ' suffix and the member number must not be assumed to match.
                             Select Case pProfStrip.UniqueName
                                 Case "{D68A3662-A219-4166-856C-E582C163819E}22"
-                                    pProfStrip.UniqueName = CType(22, PWID.QuaneVelEnumMenuTyp).ToString
+                                    pProfStrip.UniqueName = PWID.QuaneVelEnumMenuTyp.MNT_TOOLBAR_PROJECT.ToString
                                 Case "{D68A3662-A219-4166-856C-E582C163819E}23"
-                                    pProfStrip.UniqueName = CType(23, PWID.QuaneVelEnumMenuTyp).ToString
+                                    pProfStrip.UniqueName = PWID.QuaneVelEnumMenuTyp.MNT_TOOLBAR_VIEW.ToString
                                 Case "{D68A3662-A219-4166-856C-E582C163819E}20"
-                                    pProfStrip.UniqueName = CType(10, PWID.QuaneVelEnumMenuTyp).ToString
+                                    pProfStrip.UniqueName = PWID.QuaneVelEnumMenuTyp.MNT_TOOLBAR_DEVICE.ToString
                             End Select
                             pProfArr.Add(pProfStrip)
                         End If

@@ -43,7 +43,7 @@ Friend Module modAddins
             If state = CPWADDIN_ENABLE Then
                 Dim addinname As String
                 Dim sender As Short = 7
-                Dim typ As PWID.QuaneVelEnumMessageTypes = CType(64, PWID.QuaneVelEnumMessageTypes)
+                Dim typ As PWID.QuaneVelEnumMessageTypes = PWID.QuaneVelEnumMessageTypes.Information
                 Dim maxduration As Long = 0
 
                 ' The key's default value is the display name; if it is empty, the registry path

@@ -64,9 +64,9 @@ Friend Module modAssemby
     Public Function LoadObject(ByVal objpath As String, ByVal objname As String, ByVal clsname As String, ByVal objecttype As String, ByVal msgstr As String, Optional ByVal srcobj As Object = Nothing) As Object
         Dim addinass As System.Reflection.Assembly
         Dim obj As Object
-        Dim lzlogg1 As System.Type
-        Dim classtype1 As System.Type
-        Dim type2 As System.Type
+        Dim interfacetype As System.Type
+        Dim classtype As System.Type
+        Dim descriptortype As System.Type
         Dim msgtext As String
         Dim sender As Short
         Dim typ As PWID.QuaneVelEnumMessageTypes
@@ -80,7 +80,7 @@ Friend Module modAssemby
         If objpath = "" And srcobj Is Nothing Then
             If Not clsFile.FileExist(objpath) Then
                 sender = 3
-                typ = CType(64, PWID.QuaneVelEnumMessageTypes)
+                typ = PWID.QuaneVelEnumMessageTypes.Information
                 maxduration = 0
                 msgtext = msgstr & "|" & objpath
                 Call ShowMessage(sender, typ, maxduration, msgtext)
@@ -88,23 +88,15 @@ Friend Module modAssemby
             End If
         End If
         
-        Dim msgstr2() As String
-
         If objpath <> "" Then
             Try
                 addinass = System.Reflection.Assembly.LoadFrom(objpath)
             Catch exp As Exception
                 sender = 4
-                typ = CType(64, PWID.QuaneVelEnumMessageTypes)
+                typ = PWID.QuaneVelEnumMessageTypes.Information
                 maxduration = 0
 
-                msgstr2 = New String(4) {}
-                msgstr2(0) = msgstr
-                msgstr2(1) = "|"
-                msgstr2(2) = objpath
-                msgstr2(3) = "|"
-                msgstr2(4) = exp.Message
-                msgtext = String.Concat(msgstr2)
+                msgtext = msgstr & "|" & objpath & "|" & exp.Message
 
                 Call ShowMessage(sender, typ, maxduration, msgtext)
 
@@ -119,23 +111,23 @@ Friend Module modAssemby
         ' Without an object name, the first type that implements objecttype and can be created is
         ' used. Exceptions per type are swallowed so one bad type does not end the search.
         If objname = "" Then
-            For Each classtype1 In addinass.GetTypes
+            For Each classtype In addinass.GetTypes
                 Try
-                    lzlogg1 = classtype1.GetInterface(objecttype)
+                    interfacetype = classtype.GetInterface(objecttype)
                  
-                    If Not lzlogg1 Is Nothing Then
-                        obj = addinass.CreateInstance(classtype1.FullName)
+                    If Not interfacetype Is Nothing Then
+                        obj = addinass.CreateInstance(classtype.FullName)
                     End If
                 Catch exp As Exception
                 End Try
                 If Not (obj Is Nothing) Then
                     Exit For
                 End If
-            Next classtype1
+            Next classtype
 
             If obj Is Nothing Then
                 sender = 4
-                typ = CType(64, PWID.QuaneVelEnumMessageTypes)
+                typ = PWID.QuaneVelEnumMessageTypes.Information
                 maxduration = 0
                 msgtext = msgstr & "|" & objpath & "|" & "NO PWBO object available in DLL"
                 Call ShowMessage(sender, typ, maxduration, msgtext)
@@ -154,35 +146,20 @@ Friend Module modAssemby
                 ' separately from exceptions thrown while creating.
                 If obj Is Nothing Then
                     sender = 4
-                    typ = CType(64, PWID.QuaneVelEnumMessageTypes)
+                    typ = PWID.QuaneVelEnumMessageTypes.Information
                     maxduration = 0
 
-                    msgstr2 = New String(7) {}
-                    msgstr2(0) = msgstr
-                    msgstr2(1) = "|"
-                    msgstr2(2) = objpath
-                    msgstr2(3) = "|Object <"
-                    msgstr2(4) = addinass.GetName.Name()
-                    msgstr2(5) = "."
-                    msgstr2(6) = objname
-                    msgstr2(7) = "> not in DLL"
-                    msgtext = String.Concat(msgstr2)
+                    msgtext = msgstr & "|" & objpath & "|Object <" & addinass.GetName.Name() & "." & objname & "> not in DLL"
 
                     Call ShowMessage(sender, typ, maxduration, msgtext)
                     Exit Function
                 End If
             Catch exp As Exception
                 sender = 4
-                typ = CType(64, PWID.QuaneVelEnumMessageTypes)
+                typ = PWID.QuaneVelEnumMessageTypes.Information
                 maxduration = 0
 
-                msgstr2 = New String(4) {}
-                msgstr2(0) = msgstr
-                msgstr2(1) = "|"
-                msgstr2(2) = objpath
-                msgstr2(3) = "|"
-                msgstr2(4) = exp.Message
-                msgtext = String.Concat(msgstr2)
+                msgtext = msgstr & "|" & objpath & "|" & exp.Message
 
                 Call ShowMessage(sender, typ, maxduration, msgtext)
 
@@ -194,16 +171,16 @@ Friend Module modAssemby
         ' from the same assembly, full name and version included, as IQuaneVelDescriptor on PWPO;
         ' otherwise the object is rejected.
         If Not obj Is Nothing Then
-            classtype1 = obj.GetType()
-            lzlogg1 = classtype1.GetInterface(objecttype)
-            If lzlogg1 Is Nothing Then
+            classtype = obj.GetType()
+            interfacetype = classtype.GetInterface(objecttype)
+            If interfacetype Is Nothing Then
                 obj = Nothing
             Else
-                type2 = modGlobalVariables.PWPO.GetType().GetInterface("IQuaneVelDescriptor")
+                descriptortype = modGlobalVariables.PWPO.GetType().GetInterface("IQuaneVelDescriptor")
 
-                If Not type2.Assembly.FullName = lzlogg1.Assembly.FullName Then
+                If Not descriptortype.Assembly.FullName = interfacetype.Assembly.FullName Then
                     sender = 6
-                    typ = CType(64, PWID.QuaneVelEnumMessageTypes)
+                    typ = PWID.QuaneVelEnumMessageTypes.Information
                     maxduration = 0
                     Call ShowMessage(sender, typ, maxduration, msgstr)
 

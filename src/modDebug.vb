@@ -79,7 +79,7 @@ Friend Module modDebug
         If Not PWBOLog Is Nothing Then
             Select Case typ
                 Case PROT_ERROR
-                    typein = CType(4, PWID.QuaneVelEnumLogTyp)
+                    typein = PWID.QuaneVelEnumLogTyp.EnumLogError
                 Case PROT_TRACE
                     typein = CType(2, PWID.QuaneVelEnumLogTyp)
                 Case Else
