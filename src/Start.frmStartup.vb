@@ -114,13 +114,13 @@ Public Class frmStartup
             Dim docname As String
             docname = clsFile.StripPath(tplFilename)
             gridTemplate.Rows.Add()
-            Dim idx1 As Integer = gridTemplate.Rows.Count - 1
+            Dim rowindex As Integer = gridTemplate.Rows.Count - 1
             Dim row As C1.Win.C1FlexGrid.Row
-            row = gridTemplate.Rows(idx1)
+            row = gridTemplate.Rows(rowindex)
             row(0) = PWUtil4.clsStringUtil.NextString(docname, ".", "", False)
             row(1) = "Tpl :" & modGlobalVariables.QuaneVel.TemplatePath & tplFilename
 
-            gridTemplate.SetCellImage(idx1, 0, imglstIcons.Images(0))
+            gridTemplate.SetCellImage(rowindex, 0, imglstIcons.Images(0))
             tplFilename = Dir()
         Loop 'Vorlagen
         '.........................................................
@@ -129,14 +129,14 @@ Public Class frmStartup
         For i = 1 To m_AddinCol.Count
             addin = CType(m_AddinCol.Item(i, Nothing), IQuaneVelMenuItem)
             gridAddins.Rows.Add()
-            Dim idx1 As Integer = gridAddins.Rows.Count - 1
+            Dim rowindex As Integer = gridAddins.Rows.Count - 1
             Dim row As C1.Win.C1FlexGrid.Row
-            row = gridAddins.Rows(idx1)
+            row = gridAddins.Rows(rowindex)
             row(0) = addin.Caption
             ' The tag carries the 1-based position in m_AddinCol, e.g. "Addi:3" for the third
             ' add-in.
             row(1) = "Addi:" & i.ToString
-            gridAddins.SetCellImage(idx1, 0, imglstIcons.Images(1))
+            gridAddins.SetCellImage(rowindex, 0, imglstIcons.Images(1))
         Next
         '.........................................................
         ' Verfügbare Entry Point Addins:
@@ -144,12 +144,12 @@ Public Class frmStartup
         For i = 1 To m_EntryPoingCol.Count
             epa = CType(m_EntryPoingCol.Item(i, Nothing), clsEntryPointDesc)
             gridAddins.Rows.Add()
-            Dim idx1 As Integer = gridAddins.Rows.Count - 1
+            Dim rowindex As Integer = gridAddins.Rows.Count - 1
             Dim row As C1.Win.C1FlexGrid.Row
-            row = gridAddins.Rows(idx1)
+            row = gridAddins.Rows(rowindex)
             row(0) = epa.Name
             row(1) = "Epa :" & epa.Id
-            gridAddins.SetCellImage(idx1, 0, imglstIcons.Images(1))
+            gridAddins.SetCellImage(rowindex, 0, imglstIcons.Images(1))
         Next
 
         ' A True parameter converts to -1, so multiplying by -1 gives 1, which checks the box.

@@ -56,7 +56,7 @@ Friend Class clsCmdLine
     Friend Function Validate() As Boolean
         Dim ret As Boolean = False
         Dim cmdl As clsCmdLineEntry
-        Dim cmdl2 As clsCmdLineEntry
+        Dim cmdlUiType As clsCmdLineEntry
         Dim bCorrect As Boolean = False
 
         If Not ret Then
@@ -83,10 +83,10 @@ Friend Class clsCmdLine
                 ret = True
                 bCorrect = True
 
-                cmdl2 = GetCmdLineEntry("UITYPE")
+                cmdlUiType = GetCmdLineEntry("UITYPE")
                 ' ADDIN needs UITYPE and is dropped without it. EXCLUSIVEADDIN is then dropped
                 ' too, because it needs a remaining ADDIN.
-                If cmdl2 Is Nothing Then
+                If cmdlUiType Is Nothing Then
                     'Fehler ADDIN kann nur mit UITYPE gestartet werden
                     If PWBOError IsNot Nothing Then PWBOError.Add(PWPO, "Cmdline-Argument not supported /ADDIN without /UITYPE!")
                     m_CmdCol.Remove(cmdl.Name)

@@ -193,14 +193,14 @@ Friend Class clsStartupWizard
                                       "\EntryPoints")
                    If ListEntry IsNot Nothing Then
                        For i = 1 To ListEntry.Count
-                           Dim toEntryPointDesc2 As New clsEntryPointDesc(CStr(ListEntry.Item(i)))
-                           If toEntryPointDesc2.Valid Then
+                           Dim entrypointdesc As New clsEntryPointDesc(CStr(ListEntry.Item(i)))
+                           If entrypointdesc.Valid Then
                                bCheck = True
-                               If Manu <> "" Then bCheck = (toEntryPointDesc2.Manufacturer = Manu)
+                               If Manu <> "" Then bCheck = (entrypointdesc.Manufacturer = Manu)
                                If bCheck = True Then
                                    ' Entry points are keyed by Id, which the "Epa :" branch uses
                                    ' to find the selection again.
-                                   AddinNodeCol.Add(toEntryPointDesc2, toEntryPointDesc2.Id, Nothing, Nothing)
+                                   AddinNodeCol.Add(entrypointdesc, entrypointdesc.Id, Nothing, Nothing)
                                End If
                            End If
                        Next i

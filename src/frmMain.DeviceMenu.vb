@@ -26,7 +26,7 @@ Partial Friend Class frmMain
     Private Sub SetDeviceMenu(ByVal menucol As ToolStripItemCollection, ByVal node As IQuaneVelProjectNode, ByVal mainmenuflag As Boolean)
         Dim useCaseWrapper As clsAddinWrapper
         Dim menuitem As ToolStripItem
-        Dim menuitem2 As IQuaneVelMenuItem
+        Dim pwmenuitem As IQuaneVelMenuItem
 
         Dim index As Long
         Dim difbegin As Boolean = True
@@ -112,9 +112,9 @@ Partial Friend Class frmMain
             ' IQuaneVelProjectNodeDiagnosis2 and has a diagnosis source other than None.
             If Not node Is Nothing Then
                 'is diagnosis active?
-                Dim dn2 As IQuaneVelProjectNodeDiagnosis2 = TryCast(node, IQuaneVelProjectNodeDiagnosis2)
-                If Not dn2 Is Nothing Then
-                    supportedFlag = dn2.DiagnosisSource <> QuaneVelEnumProjectNodeDiagnosisSource.QuaneVelEnumProjectNodeDiagnosisSourceNone
+                Dim diagnosisnode As IQuaneVelProjectNodeDiagnosis2 = TryCast(node, IQuaneVelProjectNodeDiagnosis2)
+                If Not diagnosisnode Is Nothing Then
+                    supportedFlag = diagnosisnode.DiagnosisSource <> QuaneVelEnumProjectNodeDiagnosisSource.QuaneVelEnumProjectNodeDiagnosisSourceNone
                 End If
             End If
             If supportedFlag Then
@@ -171,26 +171,26 @@ Partial Friend Class frmMain
             If Not menu Is Nothing Then
                 Dim tempcol As New Collection
                 For index = 1 To menu.Count
-                    menuitem2 = menu.Item(index)
-                    If menuitem2.Caption = "-" Then
+                    pwmenuitem = menu.Item(index)
+                    If pwmenuitem.Caption = "-" Then
                         menuitem = New ToolStripSeparator()
                     Else
-                        menuitem = New ToolStripMenuItem(menuitem2.Caption)
-                        CType(menuitem, ToolStripMenuItem).Checked = menuitem2.Checked
+                        menuitem = New ToolStripMenuItem(pwmenuitem.Caption)
+                        CType(menuitem, ToolStripMenuItem).Checked = pwmenuitem.Checked
                         AddHandler menuitem.Click, AddressOf mnDevice_Click
                     End If
                     With menuitem
-                        .Enabled = menuitem2.Enabled
-                        .Tag = menuitem2
+                        .Enabled = pwmenuitem.Enabled
+                        .Tag = pwmenuitem
                     End With
-                    If menuitem2.Parent Is Nothing Then
+                    If pwmenuitem.Parent Is Nothing Then
                         menucol.Add(menuitem)
                     Else
                         Dim tempitem As ToolStripMenuItem
                         ' Entries are looked up by the id of their parent, so a parent must come
                         ' earlier in the list than its children and must not be a "-" separator.
                         ' Otherwise the lookup or the cast to ToolStripMenuItem throws.
-                        tempitem = tempcol.Item(menuitem2.Parent.id)
+                        tempitem = tempcol.Item(pwmenuitem.Parent.id)
                         ' An entry that gets children becomes a submenu container, so its own
                         ' click handler is taken off. Removing a handler that is not attached does
                         ' nothing.
@@ -199,7 +199,7 @@ Partial Friend Class frmMain
                     End If
                     ' The ids must be unique within one menu, because Collection.Add throws on a
                     ' duplicate key.
-                    tempcol.Add(menuitem, menuitem2.id, Nothing, Nothing)
+                    tempcol.Add(menuitem, pwmenuitem.id, Nothing, Nothing)
                 Next
             End If
             AddAddinDeviceMenu(menucol, node, QuaneVelEnumMenuTyp.QuaneVelEnumMenuTypDevice, False)
@@ -249,21 +249,21 @@ Partial Friend Class frmMain
                     'eigene Liste mit Menüeinträgen und EventHandlern verwenden
                     Dim tempcol As New Collection
                     For index = 1 To menu.Count
-                        menuitem2 = menu.Item(index)
+                        pwmenuitem = menu.Item(index)
 
-                        If menuitem2.Caption = "-" Then
+                        If pwmenuitem.Caption = "-" Then
                             menuitem = New ToolStripSeparator()
                         Else
-                            menuitem = New ToolStripMenuItem(menuitem2.Caption)
-                            CType(menuitem, ToolStripMenuItem).Checked = menuitem2.Checked
+                            menuitem = New ToolStripMenuItem(pwmenuitem.Caption)
+                            CType(menuitem, ToolStripMenuItem).Checked = pwmenuitem.Checked
                             AddHandler menuitem.Click, AddressOf mnDevicePrint_Click
                         End If
                         With menuitem
-                            .Enabled = menuitem2.Enabled
-                            .Tag = menuitem2
+                            .Enabled = pwmenuitem.Enabled
+                            .Tag = pwmenuitem
                         End With
 
-                        If menuitem2.Parent Is Nothing Then
+                        If pwmenuitem.Parent Is Nothing Then
                             ' Once Print has a submenu, its own click is removed. Its Tag would
                             ' still be the string ID_PRINT, and HandleDevicePrintMenu can only
                             ' handle an IQuaneVelMenuItem.
@@ -271,11 +271,11 @@ Partial Friend Class frmMain
                             MenuItemPrint.DropDownItems.Add(menuitem)
                         Else
                             Dim tempitem As ToolStripMenuItem
-                            tempitem = tempcol.Item(menuitem2.Parent.id)
+                            tempitem = tempcol.Item(pwmenuitem.Parent.id)
                             RemoveHandler tempitem.Click, AddressOf mnDevicePrint_Click
                             tempitem.DropDownItems.Add(menuitem)
                         End If
-                        tempcol.Add(menuitem, menuitem2.id, Nothing, Nothing)
+                        tempcol.Add(menuitem, pwmenuitem.id, Nothing, Nothing)
                     Next
                 End If
             End If
@@ -309,30 +309,30 @@ Partial Friend Class frmMain
             If Not menu Is Nothing Then
                 Dim tempcol As New Collection
                 For index = 1 To menu.Count
-                    menuitem2 = menu.Item(index)
-                    If menuitem2.Caption = "-" Then
+                    pwmenuitem = menu.Item(index)
+                    If pwmenuitem.Caption = "-" Then
                         menuitem = New ToolStripSeparator()
                     Else
-                        menuitem = New ToolStripMenuItem(menuitem2.Caption)
-                        CType(menuitem, ToolStripMenuItem).Checked = menuitem2.Checked
+                        menuitem = New ToolStripMenuItem(pwmenuitem.Caption)
+                        CType(menuitem, ToolStripMenuItem).Checked = pwmenuitem.Checked
                         ' The Tag of these entries is the IQuaneVelMenuItem, so HandleDeviceMenu
                         ' routes them to DoProjectNodeAction.
                         AddHandler menuitem.Click, AddressOf mnDevice_Click
                     End If
                     With menuitem
-                        .Enabled = menuitem2.Enabled
-                        .Tag = menuitem2
+                        .Enabled = pwmenuitem.Enabled
+                        .Tag = pwmenuitem
                     End With
-                    If menuitem2.Parent Is Nothing Then
+                    If pwmenuitem.Parent Is Nothing Then
                         MenuItemAddFunc.DropDownItems.Add(menuitem)
                         RemoveHandler MenuItemAddFunc.Click, AddressOf mnDevice_Click
                     Else
                         Dim tempitem As ToolStripMenuItem
-                        tempitem = tempcol.Item(menuitem2.Parent.id)
+                        tempitem = tempcol.Item(pwmenuitem.Parent.id)
                         RemoveHandler tempitem.Click, AddressOf mnDevice_Click
                         tempitem.DropDownItems.Add(menuitem)
                     End If
-                    tempcol.Add(menuitem, menuitem2.id, Nothing, Nothing)
+                    tempcol.Add(menuitem, pwmenuitem.id, Nothing, Nothing)
                 Next
             End If
             AddAddinDeviceMenu(MenuItemAddFunc.DropDownItems, node, C_IMAGEINDEX_DELETEDEVICE, True)
@@ -709,8 +709,8 @@ Partial Friend Class frmMain
     End Sub
 
     Private Sub mnDevicePrint_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
-        Dim menuitem2 As System.Windows.Forms.ToolStripMenuItem = eventSender
-        HandleDevicePrintMenu(menuitem2.Tag, m_CurDeviceMenuNode)
+        Dim pwmenuitem As System.Windows.Forms.ToolStripMenuItem = eventSender
+        HandleDevicePrintMenu(pwmenuitem.Tag, m_CurDeviceMenuNode)
     End Sub
 
     Private Sub mnDeviceMain_DropDownOpening(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
@@ -731,8 +731,8 @@ Partial Friend Class frmMain
             TraceIn()
             ' Only menu items have this handler, since separators never get one. Any cast failure
             ' is caught and shown below.
-            Dim menuitem2 As System.Windows.Forms.ToolStripMenuItem = CType(eventSender, System.Windows.Forms.ToolStripMenuItem)
-            HandleDeviceMenu(menuitem2.Tag, m_CurDeviceMenuNode, m_ClickFromDeviceMenu)
+            Dim pwmenuitem As System.Windows.Forms.ToolStripMenuItem = CType(eventSender, System.Windows.Forms.ToolStripMenuItem)
+            HandleDeviceMenu(pwmenuitem.Tag, m_CurDeviceMenuNode, m_ClickFromDeviceMenu)
             TraceOut()
         Catch ex As Exception
             ShowExeption(ex)

@@ -697,13 +697,13 @@ Partial Friend Class frmMain
     Public Sub OnCaption(ByVal descriptor As PWID.IQuaneVelDescriptor, ByVal caption As String) Implements PWID.IQuaneVelProjectNodeEvents.OnCaption
         Try
             TraceIn()
-            For Each tbi1 As ToolStripItem In mnDevice.DropDownItems
+            For Each tbi As ToolStripItem In mnDevice.DropDownItems
                 ' The type check keeps the comparison on String tags, since items with other tags
                 ' may be in the menu. Only the first Properties item is renamed. With
                 ' "&Eigenschaften" and the caption "TT101", the result is "&Eigenschaften TT101".
-                If TypeOf tbi1.Tag Is String Then
-                    If tbi1.Tag = ID_PROPERTIES Then
-                        tbi1.Text = m_MenuPropertiesStr & " " & caption
+                If TypeOf tbi.Tag Is String Then
+                    If tbi.Tag = ID_PROPERTIES Then
+                        tbi.Text = m_MenuPropertiesStr & " " & caption
                         Exit For
                     End If
                 End If

@@ -144,7 +144,7 @@ Friend Class frmOptions
     Private m_Language As PWUtil4.clsControlLanguageHelper
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
         Dim sName As String
-        Dim c2 As Short
+        Dim index As Short
 
         Try
             Call TraceIn()
@@ -158,14 +158,14 @@ Friend Class frmOptions
             numericUpDownTimeout.Value = ProgramParameterDiagnosisScan.Value / 1000
 
             ' Add installed languages to combo list
-            c2 = 0
-            sName = MainLanguage.Name(c2)
+            index = 0
+            sName = MainLanguage.Name(index)
             ' The list ends at the first empty name; items keep the language index, which is
             ' stored as SelectedIndex.
             While sName <> ""
-                cmbLanguage.Items.Insert(c2, sName)
-                c2 = CShort(c2 + 1)
-                sName = MainLanguage.Name(c2)
+                cmbLanguage.Items.Insert(index, sName)
+                index = CShort(index + 1)
+                sName = MainLanguage.Name(index)
             End While
 
             ' Setting the index raises cmbLanguage_SelectedIndexChanged, which uses m_Language, so
