@@ -25,7 +25,7 @@ Public Class frmMDIChild
     ' Set after the font change, replacing the designer's Font scaling mode for this form.
     Me.AutoScaleMode = Windows.Forms.AutoScaleMode.None
 
-    m_Language = New PWUtil4.clsControlLanguageHelper(MainLanguage, CType(Me, System.Windows.Forms.Control), Nothing)
+    m_Language = New PWUtil4.clsControlLanguageHelper(MainLanguage, Me, Nothing)
 
     SetLanguage()
 

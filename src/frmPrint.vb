@@ -201,13 +201,13 @@ Friend Class frmPrint
         m_Language.Update()
 
         Dim Project As IQuaneVelProjectNode
-        If Not CType(Me, IQuaneVelWindow).Source Is Nothing Then
+        If Not Me.Source Is Nothing Then
             ' The caption is set only when the source is a project node, not the main form or
             ' another descriptor.
-            If TypeOf CType(Me, IQuaneVelWindow).Source Is IQuaneVelProjectNode Then
-                Project = CType(Me, IQuaneVelWindow).Source
+            If TypeOf Me.Source Is IQuaneVelProjectNode Then
+                Project = Me.Source
                 Me.SetCaptionParts(Project.Tagname, m_Language.GetString("PrintPreview", "Druckansicht"))
-                CType(Me, IQuaneVelWindow).Caption = Project.Tagname & " " & m_Language.GetString("PrintPreview", "Druckansicht")
+                Me.Caption = Project.Tagname & " " & m_Language.GetString("PrintPreview", "Druckansicht")
             End If
         End If
 
@@ -341,7 +341,7 @@ Friend Class frmPrint
 
             html = ""
 
-            PrintWindowId = ExtractPrintWindowId(CType(Me, IQuaneVelWindow).UiTypInfo, Nothing, "", "")
+            PrintWindowId = ExtractPrintWindowId(Me.UiTypInfo, Nothing, "", "")
 
 
             m_Xsl = New clsXsl

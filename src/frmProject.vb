@@ -184,7 +184,7 @@ Partial Friend Class frmProject
         PWBO.AddEventSink(Me)
         PWBO.Project.AddEventSink(Me)
 
-        m_Language = New clsControlLanguageHelper(MainLanguage, CType(Me, Control), ToolTip)
+        m_Language = New clsControlLanguageHelper(MainLanguage, Me, ToolTip)
         ' Registering comes after m_Language is assigned, because Update ends in
         ' m_Language.Update().
         MainLanguage.Add(Me)

@@ -35,7 +35,7 @@ Public Class frmUiWindow
         InitializeComponent()
         Me.Font = New Font(SystemInformation.MenuFont.FontFamily, SystemInformation.MenuFont.SizeInPoints, FontStyle.Regular, GraphicsUnit.Point)
         ' Registers for language changes; Dispose removes it again.
-        MainLanguage.Add(CType(Me, IPWLanguage))
+        MainLanguage.Add(Me)
     End Sub
 
     Public Function ShowDialog(ByVal src As IQuaneVelDescriptor, ByVal typ As QuaneVelEnumUserinterfaceType, ByVal typinfo As String, ByRef canceled As Boolean) As String
