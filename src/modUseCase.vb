@@ -167,13 +167,13 @@ Module modUseCase
         ' branch and reports its own display type. When neither interface matches, the result is
         ' "" and both ByRef outputs stay as the caller passed them.
         If TypeOf src Is IQuaneVelControlInformation1 Then
-            Dim ci3 As IQuaneVelControlInformation1 = CType(src, IQuaneVelControlInformation1)
-            sTmp = ci3.GetUserInterfaceProgId(typ, typinfo, windowdisplaytyp)
+            Dim ci1 As IQuaneVelControlInformation1 = CType(src, IQuaneVelControlInformation1)
+            sTmp = ci1.GetUserInterfaceProgId(typ, typinfo, windowdisplaytyp)
             windowdisplaytypsupported = True
         ElseIf TypeOf src Is IQuaneVelControlInformation Then
             windowdisplaytyp = QuaneVelEnumWindowDisplayTyp.cintWDT_Default
-            Dim ci1 As IQuaneVelControlInformation = CType(src, IQuaneVelControlInformation)
-            sTmp = ci1.GetUserInterfaceProgId(typ, typinfo)
+            Dim ci As IQuaneVelControlInformation = CType(src, IQuaneVelControlInformation)
+            sTmp = ci.GetUserInterfaceProgId(typ, typinfo)
             windowdisplaytypsupported = False
         End If
         GetUserInterfaceProgId = sTmp
