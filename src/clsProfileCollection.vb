@@ -317,7 +317,7 @@ Public Class clsProfileCollection
                         If pWin.UniqueName = m_ClassicMDIProfile.MaximizedUniqueName Then
                             pWin.MDIChild.WindowState = FormWindowState.Maximized
                         ElseIf pWin.UniqueName = m_ClassicMDIProfile.TopMostUniqueName Then
-                            MainForm.ActivateMDIChild1(pWin.MDIChild)
+                            MainForm.ActivateMDIChild(pWin.MDIChild)
                         End If
                     End If
                 End If

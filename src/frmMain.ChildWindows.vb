@@ -721,7 +721,7 @@ Partial Friend Class frmMain
     Return MDIChild
   End Function
 
-  Friend Sub ActivateMDIChild1(ByVal MDIChild As frmMDIChild)
+  Friend Overloads Sub ActivateMDIChild(ByVal MDIChild As frmMDIChild)
     If m_Thread Is Thread.CurrentThread Then
       IntActivateMDIChild(MDIChild)
     Else

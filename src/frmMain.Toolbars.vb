@@ -318,7 +318,7 @@ Partial Friend Class frmMain
 
     ' Profile laden
     ToolbarItemProfiles = New System.Windows.Forms.ToolStripDropDownButton("", imgIcons16.Images(16))
-    AddHandler ToolbarItemProfiles.DropDownOpening, AddressOf tbProfile1_DropDownOpening
+    AddHandler ToolbarItemProfiles.DropDownOpening, AddressOf ToolbarItemProfiles_DropDownOpening
     ToolbarItemProfiles.ToolTipText = "Profil laden"
     AddButton("ToolbarItemProfiles", ToolbarItemProfiles)
     ToolbarItemProfiles.Enabled = True ' no project necessary
@@ -343,7 +343,7 @@ Partial Friend Class frmMain
 
   End Sub
 
-  Private Sub tbProfile1_DropDownOpening(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
+  Private Sub ToolbarItemProfiles_DropDownOpening(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
 
     Try
       TraceIn()

@@ -596,7 +596,7 @@ Public Class frmPWStdForm
             Case PWWinStyle.pwsTabbedMDI
               MainForm.ActivateTabPage(m_TabPage)
             Case PWWinStyle.pwsClassicMDI
-              MainForm.ActivateMDIChild1(m_MDIChild)
+              MainForm.ActivateMDIChild(m_MDIChild)
           End Select
         End If
       Catch ex As Exception
