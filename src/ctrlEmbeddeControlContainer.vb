@@ -165,9 +165,9 @@ Public Class ctrlEmbeddeControlContainer
     Refresh()
   End Sub
 
-  Public Overridable ReadOnly Property Typ1() As PWID.QuaneVelEnumWindowTyp Implements PWID.IQuaneVelWindow.Typ
+  Public Overridable ReadOnly Property WindowTyp() As PWID.QuaneVelEnumWindowTyp Implements PWID.IQuaneVelWindow.Typ
         Get
-            Typ1 = ComponentDisplay
+            WindowTyp = ComponentDisplay
         End Get
   End Property
 
