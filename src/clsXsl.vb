@@ -77,7 +77,7 @@ Friend Class clsXsl
       Dim NodeList As MSXML2.IXMLDOMNodeList = Nothing
       Dim Node As MSXML2.IXMLDOMNode
       Dim printer As clsDomXml
-      Dim xslign As clsDomXml
+      Dim xsldoc As clsDomXml
       Dim PathPrintSettings As String
       Dim xslstylesheet As MSXML2.IXMLDOMNode
       Dim xslsnode As MSXML2.IXMLDOMNode
@@ -102,11 +102,11 @@ Friend Class clsXsl
         Next
       End If
 
-      xslign = New clsDomXml
+      xsldoc = New clsDomXml
       If Not (ownstylesheet) Then
         'Load the standard stylesheet
-        CType(xslign.DomObj, MSXML2.IXMLDOMDocument2).loadXML(stylestream)
-        xslstylesheet = CType(xslign.DomObj, MSXML2.IXMLDOMDocument2).selectSingleNode("/xsl:stylesheet")
+        CType(xsldoc.DomObj, MSXML2.IXMLDOMDocument2).loadXML(stylestream)
+        xslstylesheet = CType(xsldoc.DomObj, MSXML2.IXMLDOMDocument2).selectSingleNode("/xsl:stylesheet")
 
 
         'ParsView
@@ -169,7 +169,7 @@ Friend Class clsXsl
           param.text = PWUtil4.clsRegistry.GetSettingExt(PathPrintSettings, "Settings\Print", "PrintUnitList", "1")
 
           'add DTMStyleForCompleteDocument Node from FDT-Transmit to the stylesheet
-          xslsnode = CType(xslign.DomObj, MSXML2.IXMLDOMDocument2).selectSingleNode("/xsl:stylesheet/xsl:template[@match='fdtd:FDT/fdtd:DTMStyleForCompleteDocument']")
+          xslsnode = CType(xsldoc.DomObj, MSXML2.IXMLDOMDocument2).selectSingleNode("/xsl:stylesheet/xsl:template[@match='fdtd:FDT/fdtd:DTMStyleForCompleteDocument']")
           ' NodeList is the child list read during the first scan. It is set only when fdtstyle is
           ' True, which this branch guarantees. Its children other than a stylesheet go into the
           ' template matching DTMStyleForCompleteDocument, and that template must exist in
