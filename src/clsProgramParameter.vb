@@ -169,9 +169,9 @@ Friend Class clsProgramParameterDiagnosisScan
     Inherits clsProgramParameter
 
     Public Sub New()
-        ' CInt keeps the default an Integer, so registry text is read back through CInt. The
-        ' registry entry name differs from Name.
-        MyBase.New("DiagnosisScanTimeout", CInt(120000), "DeviceStateScanTimeout")
+        ' The default is an Integer, so registry text is read back through CInt. The registry
+        ' entry name differs from Name.
+        MyBase.New("DiagnosisScanTimeout", CDIAGNOSIS_SCAN_MAX_TIMEOUT_DEFAULT, "DeviceStateScanTimeout")
     End Sub
 
 End Class

@@ -38,7 +38,7 @@ Partial Friend Class frmMain
         m_TrackingProjNodeSuspended = False
         m_bTabbedMDI = True
         m_OnInitializedFinishedCalled = False
-        m_CurrentErrorIcon = 0
+        m_CurrentErrorIcon = CSTATUSICON_EMPTY
         m_InstanceCommunicationWindow = Nothing
         m_DiagnosisScanProgressCtrl = Nothing
         m_DiagnosisScanProgressFrm = Nothing

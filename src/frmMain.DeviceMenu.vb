@@ -137,7 +137,7 @@ Partial Friend Class frmMain
             Else
                 supportedFlag = False
             End If
-            menuitem = New ToolStripMenuItem(m_MenuReadDeviceStr, imgIcons16.Images(5))
+            menuitem = New ToolStripMenuItem(m_MenuReadDeviceStr, imgIcons16.Images(C_IMAGEINDEX_READDEVICE))
             With menuitem
                 .Tag = ID_READDEVICE
                 .Enabled = supportedFlag And m_UserRoleFlag(1)
@@ -150,7 +150,7 @@ Partial Friend Class frmMain
             Else
                 supportedFlag = False
             End If
-            menuitem = New ToolStripMenuItem(m_MenuWriteDeviceStr, imgIcons16.Images(6))
+            menuitem = New ToolStripMenuItem(m_MenuWriteDeviceStr, imgIcons16.Images(C_IMAGEINDEX_WRITEDEVICE))
             With menuitem
                 .Tag = ID_WRITEDEVICE
                 .Enabled = supportedFlag And m_UserRoleFlag(2)
@@ -354,7 +354,7 @@ Partial Friend Class frmMain
 
 
             supportedFlag = True
-            menuitem = New ToolStripMenuItem(m_MenuWritefileStr, imgIcons16.Images(7))
+            menuitem = New ToolStripMenuItem(m_MenuWritefileStr, imgIcons16.Images(C_IMAGEINDEX_SAVEFILE))
             With menuitem
                 .Tag = ID_WRITEFILE
                 .Enabled = supportedFlag And m_UserRoleFlag(2) And (Not difbegin)
@@ -398,7 +398,7 @@ Partial Friend Class frmMain
                 supportedFlag = False
             End If
         End If
-        menuitem = New ToolStripMenuItem(m_MenuAddStr, imgIcons16.Images(10))
+        menuitem = New ToolStripMenuItem(m_MenuAddStr, imgIcons16.Images(C_IMAGEINDEX_ADDDEVICE))
         With menuitem
             .Tag = ID_ADD
             .Enabled = supportedFlag And m_UserRoleFlag(3)

@@ -318,9 +318,9 @@ Partial Friend Class frmMain
 
             ' Image 3 marks changes since the last save; image 0 marks the state of the last save.
             If changed Then
-                stiChangedState.Image = imgStatusbar.Images(3)
+                stiChangedState.Image = imgStatusbar.Images(CSTATUSICON_CHANGED)
             Else
-                stiChangedState.Image = imgStatusbar.Images(0)
+                stiChangedState.Image = imgStatusbar.Images(CSTATUSICON_EMPTY)
             End If
 
             TraceOut()

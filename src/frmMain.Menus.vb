@@ -324,11 +324,11 @@ Partial Friend Class frmMain
         stripStatus.Visible = ProgramParameterShowStatusbar.Value
         mnView.DropDownItems.Add(mnStatusBar)
 
-        mnProjectWindow = New ToolStripMenuItem("&Projektfenster", imgIcons16.Images(8), AddressOf mnProjectWindow_Click, System.Windows.Forms.Keys.F2)
+        mnProjectWindow = New ToolStripMenuItem("&Projektfenster", imgIcons16.Images(C_IMAGEINDEX_PROJECT), AddressOf mnProjectWindow_Click, System.Windows.Forms.Keys.F2)
         AddMenu("mnProjectWindow", mnProjectWindow)
         mnView.DropDownItems.Add(mnProjectWindow)
 
-        mnCatalogue = New ToolStripMenuItem("&Gerätekatalog", imgIcons16.Images(9), AddressOf mnCatalogue_Click, System.Windows.Forms.Keys.F3)
+        mnCatalogue = New ToolStripMenuItem("&Gerätekatalog", imgIcons16.Images(C_IMAGEINDEX_DEVICECAT), AddressOf mnCatalogue_Click, System.Windows.Forms.Keys.F3)
         AddMenu("mnCatalogue", mnCatalogue)
         mnView.DropDownItems.Add(mnCatalogue)
 
@@ -460,12 +460,12 @@ Partial Friend Class frmMain
 
         mnProject.DropDownItems.Add(New ToolStripSeparator)
 
-        mnPrint = New ToolStripMenuItem("&" & m_Language.GetString("mnPrint"), imgIcons16.Images(3), AddressOf mnPrint_Click, System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.P)
+        mnPrint = New ToolStripMenuItem("&" & m_Language.GetString("mnPrint"), imgIcons16.Images(C_IMAGEINDEX_PRINT), AddressOf mnPrint_Click, System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.P)
         AddMenu("mnPrint", mnPrint)
         mnPrint.Enabled = True
         mnProject.DropDownItems.Add(mnPrint)
 
-        mnProfile = New ToolStripMenuItem("&" & m_Language.GetString("mnProfile"), imgIcons16.Images(16))
+        mnProfile = New ToolStripMenuItem("&" & m_Language.GetString("mnProfile"), imgIcons16.Images(C_IMAGEINDEX_PROFILE))
         AddMenu("mnProfile", mnProfile)
         mnProfile.Enabled = True
         mnProject.DropDownItems.Add(mnProfile)

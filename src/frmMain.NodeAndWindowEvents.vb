@@ -340,9 +340,9 @@ Partial Friend Class frmMain
                 ' The status bar image shows image 2 while unacknowledged errors remain and image
                 ' 1 when none are left.
                 If PWBOError.ErrorCount > 0 Then
-                    stiError.Image = imgStatusbar.Images(2)
+                    stiError.Image = imgStatusbar.Images(CSTATUSICON_ERROR_ACTIVE)
                 Else
-                    stiError.Image = imgStatusbar.Images(1)
+                    stiError.Image = imgStatusbar.Images(CSTATUSICON_ERROR_INACTIVE)
                 End If
                 SetErrorTooltip()
             End If
@@ -375,7 +375,7 @@ Partial Friend Class frmMain
             ' if MainWindow is loading or has been unloaded, do not continue!
             If Not Me.Disposing And Not Me.IsDisposed Then
                 timError.Enabled = False
-                stiError.Image = imgStatusbar.Images(1)
+                stiError.Image = imgStatusbar.Images(CSTATUSICON_ERROR_INACTIVE)
                 SetErrorTooltip()
             End If
             TraceOut()

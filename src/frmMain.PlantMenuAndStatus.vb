@@ -309,10 +309,10 @@ Partial Friend Class frmMain
 
     Try
 
-      If m_CurrentErrorIcon = 2 Then
-        m_CurrentErrorIcon = 0
+      If m_CurrentErrorIcon = CSTATUSICON_ERROR_ACTIVE Then
+        m_CurrentErrorIcon = CSTATUSICON_EMPTY
       Else
-        m_CurrentErrorIcon = 2
+        m_CurrentErrorIcon = CSTATUSICON_ERROR_ACTIVE
       End If
 
       stiError.Image = imgStatusbar.Images(m_CurrentErrorIcon)

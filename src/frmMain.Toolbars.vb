@@ -189,8 +189,8 @@ Partial Friend Class frmMain
     stiConnectState.Image = imgConnectState.Images(1)
     ' These indexes into imgStatusbar and imgConnectState are fixed positions, so the image lists
     ' must keep this order.
-    stiChangedState.Image = imgStatusbar.Images(0)
-    stiError.Image = imgStatusbar.Images(1)
+    stiChangedState.Image = imgStatusbar.Images(CSTATUSICON_EMPTY)
+    stiError.Image = imgStatusbar.Images(CSTATUSICON_ERROR_INACTIVE)
 
   End Sub
 
@@ -287,28 +287,28 @@ Partial Friend Class frmMain
     m_MainToolbarName = modToolStrip.BuildUniqueName("{D68A3662-A219-4166-856C-E582C163819E}", PWID.QuaneVelEnumMenuTyp.MNT_TOOLBAR_PROJECT, "")
 
     ' Create the 'New File' button
-    ToolbarItemNew = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(0), New System.EventHandler(AddressOf mnNew_Click))
+    ToolbarItemNew = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(C_IMAGEINDEX_NEW), New System.EventHandler(AddressOf mnNew_Click))
     ToolbarItemNew.ToolTipText = "Neues Projekt erzeugen"
     AddButton("ToolbarItemNew", ToolbarItemNew)
     ToolbarItemNew.Enabled = m_UserRoleFlag(PWID.QuaneVelEnumUserroles.Administrator)
     tbProject.Items.Add(ToolbarItemNew)
 
     ' Create the 'Open' button
-    ToolbarItemOpen = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(1), New System.EventHandler(AddressOf mnOpen_Click))
+    ToolbarItemOpen = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(C_IMAGEINDEX_OPEN), New System.EventHandler(AddressOf mnOpen_Click))
     ToolbarItemOpen.ToolTipText = "Projekt öffnen"
     AddButton("ToolbarItemOpen", ToolbarItemOpen)
     ToolbarItemOpen.Enabled = True ' no project necessary
     tbProject.Items.Add(ToolbarItemOpen)
 
     ' Create the 'Save' button
-    ToolbarItemSave = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(2), New System.EventHandler(AddressOf mnSave_Click))
+    ToolbarItemSave = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(C_IMAGEINDEX_SAVE), New System.EventHandler(AddressOf mnSave_Click))
     ToolbarItemSave.ToolTipText = "Projekt speichern"
     AddButton("ToolbarItemSave", ToolbarItemSave)
     ToolbarItemSave.Enabled = m_UserRoleFlag(PWID.QuaneVelEnumUserroles.Administrator)
     tbProject.Items.Add(ToolbarItemSave)
 
     ' Create the Print button
-    ToolbarItemPrint = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(3), New System.EventHandler(AddressOf mnPrint_Click))
+    ToolbarItemPrint = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(C_IMAGEINDEX_PRINT), New System.EventHandler(AddressOf mnPrint_Click))
     ToolbarItemPrint.ToolTipText = "Projekt drucken"
     AddButton("ToolbarItemPrint", ToolbarItemPrint)
     ToolbarItemPrint.Enabled = True  ' no project necessary
@@ -317,7 +317,7 @@ Partial Friend Class frmMain
     tbProject.Items.Add(New System.Windows.Forms.ToolStripSeparator)
 
     ' Profile laden
-    ToolbarItemProfiles = New System.Windows.Forms.ToolStripDropDownButton("", imgIcons16.Images(16))
+    ToolbarItemProfiles = New System.Windows.Forms.ToolStripDropDownButton("", imgIcons16.Images(C_IMAGEINDEX_PROFILE))
     AddHandler ToolbarItemProfiles.DropDownOpening, AddressOf ToolbarItemProfiles_DropDownOpening
     ToolbarItemProfiles.ToolTipText = "Profil laden"
     AddButton("ToolbarItemProfiles", ToolbarItemProfiles)
@@ -395,13 +395,13 @@ Partial Friend Class frmMain
     tbView.Text = "View"
     AddToolStrip(tbView, "ToolbarView", PWID.QuaneVelEnumMenuTyp.MNT_TOOLBAR_VIEW.ToString)
 
-    ToolbarItemProject = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(8), New System.EventHandler(AddressOf mnProjectWindow_Click))
+    ToolbarItemProject = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(C_IMAGEINDEX_PROJECT), New System.EventHandler(AddressOf mnProjectWindow_Click))
     ToolbarItemProject.ToolTipText = "Projektfenster"
     AddButton("ToolbarItemProject", ToolbarItemProject)
     tbView.Items.Add(ToolbarItemProject)
 
     ' Device Catalogue 
-    ToolbarItemDeviceCatalogue = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(9), New System.EventHandler(AddressOf mnCatalogue_Click))
+    ToolbarItemDeviceCatalogue = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(C_IMAGEINDEX_DEVICECAT), New System.EventHandler(AddressOf mnCatalogue_Click))
     ToolbarItemDeviceCatalogue.ToolTipText = "Gerätekatalog"
     AddButton("ToolbarItemDeviceCatalogue", ToolbarItemDeviceCatalogue)
     tbView.Items.Add(ToolbarItemDeviceCatalogue)
@@ -427,21 +427,21 @@ Partial Friend Class frmMain
     AddToolStrip(tbDevice, "ToolbarDevice", PWID.QuaneVelEnumMenuTyp.MNT_TOOLBAR_DEVICE.ToString)
 
     ' Create the parameterize button
-    ToolbarItemParameter = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(4), New System.EventHandler(AddressOf mnDeviceEdit_Click))
+    ToolbarItemParameter = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(C_IMAGEINDEX_PARAMETER), New System.EventHandler(AddressOf mnDeviceEdit_Click))
     ToolbarItemParameter.ToolTipText = "Gerätedaten bearbeiten"
     AddButton("ToolbarItemParameter", ToolbarItemParameter)
     ToolbarItemParameter.Enabled = False
     tbDevice.Items.Add(ToolbarItemParameter)
 
     ' Create the 'Read from Device' button
-    ToolbarItemReaddevice = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(5), New System.EventHandler(AddressOf mnDeviceUpload_Click))
+    ToolbarItemReaddevice = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(C_IMAGEINDEX_READDEVICE), New System.EventHandler(AddressOf mnDeviceUpload_Click))
     ToolbarItemReaddevice.ToolTipText = "Daten aus Gerät lesen"
     AddButton("ToolbarItemReaddevice", ToolbarItemReaddevice)
     ToolbarItemReaddevice.Enabled = False
     tbDevice.Items.Add(ToolbarItemReaddevice)
 
     ' Create the 'Write to Device' button
-    ToolbarItemWritedevice = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(6), New System.EventHandler(AddressOf mnDeviceDownload_Click))
+    ToolbarItemWritedevice = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(C_IMAGEINDEX_WRITEDEVICE), New System.EventHandler(AddressOf mnDeviceDownload_Click))
     ToolbarItemWritedevice.ToolTipText = "Daten in Gerät schreiben"
     AddButton("ToolbarItemWritedevice", ToolbarItemWritedevice)
     ToolbarItemWritedevice.Enabled = False
@@ -449,7 +449,7 @@ Partial Friend Class frmMain
 
 
     ' Create the 'Write to File' button
-    ToolbarItemSaveFile = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(7), New System.EventHandler(AddressOf mnDeviceWriteToFile_Click))
+    ToolbarItemSaveFile = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(C_IMAGEINDEX_SAVEFILE), New System.EventHandler(AddressOf mnDeviceWriteToFile_Click))
     ToolbarItemSaveFile.ToolTipText = "Gerätedaten in Datei schreiben"
     AddButton("ToolbarItemSaveFile", ToolbarItemSaveFile)
     ToolbarItemSaveFile.Enabled = False
@@ -459,7 +459,7 @@ Partial Friend Class frmMain
     tbDevice.Items.Add(New System.Windows.Forms.ToolStripSeparator)
 
     ' Add Device to Project 
-    ProjToolbarItemAdd = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(10), New System.EventHandler(AddressOf mnProjAdd_Click))
+    ProjToolbarItemAdd = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(C_IMAGEINDEX_ADDDEVICE), New System.EventHandler(AddressOf mnProjAdd_Click))
     ProjToolbarItemAdd.ToolTipText = "Gerät hinzufügen"
     AddButton("ProjToolbarItemAdd", ProjToolbarItemAdd)
     ProjToolbarItemAdd.Enabled = False
@@ -791,7 +791,7 @@ Partial Friend Class frmMain
 
     ' ==========================================================
     ' Create the 'New' menu item
-    mnNew = New System.Windows.Forms.ToolStripMenuItem("&Neu", imgIcons16.Images(0), New System.EventHandler(AddressOf mnNew_Click), System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.N)
+    mnNew = New System.Windows.Forms.ToolStripMenuItem("&Neu", imgIcons16.Images(C_IMAGEINDEX_NEW), New System.EventHandler(AddressOf mnNew_Click), System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.N)
     AddMenu("mnNew", mnNew)
     ' New and Save need the Administrator role flag. Save As and Save Template below need the
     ' Operator flag.
@@ -801,7 +801,7 @@ Partial Friend Class frmMain
 
     ' ==========================================================
     ' Create the 'Open' menu item
-    mnOpen = New System.Windows.Forms.ToolStripMenuItem("&Öffnen", imgIcons16.Images(1), New System.EventHandler(AddressOf mnOpen_Click), System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.O)
+    mnOpen = New System.Windows.Forms.ToolStripMenuItem("&Öffnen", imgIcons16.Images(C_IMAGEINDEX_OPEN), New System.EventHandler(AddressOf mnOpen_Click), System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.O)
     AddMenu("mnOpen", mnOpen)
     mnOpen.Enabled = True
     mnFile.DropDownItems.Add(mnOpen)
@@ -827,7 +827,7 @@ Partial Friend Class frmMain
 
     ' ==========================================================
     ' Create the 'Save' menu item
-    mnSave = New System.Windows.Forms.ToolStripMenuItem("&Speichern", imgIcons16.Images(2), New System.EventHandler(AddressOf mnSave_Click), System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.S)
+    mnSave = New System.Windows.Forms.ToolStripMenuItem("&Speichern", imgIcons16.Images(C_IMAGEINDEX_SAVE), New System.EventHandler(AddressOf mnSave_Click), System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.S)
     AddMenu("mnSave", mnSave)
     mnSave.Enabled = m_UserRoleFlag(PWID.QuaneVelEnumUserroles.Administrator)
     mnFile.DropDownItems.Add(mnSave)
