@@ -398,7 +398,7 @@ Public Class clsProfile
                     pXMLDoc.Load(sPath)
                     LoadTabbedLayout = True
                 Catch ex As Exception
-                    ShowMessage(20, 0, 0, "")
+                    ShowMessage(MSG_CANT_LOAD_MDI_LAYOUT, QuaneVelEnumMessageTypes.OK, 0, "")
                 End Try
                 ' The file is parsed here only to check PWTabbedData. The container then reads the
                 ' same file itself.
@@ -415,7 +415,7 @@ Public Class clsProfile
                         ' call.
                         MainForm.TabbedMDIContainer.LoadConfigFromFile(sPath)
                     Catch ex As Exception
-                        ShowMessage(20, 0, 0, "")
+                        ShowMessage(MSG_CANT_LOAD_MDI_LAYOUT, QuaneVelEnumMessageTypes.OK, 0, "")
                         LoadTabbedLayout = False
                     End Try
                 End If
@@ -738,7 +738,7 @@ Public Class clsProfile
                     pXMLDoc.Load(sPath)
                     LoadDockingLayout = True
                 Catch ex As Exception
-                    ShowMessage(21, 0, 0, "")
+                    ShowMessage(MSG_CANT_LOAD_DOCKING_LAYOUT, QuaneVelEnumMessageTypes.OK, 0, "")
                 End Try
                 If LoadDockingLayout Then
                     Nodes = pXMLDoc.GetElementsByTagName(CDOCKDATANODE)
@@ -769,7 +769,7 @@ Public Class clsProfile
                     Catch ex As Exception
                         ' A failure here is reported, but the result stays True because the
                         ' windows were already opened.
-                        ShowMessage(21, 0, 0, "")
+                        ShowMessage(MSG_CANT_LOAD_DOCKING_LAYOUT, QuaneVelEnumMessageTypes.OK, 0, "")
                     End Try
                 End If
             End If
@@ -963,7 +963,7 @@ Public Class clsProfile
                     pXMLDoc.Load(sPath)
                     LoadClassicMDILayout = True
                 Catch ex As Exception
-                    ShowMessage(20, 0, 0, "")
+                    ShowMessage(MSG_CANT_LOAD_MDI_LAYOUT, QuaneVelEnumMessageTypes.OK, 0, "")
                 End Try
                 If LoadClassicMDILayout Then
                     Nodes = pXMLDoc.GetElementsByTagName(CCLASSICMDICONFIGNODE)
@@ -1338,7 +1338,7 @@ Public Class clsProfile
                     End If
                     Return True 'No ToolStrips Node - Should only happen once after migration
                 Else
-                    ShowMessage(28, 0, 0, "")
+                    ShowMessage(MSG_CANT_LOAD_TOOL_STRIPS_LAYOUT, QuaneVelEnumMessageTypes.OK, 0, "")
                 End If
             End If
             ' A missing file also returns False, so the caller keeps its default tool strip

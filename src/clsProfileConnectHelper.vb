@@ -81,11 +81,11 @@ Public Class clsProfileConnectHelper
                             StartAction = True
                         End If
                     Else
-                        ShowMessage(19, 64, 0, "")
+                        ShowMessage(MSG_CANNOT_START_CONNECT_DTMS, QuaneVelEnumMessageTypes.Information, 0, "")
                     End If
                 End If
             Else
-                ShowMessage(19, 64, 0, "")
+                ShowMessage(MSG_CANNOT_START_CONNECT_DTMS, QuaneVelEnumMessageTypes.Information, 0, "")
             End If
 
             ' Every path that does not start processing still reports OnEndAction with False. This
@@ -314,7 +314,7 @@ Public Class clsProfileConnectHelper
             CType(PWBO.Project, PWID.IQuaneVelProject3).RemoveEventSink3(Me)
 
             If m_bFailed Then
-                ShowMessage(22, 0, 0, "")
+                ShowMessage(MSG_CONNECT_DTMS_FAILED, QuaneVelEnumMessageTypes.OK, 0, "")
             End If
 
             m_ActionEvents.OnEndAction(m_ActionRefId, Not m_Cancel)

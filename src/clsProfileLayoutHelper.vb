@@ -61,11 +61,11 @@ Partial Public Class clsProfileLayoutHelper
                         ProcessAction()
                         StartAction = True
                     Else
-                        ShowMessage(18, 64, 0, "")
+                        ShowMessage(MSG_CANNOT_START_LAYOUT_LOAD, QuaneVelEnumMessageTypes.Information, 0, "")
                     End If
                 End If
             Else
-                ShowMessage(18, 64, 0, "")
+                ShowMessage(MSG_CANNOT_START_LAYOUT_LOAD, QuaneVelEnumMessageTypes.Information, 0, "")
             End If
 
             If Not StartAction Then
@@ -226,7 +226,7 @@ Partial Public Class clsProfileLayoutHelper
             TraceIn()
 
             If m_bFailed Then
-                ShowMessage(23, 0, 0, "")
+                ShowMessage(MSG_LAYOUT_LOAD_FAILED, QuaneVelEnumMessageTypes.OK, 0, "")
             End If
             m_ActionEvents.OnEndAction(m_ActionRefId, Not m_Cancel)
             m_ActionEvents = Nothing

@@ -82,7 +82,7 @@ Public Class frmAsyncAction
             Dim MsgEx_Aux1 As Long
             Dim answer As PWID.QuaneVelEnumMessageReturn
 
-            MsgEx_RefID = 25
+            MsgEx_RefID = MSG_CANCEL_ACTION
             MsgEx_MessageType = PWID.QuaneVelEnumMessageTypes.bVbYesNo
             MsgEx_Aux1 = 0
             answer = ShowMessage(MsgEx_RefID, MsgEx_MessageType, MsgEx_Aux1, Me.Text)

@@ -39,7 +39,7 @@ Friend Class frmNewModule
             ' A parent whose catalogue object supports no protocol gets a message, and the dialog
             ' is never shown.
             If m_ParentNode.CatalogueObject.SupportedProtocols.Count = 0 Then
-                ShowMessage(2, QuaneVelEnumMessageTypes.Information, 0, m_ParentNode.Caption)
+                ShowMessage(MSG_NO_CHILDS_AVAILABLE, QuaneVelEnumMessageTypes.Information, 0, m_ParentNode.Caption)
                 Return Nothing
             End If
 		End If

@@ -42,7 +42,7 @@ Friend Module modAddins
             ' failure is not reported again while it stays disabled.
             If state = CPWADDIN_ENABLE Then
                 Dim addinname As String
-                Dim sender As Short = 7
+                Dim sender As Short = MSG_ADDIN_DISABLE
                 Dim typ As PWID.QuaneVelEnumMessageTypes = PWID.QuaneVelEnumMessageTypes.Information
                 Dim maxduration As Long = 0
 

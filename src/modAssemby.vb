@@ -79,7 +79,7 @@ Friend Module modAssemby
         objpath = Replace(objpath, "$(QuaneVelPath)", modGlobalVariables.QuaneVel.Path, 1, -1, CompareMethod.Binary)
         If objpath = "" And srcobj Is Nothing Then
             If Not clsFile.FileExist(objpath) Then
-                sender = 3
+                sender = ERR_OBJ_NOT_FOUND
                 typ = PWID.QuaneVelEnumMessageTypes.Information
                 maxduration = 0
                 msgtext = msgstr & "|" & objpath
@@ -92,7 +92,7 @@ Friend Module modAssemby
             Try
                 addinass = System.Reflection.Assembly.LoadFrom(objpath)
             Catch exp As Exception
-                sender = 4
+                sender = ERR_OBJ_LOAD
                 typ = PWID.QuaneVelEnumMessageTypes.Information
                 maxduration = 0
 
@@ -126,7 +126,7 @@ Friend Module modAssemby
             Next classtype
 
             If obj Is Nothing Then
-                sender = 4
+                sender = ERR_OBJ_LOAD
                 typ = PWID.QuaneVelEnumMessageTypes.Information
                 maxduration = 0
                 msgtext = msgstr & "|" & objpath & "|" & "NO PWBO object available in DLL"
@@ -145,7 +145,7 @@ Friend Module modAssemby
                 ' CreateInstance gives Nothing for an unknown type name, which is reported
                 ' separately from exceptions thrown while creating.
                 If obj Is Nothing Then
-                    sender = 4
+                    sender = ERR_OBJ_LOAD
                     typ = PWID.QuaneVelEnumMessageTypes.Information
                     maxduration = 0
 
@@ -155,7 +155,7 @@ Friend Module modAssemby
                     Exit Function
                 End If
             Catch exp As Exception
-                sender = 4
+                sender = ERR_OBJ_LOAD
                 typ = PWID.QuaneVelEnumMessageTypes.Information
                 maxduration = 0
 
@@ -179,7 +179,7 @@ Friend Module modAssemby
                 descriptortype = modGlobalVariables.PWPO.GetType().GetInterface("IQuaneVelDescriptor")
 
                 If Not descriptortype.Assembly.FullName = interfacetype.Assembly.FullName Then
-                    sender = 6
+                    sender = ERR_OBJ_DOES_NOT_SUPPORT_PWID
                     typ = PWID.QuaneVelEnumMessageTypes.Information
                     maxduration = 0
                     Call ShowMessage(sender, typ, maxduration, msgstr)

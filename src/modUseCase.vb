@@ -34,7 +34,7 @@ Module modUseCase
         If verbose Then
             Dim msgret As QuaneVelEnumMessageReturn
             '---- Delete node "" ?
-            msgret = ShowMessage(13, QuaneVelEnumMessageTypes.cintMT_OKCancel, , node.Caption)
+            msgret = ShowMessage(MSG_REMOVE_PLANTNODE, QuaneVelEnumMessageTypes.cintMT_OKCancel, , node.Caption)
             If msgret = QuaneVelEnumMessageReturn.cintMR_Cancel Then Exit Sub
         End If
         PWBO3.Plant.RemovePlantNode(node, clsGuid.GetGuid)
@@ -46,7 +46,7 @@ Module modUseCase
         If verbose Then
             Dim msgret As QuaneVelEnumMessageReturn
             '---- Delete node "" ?
-            msgret = ShowMessage(15, QuaneVelEnumMessageTypes.cintMT_OKCancel, , node.Caption)
+            msgret = ShowMessage(MSG_REMOVE_PLANTICON, QuaneVelEnumMessageTypes.cintMT_OKCancel, , node.Caption)
             If msgret = QuaneVelEnumMessageReturn.cintMR_Cancel Then Exit Sub
         End If
         ' Only the icon is removed; the node stays.
@@ -503,10 +503,10 @@ Module modUseCase
         ' the node whatever its online state.
         If verbose Then
             ' Delete node ""?
-            If ShowMessage(9, QuaneVelEnumMessageTypes.cintMT_OKCancel, , node.Caption) = QuaneVelEnumMessageReturn.cintMR_Cancel Then
+            If ShowMessage(MSG_REMOVE_MODULE, QuaneVelEnumMessageTypes.cintMT_OKCancel, , node.Caption) = QuaneVelEnumMessageReturn.cintMR_Cancel Then
                 Exit Sub
             ElseIf node.OnlineState = QuaneVelEnumNodeOnlineState.cintOS_Connected Or node.OnlineState = QuaneVelEnumNodeOnlineState.cintOS_Connecting Then
-                ShowMessage(10, QuaneVelEnumMessageTypes.cintMT_OK)
+                ShowMessage(MSG_DELETE_NOT_POSSIBLE_CONNECT, QuaneVelEnumMessageTypes.cintMT_OK)
                 Exit Sub
             End If
         End If
@@ -533,7 +533,7 @@ Module modUseCase
                 Next
                 If verbose Then
                     ' Daten herunterladen ""?
-                    If ShowMessage(26, QuaneVelEnumMessageTypes.cintMT_OKCancel, , node.Caption) = QuaneVelEnumMessageReturn.cintMR_Cancel Then
+                    If ShowMessage(MSG_DOWNLOAD_MODULE, QuaneVelEnumMessageTypes.cintMT_OKCancel, , node.Caption) = QuaneVelEnumMessageReturn.cintMR_Cancel Then
                         Exit Sub
                     End If
                 End If
@@ -667,7 +667,7 @@ Module modUseCase
 
             'Show error message (only one diagnosis scan can be run parallel at time)
             ' A diagnosis check but another diagnosis scan is active
-            ShowMessage(27, QuaneVelEnumMessageTypes.cintMT_OK)
+            ShowMessage(MSG_DIAGNOSIS_SCAN_ACTIVE, QuaneVelEnumMessageTypes.cintMT_OK)
         End If
 
         CheckIfDiagnosisScanIsActive = returnCode
