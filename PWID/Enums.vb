@@ -3,33 +3,22 @@ Namespace PWID
     ' Flag set of a message box: buttons (bits 0-5), icon (16-64), default button (256, 512), options.
     Public Enum QuaneVelEnumMessageTypes
         OK = 0
-        MB_OK = 0
-        cintMT_OK = 0
-        MsgDisplay = 0
-        cintMT_OKCancel = 1
+        OKCancel = 1
         YesNo = 4
-        bVbYesNo = 4
-        QuaneVelEnumMessageTypesYesNo = 4
-        pectrlClass = 16
+        Critical = 16
         Question = 32
         MsgTypeErrorOrWarning = 48
         Information = 64
-        MB_ICONINFORMATION = 64
-        pwmtInformation = 64
     End Enum
 
     Public Enum QuaneVelEnumMessageReturn
         MessageOK = 1
         MessageCancel = 2
-        cintMR_Cancel = 2
         MessageAbort = 3
         MessageRetry = 4
         MessageIgnore = 5
         MessageYes = 6
-        vbYes = 6
-        QuaneVelEnumMessageReturnYes = 6
         MessageNo = 7
-        No = 7
     End Enum
 
     Public Enum QuaneVelEnumMenuTyp

@@ -173,7 +173,7 @@ Public Class clsAddinWrapper
             ret = True
         Else
             If Not forceunload Then
-                ShowMessage(MSG_UNLOAD_ADDIN_NOT_POSSIBLE, QuaneVelEnumMessageTypes.MsgTypeErrorOrWarning Or QuaneVelEnumMessageTypes.MsgDisplay, 0, "")
+                ShowMessage(MSG_UNLOAD_ADDIN_NOT_POSSIBLE, QuaneVelEnumMessageTypes.MsgTypeErrorOrWarning Or QuaneVelEnumMessageTypes.OK, 0, "")
             End If
         End If
 

@@ -49,7 +49,7 @@ Friend Class clsDomXml
                         XmlSchemas.add("x-schema:" & .parseError.url, QuaneVel.XMLSchemaPath & .parseError.url)
                         
                         ' show user that xsd file was not found
-                        If Err.Number <> 0 Then ShowMessage(MSG_XMLSCHEMA_NOT_FOUND, QuaneVelEnumMessageTypes.pectrlClass, 0, QuaneVel.XMLSchemaPath & .parseError.url)
+                        If Err.Number <> 0 Then ShowMessage(MSG_XMLSCHEMA_NOT_FOUND, QuaneVelEnumMessageTypes.Critical, 0, QuaneVel.XMLSchemaPath & .parseError.url)
                         On Error GoTo 0
                         
                         ' update target namespace and try again

@@ -1235,7 +1235,7 @@ Public Class clsPWPO
             ' The message appears only when no id came back and uiresult is False as well.
             If Not uiresult Then
               ShowMessage(modMessage.MessageID.no_gui_available, _
-              PWID.QuaneVelEnumMessageTypes.MB_OK Or PWID.QuaneVelEnumMessageTypes.MB_ICONINFORMATION, _
+              PWID.QuaneVelEnumMessageTypes.OK Or PWID.QuaneVelEnumMessageTypes.Information, _
               0, projectnode.Caption)
             End If
           End If
@@ -1244,7 +1244,7 @@ Public Class clsPWPO
 
           If result = "" Then
             ShowMessage(modMessage.MessageID.no_gui_available, _
-            PWID.QuaneVelEnumMessageTypes.MB_OK Or PWID.QuaneVelEnumMessageTypes.MB_ICONINFORMATION, _
+            PWID.QuaneVelEnumMessageTypes.OK Or PWID.QuaneVelEnumMessageTypes.Information, _
             0, projectnode.Caption)
           End If
         End If
@@ -1344,7 +1344,7 @@ Public Class clsPWPO
         ' The message is shown only on success, but the event is forwarded to subscribers in both
         ' cases.
         If e.Success = QuaneVelEnumSuccess.Succeeded Then
-          ShowMessage(modMessage.MessageID.device_replace_success, QuaneVelEnumMessageTypes.MB_ICONINFORMATION Or QuaneVelEnumMessageTypes.MB_OK, 0, e.ErrorReason)
+          ShowMessage(modMessage.MessageID.device_replace_success, QuaneVelEnumMessageTypes.Information Or QuaneVelEnumMessageTypes.OK, 0, e.ErrorReason)
         End If
         RaiseEvent OnExchangeProjectNode(Me, e)
       End If

@@ -83,10 +83,10 @@ Public Class frmAsyncAction
             Dim answer As PWID.QuaneVelEnumMessageReturn
 
             MsgEx_RefID = MSG_CANCEL_ACTION
-            MsgEx_MessageType = PWID.QuaneVelEnumMessageTypes.bVbYesNo
+            MsgEx_MessageType = PWID.QuaneVelEnumMessageTypes.YesNo
             MsgEx_Aux1 = 0
             answer = ShowMessage(MsgEx_RefID, MsgEx_MessageType, MsgEx_Aux1, Me.Text)
-            If answer = PWID.QuaneVelEnumMessageReturn.vbYes Then
+            If answer = PWID.QuaneVelEnumMessageReturn.MessageYes Then
                 Dim ap As PWID.IQuaneVelAsyncActionProvider
                 ap = m_ProviderCol.Item(m_ActiveIndex)
                 If Not ap Is Nothing Then

@@ -289,7 +289,7 @@ Friend Class frmDeviceCatalogue
 			TraceIn()
 			Dim idKey As Short = 1
 			' The catalogue is rescanned only when the user answers Yes to message 1.
-			If ShowMessage(idKey, QuaneVelEnumMessageTypes.QuaneVelEnumMessageTypesYesNo, 0, "") = QuaneVelEnumMessageReturn.QuaneVelEnumMessageReturnYes Then
+			If ShowMessage(idKey, QuaneVelEnumMessageTypes.YesNo, 0, "") = QuaneVelEnumMessageReturn.MessageYes Then
 				Call PWBOAction.ScanDeviceCatalogue()
 			End If
 			TraceOut(Nothing)

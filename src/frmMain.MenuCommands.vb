@@ -540,7 +540,7 @@ Partial Friend Class frmMain
                 If pv.htmlhelplink <> "" Then
                     frmHelpInfo.ShowDialog(pv)
                 Else
-                    ShowMessage(MSG_NOHELP_INSTALLED, QuaneVelEnumMessageTypes.pwmtInformation, 0, "") 'Information fehlt
+                    ShowMessage(MSG_NOHELP_INSTALLED, QuaneVelEnumMessageTypes.Information, 0, "") 'Information fehlt
                 End If
             End If
             TraceOut()

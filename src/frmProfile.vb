@@ -112,7 +112,7 @@ Friend Class frmProfile
                         If String.Compare(Item.Text, txtEditProfile.Text, True) = 0 Then
                             Dim Question As String = String.Format(m_Language.GetString("replaceProfileMsg", "Möchten Sie existierendes Profil '{0}' ersetzen?"), Item.Text)
                             Dim Title As String = m_Language.GetString("replaceProfileTitle", "Profil ersetzen")
-                            If PWPO.ShowMessageBox(ProfileCol, Question, Title, PWID.QuaneVelEnumMessageTypes.YesNo Or PWID.QuaneVelEnumMessageTypes.Question) = PWID.QuaneVelEnumMessageReturn.No Then
+                            If PWPO.ShowMessageBox(ProfileCol, Question, Title, PWID.QuaneVelEnumMessageTypes.YesNo Or PWID.QuaneVelEnumMessageTypes.Question) = PWID.QuaneVelEnumMessageReturn.MessageNo Then
                                 ' Answering No leaves the dialog open with m_bResult still False.
                                 Exit Sub
                             End If

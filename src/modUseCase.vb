@@ -34,8 +34,8 @@ Module modUseCase
         If verbose Then
             Dim msgret As QuaneVelEnumMessageReturn
             '---- Delete node "" ?
-            msgret = ShowMessage(MSG_REMOVE_PLANTNODE, QuaneVelEnumMessageTypes.cintMT_OKCancel, , node.Caption)
-            If msgret = QuaneVelEnumMessageReturn.cintMR_Cancel Then Exit Sub
+            msgret = ShowMessage(MSG_REMOVE_PLANTNODE, QuaneVelEnumMessageTypes.OKCancel, , node.Caption)
+            If msgret = QuaneVelEnumMessageReturn.MessageCancel Then Exit Sub
         End If
         PWBO3.Plant.RemovePlantNode(node, clsGuid.GetGuid)
     End Sub
@@ -46,8 +46,8 @@ Module modUseCase
         If verbose Then
             Dim msgret As QuaneVelEnumMessageReturn
             '---- Delete node "" ?
-            msgret = ShowMessage(MSG_REMOVE_PLANTICON, QuaneVelEnumMessageTypes.cintMT_OKCancel, , node.Caption)
-            If msgret = QuaneVelEnumMessageReturn.cintMR_Cancel Then Exit Sub
+            msgret = ShowMessage(MSG_REMOVE_PLANTICON, QuaneVelEnumMessageTypes.OKCancel, , node.Caption)
+            If msgret = QuaneVelEnumMessageReturn.MessageCancel Then Exit Sub
         End If
         ' Only the icon is removed; the node stays.
         node.Icon = Nothing
@@ -503,10 +503,10 @@ Module modUseCase
         ' the node whatever its online state.
         If verbose Then
             ' Delete node ""?
-            If ShowMessage(MSG_REMOVE_MODULE, QuaneVelEnumMessageTypes.cintMT_OKCancel, , node.Caption) = QuaneVelEnumMessageReturn.cintMR_Cancel Then
+            If ShowMessage(MSG_REMOVE_MODULE, QuaneVelEnumMessageTypes.OKCancel, , node.Caption) = QuaneVelEnumMessageReturn.MessageCancel Then
                 Exit Sub
             ElseIf node.OnlineState = QuaneVelEnumNodeOnlineState.cintOS_Connected Or node.OnlineState = QuaneVelEnumNodeOnlineState.cintOS_Connecting Then
-                ShowMessage(MSG_DELETE_NOT_POSSIBLE_CONNECT, QuaneVelEnumMessageTypes.cintMT_OK)
+                ShowMessage(MSG_DELETE_NOT_POSSIBLE_CONNECT, QuaneVelEnumMessageTypes.OK)
                 Exit Sub
             End If
         End If
@@ -533,7 +533,7 @@ Module modUseCase
                 Next
                 If verbose Then
                     ' Daten herunterladen ""?
-                    If ShowMessage(MSG_DOWNLOAD_MODULE, QuaneVelEnumMessageTypes.cintMT_OKCancel, , node.Caption) = QuaneVelEnumMessageReturn.cintMR_Cancel Then
+                    If ShowMessage(MSG_DOWNLOAD_MODULE, QuaneVelEnumMessageTypes.OKCancel, , node.Caption) = QuaneVelEnumMessageReturn.MessageCancel Then
                         Exit Sub
                     End If
                 End If
@@ -667,7 +667,7 @@ Module modUseCase
 
             'Show error message (only one diagnosis scan can be run parallel at time)
             ' A diagnosis check but another diagnosis scan is active
-            ShowMessage(MSG_DIAGNOSIS_SCAN_ACTIVE, QuaneVelEnumMessageTypes.cintMT_OK)
+            ShowMessage(MSG_DIAGNOSIS_SCAN_ACTIVE, QuaneVelEnumMessageTypes.OK)
         End If
 
         CheckIfDiagnosisScanIsActive = returnCode

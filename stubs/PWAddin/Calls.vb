@@ -33,7 +33,7 @@ Public Class InterfaceCalls
     End Function
 
     Private Sub Report(ByVal text As String)
-        UiKernel.ShowMessageBox(m_Addin, text, "Ansichten - Schnittstelle", QuaneVelEnumMessageTypes.MB_ICONINFORMATION)
+        UiKernel.ShowMessageBox(m_Addin, text, "Ansichten - Schnittstelle", QuaneVelEnumMessageTypes.Information)
     End Sub
 
     Friend Sub Run(ByVal name As String)

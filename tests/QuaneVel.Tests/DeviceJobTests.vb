@@ -107,7 +107,7 @@ Public Class DeviceJobTests
     Public Sub WritingToADeviceAsksFirstAndCancelLeavesItAlone()
         Using app As New AppSession("/SANDBOX /DEFAULTVIEW")
             Dim hart As IQuaneVelProjectNode = PWBO.Project.GetProjectNode(app.AddDevice("", 1))
-            app.Answer = QuaneVelEnumMessageReturn.cintMR_Cancel
+            app.Answer = QuaneVelEnumMessageReturn.MessageCancel
             modUseCase.DownloadDevice(hart, True)
             Assert.Single(app.Messages)
             Assert.Equal(QuaneVelEnumNodeOnlineState.NotConnected, hart.OnlineState)
