@@ -67,7 +67,6 @@ Namespace PWID
         cintUIT_DevicePrintModeless = 0
         cintUIT_Dialog = 1
         cintUIT_EditWindow = 2
-        cintUIT_PropertiesWindow = 3
         QuaneVelEnumUserinterfaceTypeProperty = 3
         PWProject = 4
         QuaneVelEnumUserinterfaceTypeCatalogue = 5
@@ -84,7 +83,6 @@ Namespace PWID
         PO = 1
         QuaneVelEnumObjectTypPaCtrl = 1
         pactwotMainWindow = 1
-        ADDIN = 2
         QuaneVelEnumObjectTypAddin = 2
         PWIDKERNEL = 3
         QuaneVelEnumObjectTypProjectNode = 4
@@ -94,14 +92,8 @@ Namespace PWID
 
     Public Enum QuaneVelEnumNodeOnlineState
         NotConnected = 0
-        pwsNodeOffline = 0
         OffThisApp = 1
         Connected = 2
-        Connect = 2
-        cintOS_Connected = 2
-        Enum_Connected = 2
-        pwsNodeOnline = 2
-        QuaneVelEnumNodeOnlineState_Online = 2
         PartlyConnect = 3
         ConnectReadOnly = 3
         cintOS_Connecting = 3
@@ -111,20 +103,10 @@ Namespace PWID
 
     Public Enum QuaneVelEnumDeviceUseCase
         QuaneVelEnumDeviceUseCaseConnect = 1
-        UseCase_Connection = 1
-        cintDUC_Communication = 1
-        EnumDeviceOnly = 1
         QuaneVelEnumDeviceUseCaseUploadDevice = 2
-        UseCase_Readfromdevice = 2
-        cintDUC_Upload = 2
-        ENUMDUUPLOAD = 2
         QuaneVelEnumDeviceUseCaseDownloadDevice = 3
-        UseCase_Param = 3
-        cintDUC_Download = 3
         QuaneVelEnumDeviceUseCaseDeleteDevice = 4
-        UseCase_Delete = 4
         QuaneVelEnumDeviceUseCaseExchangeDevice = 5
-        PWDO_USE_CASE_REPLACE = 5
         pactwucCreateProjectDevice = 6
     End Enum
 
@@ -137,7 +119,6 @@ Namespace PWID
 
     Public Enum QuaneVelEnumWindowDisplayTyp
         FactoryDefault = 0
-        cintWDT_Default = 0
         QuaneVelEnumWindowDisplayTypSizable = 1
         QuaneVelWindowDisplayAttachDialog = 2
         QuaneVelWindowDisplayAttachFormModal = 3
@@ -148,7 +129,6 @@ Namespace PWID
     Public Enum QuaneVelEnumProjectNodeTyp
         pwfProjectDevice = 0
         QuaneVelEnumProjectNodeTypPlantPart = 1
-        PROJECTNODETYP_PLANTNODE = 1
         QuaneVelEnumProjectNodeTypPlantSection = 2
     End Enum
 
@@ -163,7 +143,6 @@ Namespace PWID
 
     Public Enum QuaneVelEnumSaveMode
         ASKUSER = 0
-        SAVEMODE_USER = 0
         NoForce = 1
         eModeSaveAs = 2
         VersionMode_Login = 3
@@ -195,11 +174,9 @@ Namespace PWID
 
     Public Enum QuaneVelEnumLogTyp
         EnumLogError = 4
-        PWLOG_ERROR = 4
     End Enum
 
     Public Enum QuaneVelEnumAddinTyp
-        PWControl = 1
         QuaneVelEnumAddinTypUserInterface = 1
         QuaneVelEngineerApplication = 2
         QuaneVelCommunicationApplication = 3

@@ -189,13 +189,13 @@ Public Class clsPWPO
         'template
         If template <> "" Then
           If PWUtil4.clsFile.FileExist(template) Then
-            PWBOAction.OpenProject(template, PWID.QuaneVelEnumSaveMode.SAVEMODE_USER)
+            PWBOAction.OpenProject(template, PWID.QuaneVelEnumSaveMode.ASKUSER)
           End If
           'projfile
         Else
           If projfile <> "" Then
             If PWUtil4.clsFile.FileExist(projfile) Then
-              PWBOAction.OpenProject(projfile, PWID.QuaneVelEnumSaveMode.SAVEMODE_USER)
+              PWBOAction.OpenProject(projfile, PWID.QuaneVelEnumSaveMode.ASKUSER)
             End If
           End If
         End If
@@ -1276,7 +1276,7 @@ Public Class clsPWPO
       If result Then
         ' Only nodes whose catalogue object supports the replace use case can be exchanged;
         ' otherwise False is returned before any device is selected.
-        result = prjnod.CatalogueObject.UseCaseSupported(QuaneVelEnumDeviceUseCase.PWDO_USE_CASE_REPLACE)
+        result = prjnod.CatalogueObject.UseCaseSupported(QuaneVelEnumDeviceUseCase.QuaneVelEnumDeviceUseCaseExchangeDevice)
       End If
 
       If result Then

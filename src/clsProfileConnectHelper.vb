@@ -205,9 +205,9 @@ Public Class clsProfileConnectHelper
                         SelNode = PWBO.Project.GetProjectNode(SelElem.SourceId)
                         If Not SelNode Is Nothing Then
                             id = CType(SelNode, PWID.IQuaneVelDescriptor).id
-                            ' Only nodes that support EnumDeviceOnly are touched. A node already
+                            ' Only nodes that support connecting are touched. A node already
                             ' connected or connecting is left as it is.
-                            If SelNode.OnlineState <> PWID.QuaneVelEnumNodeOnlineState.Enum_Connected And SelNode.OnlineState <> PWID.QuaneVelEnumNodeOnlineState.Enum_Connecting And SelNode.CatalogueObject.UseCaseSupported(PWID.QuaneVelEnumDeviceUseCase.EnumDeviceOnly) And SelElem.Connected Then
+                            If SelNode.OnlineState <> PWID.QuaneVelEnumNodeOnlineState.Connected And SelNode.OnlineState <> PWID.QuaneVelEnumNodeOnlineState.Enum_Connecting And SelNode.CatalogueObject.UseCaseSupported(PWID.QuaneVelEnumDeviceUseCase.QuaneVelEnumDeviceUseCaseConnect) And SelElem.Connected Then
                                 ' Nein, also versuchen Verbindung aufzubauen, wenn das Element als verbunden gekennzeichnet ist
                                 m_Ids.Add(id, id)
                                 m_bConnecting = True
@@ -232,7 +232,7 @@ Public Class clsProfileConnectHelper
                                         Exit Sub
                                     End If
                                 End If
-                            ElseIf (SelNode.OnlineState = PWID.QuaneVelEnumNodeOnlineState.Enum_Connected Or SelNode.OnlineState = PWID.QuaneVelEnumNodeOnlineState.Enum_Connecting) And SelNode.CatalogueObject.UseCaseSupported(PWID.QuaneVelEnumDeviceUseCase.EnumDeviceOnly) And Not SelElem.Connected Then
+                            ElseIf (SelNode.OnlineState = PWID.QuaneVelEnumNodeOnlineState.Connected Or SelNode.OnlineState = PWID.QuaneVelEnumNodeOnlineState.Enum_Connecting) And SelNode.CatalogueObject.UseCaseSupported(PWID.QuaneVelEnumDeviceUseCase.QuaneVelEnumDeviceUseCaseConnect) And Not SelElem.Connected Then
                                 ' Nein, also versuchen Verbindung zu trennen, wenn das Element als getrennt gekennzeichnet ist
                                 m_bRequestInProc = True
                                 m_bResponseInProc = True

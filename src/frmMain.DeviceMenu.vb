@@ -56,7 +56,7 @@ Partial Friend Class frmMain
             difbegin = False
             ' ConnectReadOnly counts as connected, so Connect is disabled and Disconnect is
             ' enabled for it.
-            connectflag = (node.OnlineState = QuaneVelEnumNodeOnlineState.Connect) Or (node.OnlineState = QuaneVelEnumNodeOnlineState.ConnectReadOnly)
+            connectflag = (node.OnlineState = QuaneVelEnumNodeOnlineState.Connected) Or (node.OnlineState = QuaneVelEnumNodeOnlineState.ConnectReadOnly)
             plantmodeflag = node.Typ = QuaneVelEnumProjectNodeTyp.QuaneVelEnumProjectNodeTypPlantPart
             diagnoseActiveFlag = modGlobalVariables.PWBO.IsActive
         Else
@@ -620,7 +620,7 @@ Partial Friend Class frmMain
         If node Is Nothing Then
             bflg = IsAtLeastOneNodeConnected()
         Else
-            If node.OnlineState = QuaneVelEnumNodeOnlineState.Connect Or node.OnlineState = QuaneVelEnumNodeOnlineState.ConnectReadOnly Then
+            If node.OnlineState = QuaneVelEnumNodeOnlineState.Connected Or node.OnlineState = QuaneVelEnumNodeOnlineState.ConnectReadOnly Then
                 bflg = True
             End If
             If Not bflg Then

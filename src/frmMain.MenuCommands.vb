@@ -110,8 +110,8 @@ Partial Friend Class frmMain
             'only devices 
             'online or offline device are diagnose relevant
             If projectNode.Typ = QuaneVelEnumProjectNodeTyp.pwfProjectDevice And _
-                (projectNode.OnlineState = QuaneVelEnumNodeOnlineState.pwsNodeOnline Or _
-                projectNode.OnlineState = QuaneVelEnumNodeOnlineState.pwsNodeOffline) Then
+                (projectNode.OnlineState = QuaneVelEnumNodeOnlineState.Connected Or _
+                projectNode.OnlineState = QuaneVelEnumNodeOnlineState.NotConnected) Then
                 lst.Add(projectNode)
             End If
         Next

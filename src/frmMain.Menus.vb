@@ -522,9 +522,9 @@ Partial Friend Class frmMain
                     ' A node without a catalogue object also ends the scan, so later nodes that
                     ' support upload are not seen.
                     If Catalogue Is Nothing Then Exit For
-                    ' Upload and download are both enabled by upload support alone; ENUMDUUPLOAD
+                    ' Upload and download are both enabled by upload support alone; the upload
                     ' is the only use case checked.
-                    If Catalogue.UseCaseSupported(PWID.QuaneVelEnumDeviceUseCase.ENUMDUUPLOAD) Then
+                    If Catalogue.UseCaseSupported(PWID.QuaneVelEnumDeviceUseCase.QuaneVelEnumDeviceUseCaseUploadDevice) Then
                         flagEnable = True
                         Exit For
                     End If

@@ -485,7 +485,7 @@ Partial Friend Class frmMain
             Dim i As Integer = 1
             For i = 1 To pNodeCol.Count
               Dim pNode As IQuaneVelProjectNode = pNodeCol.Item(i)
-              If (pNode.Typ = PWID.QuaneVelEnumProjectNodeTyp.PROJECTNODETYP_PLANTNODE) Then
+              If (pNode.Typ = PWID.QuaneVelEnumProjectNodeTyp.QuaneVelEnumProjectNodeTypPlantPart) Then
                 If pNode.Loaded Then
                   count = count + 1
                 End If

@@ -539,12 +539,12 @@ Partial Friend Class frmMain
     ToolbarItemParameter.Enabled = Not noNode
 
     usecase = False
-    If Not noNode And Not catnode Is Nothing Then usecase = catnode.UseCaseSupported(PWID.QuaneVelEnumDeviceUseCase.UseCase_Param)
+    If Not noNode And Not catnode Is Nothing Then usecase = catnode.UseCaseSupported(PWID.QuaneVelEnumDeviceUseCase.QuaneVelEnumDeviceUseCaseDownloadDevice)
     ToolbarItemWritedevice.Enabled = (Not noNode) And usecase And m_UserRoleFlag(PWID.QuaneVelEnumUserroles.Operator)
 
 
     usecase = False
-    If Not noNode And Not catnode Is Nothing Then usecase = catnode.UseCaseSupported(PWID.QuaneVelEnumDeviceUseCase.UseCase_Readfromdevice)
+    If Not noNode And Not catnode Is Nothing Then usecase = catnode.UseCaseSupported(PWID.QuaneVelEnumDeviceUseCase.QuaneVelEnumDeviceUseCaseUploadDevice)
     ToolbarItemReaddevice.Enabled = (Not noNode) And usecase And m_UserRoleFlag(PWID.QuaneVelEnumUserroles.[ReadOnly])
 
 
@@ -571,7 +571,7 @@ Partial Friend Class frmMain
       enable = False
     Else
       If Not catnode Is Nothing Then
-        enable = catnode.UseCaseSupported(PWID.QuaneVelEnumDeviceUseCase.UseCase_Delete)
+        enable = catnode.UseCaseSupported(PWID.QuaneVelEnumDeviceUseCase.QuaneVelEnumDeviceUseCaseDeleteDevice)
       Else
         enable = False
       End If
@@ -620,7 +620,7 @@ Partial Friend Class frmMain
       ' For a selected node, the buttons are usable only if its catalogue entry supports the
       ' Connection use case. Without a catalogue entry both stay disabled.
       If Not catnode Is Nothing Then
-        enable = catnode.UseCaseSupported(PWID.QuaneVelEnumDeviceUseCase.UseCase_Connection)
+        enable = catnode.UseCaseSupported(PWID.QuaneVelEnumDeviceUseCase.QuaneVelEnumDeviceUseCaseConnect)
       Else
         enable = False
       End If

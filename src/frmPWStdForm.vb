@@ -550,7 +550,7 @@ Public Class frmPWStdForm
             m_ctrlinfo = New ControlInfo(False)
             ' Add-ins are looked up under their own registry section and ControlId. Other
             ' windows are looked up under PWPO by UiTypInfo.
-            If Source.typ = QuaneVelEnumObjectTyp.ADDIN Then
+            If Source.typ = QuaneVelEnumObjectTyp.QuaneVelEnumObjectTypAddin Then
               Dim addin As clsAddinWrapper
 
               addin = CType(ADDINCol.Item(Source.id, Nothing), clsAddinWrapper)

@@ -362,7 +362,7 @@ Friend Class frmPrint
                     html = m_Xsl.TransformPrintDoc(m_PrintData, styleSheet, m_fdtstyle, netStatus)
                 Catch ex As Exception
                     html = ""
-                    PWBOLog.Add(PWPO, QuaneVelEnumLogTyp.PWLOG_ERROR, "XSL Transformer error: " & ex.Message)
+                    PWBOLog.Add(PWPO, QuaneVelEnumLogTyp.EnumLogError, "XSL Transformer error: " & ex.Message)
                 End Try
             End If
 

@@ -89,12 +89,12 @@ Partial Friend Class frmProject
 
         ' Wieviel UI-Objects sind vorhanden?
         ctrlCount = 0
-        ' This counts add-ins of type PWControl, not controls that load. The count alone decides
+        ' This counts add-ins of the user-interface type, not controls that load. The count alone decides
         ' between tabs and placing the control straight on panelData.
         controlCount = ADDINCol.Count
         For loopIndex = 1 To controlCount
             CTypeAddin = CType(ADDINCol.Item(loopIndex), clsAddinWrapper).Addin
-            If CTypeAddin.Typ = PWID.QuaneVelEnumAddinTyp.PWControl Then
+            If CTypeAddin.Typ = PWID.QuaneVelEnumAddinTyp.QuaneVelEnumAddinTypUserInterface Then
                 ctrlCount = ctrlCount + 1
             End If
         Next loopIndex
@@ -117,7 +117,7 @@ Partial Friend Class frmProject
         ' Addins
         For loopIndex = 1 To ADDINCol.Count
             CTypeAddin = CType(ADDINCol.Item(loopIndex), clsAddinWrapper).Addin
-            If CTypeAddin.Typ = PWID.QuaneVelEnumAddinTyp.PWControl Then
+            If CTypeAddin.Typ = PWID.QuaneVelEnumAddinTyp.QuaneVelEnumAddinTypUserInterface Then
                 CTypeCtrl = CType(LoadObjectControl(CTypeAddin, PWID.QuaneVelEnumUserinterfaceType.PWProject, ""), PWID.IQuaneVelControl)
                 If Not CTypeCtrl Is Nothing Then
                     ' A control whose Initialise returns False is left out of both collections and
@@ -456,7 +456,7 @@ Partial Friend Class frmProject
         ' This forwards focus to the add-in control. With several controls, it goes to the one on
         ' the selected tab.
         If m_CtrlCol.Count > 1 Then
-            ' tabData is Nothing when at most one PWControl add-in exists, even if m_CtrlCol holds
+            ' tabData is Nothing when at most one user-interface add-in exists, even if m_CtrlCol holds
             ' more than one control.
             If Not tabData Is Nothing Then
                 If Not tabData.SelectedTab Is Nothing Then

@@ -87,7 +87,7 @@ Module modUseCase
             cnode = node.ProjectNode.CatalogueObject
             If Not cnode Is Nothing Then
                 ' A missing catalogue object counts as not supported.
-                supp = cnode.UseCaseSupported(QuaneVelEnumDeviceUseCase.cintDUC_Upload)
+                supp = cnode.UseCaseSupported(QuaneVelEnumDeviceUseCase.QuaneVelEnumDeviceUseCaseUploadDevice)
             Else
                 supp = False
             End If
@@ -107,7 +107,7 @@ Module modUseCase
         If Not node.ProjectNode Is Nothing Then
             cnode = node.ProjectNode.CatalogueObject
             If Not cnode Is Nothing Then
-                supp = cnode.UseCaseSupported(QuaneVelEnumDeviceUseCase.cintDUC_Download)
+                supp = cnode.UseCaseSupported(QuaneVelEnumDeviceUseCase.QuaneVelEnumDeviceUseCaseDownloadDevice)
             Else
                 supp = False
             End If
@@ -127,7 +127,7 @@ Module modUseCase
         If Not node.ProjectNode Is Nothing Then
             cnode = node.ProjectNode.CatalogueObject
             If Not cnode Is Nothing Then
-                supp = cnode.UseCaseSupported(QuaneVelEnumDeviceUseCase.cintDUC_Communication)
+                supp = cnode.UseCaseSupported(QuaneVelEnumDeviceUseCase.QuaneVelEnumDeviceUseCaseConnect)
             Else
                 supp = False
             End If
@@ -147,7 +147,7 @@ Module modUseCase
         If Not node.ProjectNode Is Nothing Then
             cnode = node.ProjectNode.CatalogueObject
             If Not cnode Is Nothing Then
-                supp = cnode.UseCaseSupported(QuaneVelEnumDeviceUseCase.cintDUC_Communication)
+                supp = cnode.UseCaseSupported(QuaneVelEnumDeviceUseCase.QuaneVelEnumDeviceUseCaseConnect)
             Else
                 supp = False
             End If
@@ -171,7 +171,7 @@ Module modUseCase
             sTmp = ci1.GetUserInterfaceProgId(typ, typinfo, windowdisplaytyp)
             windowdisplaytypsupported = True
         ElseIf TypeOf src Is IQuaneVelControlInformation Then
-            windowdisplaytyp = QuaneVelEnumWindowDisplayTyp.cintWDT_Default
+            windowdisplaytyp = QuaneVelEnumWindowDisplayTyp.FactoryDefault
             Dim ci As IQuaneVelControlInformation = CType(src, IQuaneVelControlInformation)
             sTmp = ci.GetUserInterfaceProgId(typ, typinfo)
             windowdisplaytypsupported = False
@@ -505,7 +505,7 @@ Module modUseCase
             ' Delete node ""?
             If ShowMessage(MSG_REMOVE_MODULE, QuaneVelEnumMessageTypes.OKCancel, , node.Caption) = QuaneVelEnumMessageReturn.MessageCancel Then
                 Exit Sub
-            ElseIf node.OnlineState = QuaneVelEnumNodeOnlineState.cintOS_Connected Or node.OnlineState = QuaneVelEnumNodeOnlineState.cintOS_Connecting Then
+            ElseIf node.OnlineState = QuaneVelEnumNodeOnlineState.Connected Or node.OnlineState = QuaneVelEnumNodeOnlineState.cintOS_Connecting Then
                 ShowMessage(MSG_DELETE_NOT_POSSIBLE_CONNECT, QuaneVelEnumMessageTypes.OK)
                 Exit Sub
             End If
@@ -544,7 +544,7 @@ Module modUseCase
     End Sub
 
     Public Sub ShowDevicePropertiesWindow(ByVal node As IQuaneVelProjectNode)
-        PWPO.DoProjectNodeAction(node, QuaneVelEnumUserinterfaceType.cintUIT_PropertiesWindow, "")
+        PWPO.DoProjectNodeAction(node, QuaneVelEnumUserinterfaceType.QuaneVelEnumUserinterfaceTypeProperty, "")
     End Sub
 
     Public Sub ShowDeviceEditWindow(ByVal node As IQuaneVelProjectNode)

@@ -149,7 +149,7 @@ Public Class frmUiWindow
         If m_Src.typ = QuaneVelEnumObjectTyp.QuaneVelEnumObjectTypProjectNode Then
             Dim node As PWID.IQuaneVelProjectNode = CType(m_Src, IQuaneVelProjectNode)
             Dim opstate As String = ""
-            If (node.OnlineState = QuaneVelEnumNodeOnlineState.QuaneVelEnumNodeOnlineState_Online) Then
+            If (node.OnlineState = QuaneVelEnumNodeOnlineState.Connected) Then
                 opstate = "# "
             End If
             SetCaptionParts(node.Tagname, opstate & m_Caption)

@@ -30,7 +30,7 @@ Public Class AddinKernel
 
     Public ReadOnly Property AddinTyp() As QuaneVelEnumAddinTyp Implements IQuaneVelAddinKernel.Typ
         Get
-            Return QuaneVelEnumAddinTyp.PWControl
+            Return QuaneVelEnumAddinTyp.QuaneVelEnumAddinTypUserInterface
         End Get
     End Property
 
@@ -91,7 +91,7 @@ Public Class AddinKernel
 
     Public ReadOnly Property typ() As QuaneVelEnumObjectTyp Implements IQuaneVelDescriptor.typ
         Get
-            Return QuaneVelEnumObjectTyp.ADDIN
+            Return QuaneVelEnumObjectTyp.QuaneVelEnumObjectTypAddin
         End Get
     End Property
 

@@ -154,7 +154,7 @@ Public Class InterfaceCalls
 
     Public ReadOnly Property typ() As QuaneVelEnumObjectTyp Implements IQuaneVelDescriptor.typ
         Get
-            Return QuaneVelEnumObjectTyp.ADDIN
+            Return QuaneVelEnumObjectTyp.QuaneVelEnumObjectTypAddin
         End Get
     End Property
 

@@ -22,7 +22,7 @@ Public Class DeviceView
         m_Node = TryCast(source, IQuaneVelProjectNode)
         If m_Node Is Nothing Then Return False
         m_Events = events
-        events.Caption = If(uityp = QuaneVelEnumUserinterfaceType.cintUIT_PropertiesWindow, "Eigenschaften", "Parameter")
+        events.Caption = If(uityp = QuaneVelEnumUserinterfaceType.QuaneVelEnumUserinterfaceTypeProperty, "Eigenschaften", "Parameter")
         m_Node.AddEventSink(Me)
         ShowNode()
         Return True

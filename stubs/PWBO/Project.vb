@@ -104,7 +104,7 @@ Public Class ProjectNode
 
     ''' <summary>The parameter and properties windows of a node are shown by DeviceView.</summary>
     Public Function GetUserInterfaceProgId(ByVal typ As QuaneVelEnumUserinterfaceType, ByVal typinfo As String) As String Implements IQuaneVelControlInformation.GetUserInterfaceProgId
-        If typ = QuaneVelEnumUserinterfaceType.cintUIT_EditWindow OrElse typ = QuaneVelEnumUserinterfaceType.cintUIT_PropertiesWindow Then Return "PWBO.DeviceView"
+        If typ = QuaneVelEnumUserinterfaceType.cintUIT_EditWindow OrElse typ = QuaneVelEnumUserinterfaceType.QuaneVelEnumUserinterfaceTypeProperty Then Return "PWBO.DeviceView"
         Return ""
     End Function
 

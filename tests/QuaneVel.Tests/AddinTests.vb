@@ -34,7 +34,7 @@ Public Class AddinTests
         Dim wrapper As clsAddinWrapper = modAddins.LoadAddin(desc)
 
         Assert.NotNull(wrapper)
-        Assert.Equal(QuaneVelEnumAddinTyp.PWControl, wrapper.Addin.Typ)
+        Assert.Equal(QuaneVelEnumAddinTyp.QuaneVelEnumAddinTypUserInterface, wrapper.Addin.Typ)
         Assert.Same(wrapper, ADDINCol.Item(AddinId))
         Assert.Equal("PWAddin.ProjectView", modUseCase.GetUserInterfaceProgId(wrapper.Addin, QuaneVelEnumUserinterfaceType.PWProject, "", Nothing, False))
         Assert.Empty(m_Messages)

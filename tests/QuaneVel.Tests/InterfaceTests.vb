@@ -26,7 +26,7 @@ Public Class InterfaceTests
 
         Public ReadOnly Property typ() As QuaneVelEnumObjectTyp Implements IQuaneVelDescriptor.typ
             Get
-                Return QuaneVelEnumObjectTyp.ADDIN
+                Return QuaneVelEnumObjectTyp.QuaneVelEnumObjectTypAddin
             End Get
         End Property
 
