@@ -80,9 +80,7 @@ Namespace PWID
 
     Public Enum QuaneVelEnumObjectTyp
         PWObjekt = 0
-        PO = 1
         QuaneVelEnumObjectTypPaCtrl = 1
-        pactwotMainWindow = 1
         QuaneVelEnumObjectTypAddin = 2
         PWIDKERNEL = 3
         QuaneVelEnumObjectTypProjectNode = 4

@@ -447,7 +447,7 @@ Partial Friend Class frmMain
 
     Public ReadOnly Property typ() As PWID.QuaneVelEnumObjectTyp Implements PWID.IQuaneVelDescriptor.typ
         Get
-            Dim hr As PWID.QuaneVelEnumObjectTyp = PWID.QuaneVelEnumObjectTyp.pactwotMainWindow
+            Dim hr As PWID.QuaneVelEnumObjectTyp = PWID.QuaneVelEnumObjectTyp.QuaneVelEnumObjectTypPaCtrl
             Return hr
         End Get
     End Property

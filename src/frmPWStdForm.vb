@@ -419,7 +419,7 @@ Public Class frmPWStdForm
 
   Public Overridable ReadOnly Property typ() As PWID.QuaneVelEnumObjectTyp Implements PWID.IQuaneVelDescriptor.typ
     Get
-      Return QuaneVelEnumObjectTyp.PO
+      Return QuaneVelEnumObjectTyp.QuaneVelEnumObjectTypPaCtrl
     End Get
   End Property
 
@@ -558,7 +558,7 @@ Public Class frmPWStdForm
                 m_ctrlinfo.Evaluate(addin.AddinDesc.RegBasePath & "\PWADDIN", _
                                     String.Concat(addin.AddinDesc.RegSection, "\Controls\", Me.ControlId))
               End If
-            ElseIf Source.typ = QuaneVelEnumObjectTyp.PO Then
+            ElseIf Source.typ = QuaneVelEnumObjectTyp.QuaneVelEnumObjectTypPaCtrl Then
               m_ctrlinfo.Evaluate(RegRoot & "PWPO", _
                                   String.Concat("Controls\", Me.UiTypInfo))
             End If
