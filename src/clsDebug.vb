@@ -25,7 +25,7 @@ Public Class clsDebug
 
     Public ReadOnly Property version() As String Implements PWID.IQuaneVelInfomation.version
         Get
-            version = CStr(4) & "." & CStr(1) & "." & CStr(0) & "." & CStr(54)
+            version = CStr(APPMAJOR) & "." & CStr(APPMINOR) & "." & CStr(APPREVISION) & "." & CStr(APPMINORREVISION)
         End Get
     End Property
 

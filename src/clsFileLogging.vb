@@ -102,7 +102,7 @@ Public Class clsFileLogging
         ' Output mode creates or truncates the file.
         FileOpen(FileId, Application.StartupPath & "\QUANEVEL.LOG", OpenMode.Output)
         FileClose(FileId)
-        PrintLog(Reflection.Assembly.GetExecutingAssembly.GetName.Name & QuaneVelVersion.version & " " & QuaneVelVersion.typ & " " & clsStringUtil.NextString(QuaneVelVersion.patch, vbNewLine) & " Version " & Trim(Str(4)) & "." & Trim(Str(1)) & "." & Trim(Str(0)))
+        PrintLog(Reflection.Assembly.GetExecutingAssembly.GetName.Name & QuaneVelVersion.version & " " & QuaneVelVersion.typ & " " & clsStringUtil.NextString(QuaneVelVersion.patch, vbNewLine) & " Version " & Trim(Str(APPMAJOR)) & "." & Trim(Str(APPMINOR)) & "." & Trim(Str(APPREVISION)))
         On Error GoTo 0
 
         'in Datenbank eintragen

@@ -78,10 +78,10 @@ Friend Class frmAbout
 			End If
 
 
-			lblProgram.Text = Assembly.GetExecutingAssembly().GetName().Name & " " & Trim(Str(4)) & "." & Trim(Str(1)) & " " & QuaneVelAppInfo.version & " " & QuaneVelAppInfo.typ & " " & QuaneVelAppInfo.patch
+			lblProgram.Text = Assembly.GetExecutingAssembly().GetName().Name & " " & Trim(Str(APPMAJOR)) & "." & Trim(Str(APPMINOR)) & " " & QuaneVelAppInfo.version & " " & QuaneVelAppInfo.typ & " " & QuaneVelAppInfo.patch
 
 			lblVersionNum.Left = lblVersion.Left + lblVersion.Width
-			lblVersionNum.Text = Trim(Str(4)) & "." & Trim(Str(1)) & "." & Trim(Str(0)) & "." & Trim(Str(54)) & " .NET " & System.Environment.Version.ToString
+			lblVersionNum.Text = Trim(Str(APPMAJOR)) & "." & Trim(Str(APPMINOR)) & "." & Trim(Str(APPREVISION)) & "." & Trim(Str(APPMINORREVISION)) & " .NET " & System.Environment.Version.ToString
 			lblDordevelQuadalio.Text = Chr(&HA9S) & " 2001-2020 QuaneVel Consortium e.V."
 
 			'pfad
