@@ -21,44 +21,44 @@ Friend Class clsProfileElement
     Public Sub New(ByVal element As System.Xml.XmlElement)
         Try
             Select Case element.Name
-                Case "ClassicMDIWindow"
-                    m_UniqueName = element.Attributes("uniqueName").Value
-                    m_SourceId = element.Attributes("idSource").Value
+                Case clsProfile.CCLASSICMDIWINDOWNODE
+                    m_UniqueName = element.Attributes(clsProfile.CUNIQUENAMEATTR).Value
+                    m_SourceId = element.Attributes(clsProfile.CSRCIDATTR).Value
                     ' CInt parses the text, and the number is stored in the enum without a range
                     ' check.
-                    m_UITyp = CInt(element.Attributes("uiTyp").Value)
-                    m_TypInfo = element.Attributes("typInfo").Value
-                Case "WindowNode"
-                    m_UniqueName = element.Attributes("uniqueName").Value
-                    m_SourceId = element.Attributes("idSource").Value
-                    m_UITyp = CInt(element.Attributes("uiTyp").Value)
-                    m_TypInfo = element.Attributes("typInfo").Value
-                Case "DockableWindow"
-                    m_UniqueName = element.Attributes("uniqueName").Value
-                    m_SourceId = element.Attributes("idSource").Value
-                    m_UITyp = CInt(element.Attributes("uiTyp").Value)
-                    m_TypInfo = element.Attributes("typInfo").Value
-                Case "ProjNode"
+                    m_UITyp = CInt(element.Attributes(clsProfile.CWINUITYPATTR).Value)
+                    m_TypInfo = element.Attributes(clsProfile.CWINTYPINFOATTR).Value
+                Case clsProfile.CWINDOWNODE
+                    m_UniqueName = element.Attributes(clsProfile.CUNIQUENAMEATTR).Value
+                    m_SourceId = element.Attributes(clsProfile.CSRCIDATTR).Value
+                    m_UITyp = CInt(element.Attributes(clsProfile.CWINUITYPATTR).Value)
+                    m_TypInfo = element.Attributes(clsProfile.CWINTYPINFOATTR).Value
+                Case clsProfile.CDOCKABLEWINDOWNODE
+                    m_UniqueName = element.Attributes(clsProfile.CUNIQUENAMEATTR).Value
+                    m_SourceId = element.Attributes(clsProfile.CSRCIDATTR).Value
+                    m_UITyp = CInt(element.Attributes(clsProfile.CWINUITYPATTR).Value)
+                    m_TypInfo = element.Attributes(clsProfile.CWINTYPINFOATTR).Value
+                Case clsProfile.CPROJNODENODE
                     ' Only the exact text "1" counts as connected. Connected stays False for every
                     ' window element.
-                    m_Connected = element.Attributes("connected").Value = "1"
-                    m_SourceId = element.Attributes("idSource").Value
-                Case "DTMWindow"
-                    m_SourceId = element.Attributes("idSource").Value
+                    m_Connected = element.Attributes(clsProfile.CDTMCONNECTEDATTR).Value = "1"
+                    m_SourceId = element.Attributes(clsProfile.CSRCIDATTR).Value
+                Case clsProfile.CDTMWINDOWNODE
+                    m_SourceId = element.Attributes(clsProfile.CSRCIDATTR).Value
                     ' These last three kinds read no uniqueName, so UniqueName stays Nothing for
                     ' them.
-                    m_UITyp = CInt(element.Attributes("uiTyp").Value)
-                    m_TypInfo = element.Attributes("typInfo").Value
+                    m_UITyp = CInt(element.Attributes(clsProfile.CWINUITYPATTR).Value)
+                    m_TypInfo = element.Attributes(clsProfile.CWINTYPINFOATTR).Value
                     m_IsDTMWindow = True
-                Case "AddInWindow"
-                    m_SourceId = element.Attributes("idSource").Value
-                    m_UITyp = CInt(element.Attributes("uiTyp").Value)
-                    m_TypInfo = element.Attributes("typInfo").Value
+                Case clsProfile.CADDINWINDOWNODE
+                    m_SourceId = element.Attributes(clsProfile.CSRCIDATTR).Value
+                    m_UITyp = CInt(element.Attributes(clsProfile.CWINUITYPATTR).Value)
+                    m_TypInfo = element.Attributes(clsProfile.CWINTYPINFOATTR).Value
                     m_IsAddIn = True
-                Case "PWPOWindow"
-                    m_SourceId = element.Attributes("idSource").Value
-                    m_UITyp = CInt(element.Attributes("uiTyp").Value)
-                    m_TypInfo = element.Attributes("typInfo").Value
+                Case clsProfile.CPWPOWINDOWNODE
+                    m_SourceId = element.Attributes(clsProfile.CSRCIDATTR).Value
+                    m_UITyp = CInt(element.Attributes(clsProfile.CWINUITYPATTR).Value)
+                    m_TypInfo = element.Attributes(clsProfile.CWINTYPINFOATTR).Value
                     m_IsPWPOWindow = True
             End Select
             m_ElementName = element.Name
