@@ -33,7 +33,7 @@ Public Class frmStartup
 
         ' Closing without picking anything, for example with the Cancel button, returns this
         ' blank-project tag.
-        m_SelectedFile = "New :"
+        m_SelectedFile = CWIZ_PREFIX_PROJECTNEW
         ShowDialog(MainForm)
         m_EntryPoingCol = Nothing
         m_AddinCol = Nothing
@@ -83,7 +83,7 @@ Public Class frmStartup
             Dim lbl As LinkLabel = CType(lblCollection.Item(i), LinkLabel)
             lbl.Visible = True
             ToolTip.SetToolTip(lbl, filename)
-            lbl.Tag = "File:" & filename
+            lbl.Tag = CWIZ_PREFIX_FILE & filename
 
             ' Only the label text is shortened: the first 30 characters of the path, then " ...
             ' \", then the file name. The tooltip and tag keep the full path.
@@ -100,8 +100,8 @@ Public Class frmStartup
 
         '.........................................................
         ' New: Top Open: All Projectfiles
-        lblNewProject.Tag = "New :"
-        lblOpenProject.Tag = "Open:"
+        lblNewProject.Tag = CWIZ_PREFIX_PROJECTNEW
+        lblOpenProject.Tag = CWIZ_PREFIX_PROJECTOPEN
 
         '.........................................................
         ' Templates:
@@ -118,7 +118,7 @@ Public Class frmStartup
             Dim row As C1.Win.C1FlexGrid.Row
             row = gridTemplate.Rows(rowindex)
             row(0) = PWUtil4.clsStringUtil.NextString(docname, ".", "", False)
-            row(1) = "Tpl :" & modGlobalVariables.QuaneVel.TemplatePath & tplFilename
+            row(1) = CWIZ_PREFIX_TEMPLATE & modGlobalVariables.QuaneVel.TemplatePath & tplFilename
 
             gridTemplate.SetCellImage(rowindex, 0, imglstIcons.Images(0))
             tplFilename = Dir()
@@ -135,7 +135,7 @@ Public Class frmStartup
             row(0) = addin.Caption
             ' The tag carries the 1-based position in m_AddinCol, e.g. "Addi:3" for the third
             ' add-in.
-            row(1) = "Addi:" & i.ToString
+            row(1) = CWIZ_PREFIX_ADDIN & i.ToString
             gridAddins.SetCellImage(rowindex, 0, imglstIcons.Images(1))
         Next
         '.........................................................
@@ -148,7 +148,7 @@ Public Class frmStartup
             Dim row As C1.Win.C1FlexGrid.Row
             row = gridAddins.Rows(rowindex)
             row(0) = epa.Name
-            row(1) = "Epa :" & epa.Id
+            row(1) = CWIZ_PREFIX_ENTRYPOINT & epa.Id
             gridAddins.SetCellImage(rowindex, 0, imglstIcons.Images(1))
         Next
 

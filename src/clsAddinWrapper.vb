@@ -242,7 +242,7 @@ Public Class clsAddinWrapper
                     Dim pItem As IQuaneVelMenuItem = pTyp.Item(i)
                     Dim newMenu As ToolStripItem
 
-                    If pItem.Caption = "-" Then
+                    If pItem.Caption = CSEPARATOR_CAPTION Then
                         newMenu = New ToolStripSeparator
                     Else
                         newMenu = New ToolStripMenuItem(pItem.Caption)

@@ -65,25 +65,25 @@ Friend Class clsCmdLine
                 ret = True
                 bCorrect = True
 
-                CheckCmdLineArgument(cmdl, "ADDIN")
-                CheckCmdLineArgument(cmdl, "EXCLUSIVEADDIN")
-                CheckCmdLineArgument(cmdl, "MANU")
-                CheckCmdLineArgument(cmdl, "PROJECT")
-                CheckCmdLineArgument(cmdl, "TEMPLATE")
-                CheckCmdLineArgument(cmdl, "UITYPE")
-                CheckCmdLineArgument(cmdl, "CONFIGSTRING")
-                CheckCmdLineArgument(cmdl, "EPAPROFILE")
-                CheckCmdLineArgument(cmdl, "WINDOWTYPE")
+                CheckCmdLineArgument(cmdl, CCMDLINE_ADDIN)
+                CheckCmdLineArgument(cmdl, CCMDLINE_EXCLUSIVEADDIN)
+                CheckCmdLineArgument(cmdl, CCMDLINE_MANU)
+                CheckCmdLineArgument(cmdl, CCMDLINE_PROJECT)
+                CheckCmdLineArgument(cmdl, CCMDLINE_TEMPLATE)
+                CheckCmdLineArgument(cmdl, CCMDLINE_UITYPE)
+                CheckCmdLineArgument(cmdl, CCMDLINE_CONFIGSTRING)
+                CheckCmdLineArgument(cmdl, CCMDLINE_EPAPROFILE)
+                CheckCmdLineArgument(cmdl, CCMDLINE_WINDOWTYPE)
             End If
         End If
 
         If Not ret Then
-            cmdl = GetCmdLineEntry("ADDIN")
+            cmdl = GetCmdLineEntry(CCMDLINE_ADDIN)
             If cmdl IsNot Nothing Then
                 ret = True
                 bCorrect = True
 
-                cmdlUiType = GetCmdLineEntry("UITYPE")
+                cmdlUiType = GetCmdLineEntry(CCMDLINE_UITYPE)
                 ' ADDIN needs UITYPE and is dropped without it. EXCLUSIVEADDIN is then dropped
                 ' too, because it needs a remaining ADDIN.
                 If cmdlUiType Is Nothing Then
@@ -95,30 +95,30 @@ Friend Class clsCmdLine
             End If
 
             If cmdl IsNot Nothing Then
-                CheckCmdLineArgument(cmdl, "MANU")
-                CheckCmdLineArgument(cmdl, "PROJECT")
+                CheckCmdLineArgument(cmdl, CCMDLINE_MANU)
+                CheckCmdLineArgument(cmdl, CCMDLINE_PROJECT)
             Else
-                If GetCmdLineEntry("EXCLUSIVEADDIN") IsNot Nothing Then
+                If GetCmdLineEntry(CCMDLINE_EXCLUSIVEADDIN) IsNot Nothing Then
                     'Fehler EXCLUSIVEADDIN kann nur mit ADDIN gestartet werden
                     If PWBOError IsNot Nothing Then PWBOError.Add(PWPO, "Cmdline-Argument not supported /EXCLUSIVEADDIN without /ADDIN!")
-                    m_CmdCol.Remove("EXCLUSIVEADDIN")
+                    m_CmdCol.Remove(CCMDLINE_EXCLUSIVEADDIN)
                 End If
             End If
 
         End If
 
         If Not ret Then
-            cmdl = GetCmdLineEntry("MANU")
+            cmdl = GetCmdLineEntry(CCMDLINE_MANU)
             If cmdl IsNot Nothing Then
                 ret = True
 
-                CheckCmdLineArgument(cmdl, "TEMPLATE")
-                CheckCmdLineArgument(cmdl, "PROJECT")
+                CheckCmdLineArgument(cmdl, CCMDLINE_TEMPLATE)
+                CheckCmdLineArgument(cmdl, CCMDLINE_PROJECT)
             End If
         End If
 
         If Not ret Then
-            cmdl = GetCmdLineEntry("PROJECT")
+            cmdl = GetCmdLineEntry(CCMDLINE_PROJECT)
             If cmdl IsNot Nothing Then
                 ret = True
 
@@ -134,16 +134,16 @@ Friend Class clsCmdLine
             End If
 
             If cmdl IsNot Nothing Then
-                CheckCmdLineArgument(cmdl, "TEMPLATE")
+                CheckCmdLineArgument(cmdl, CCMDLINE_TEMPLATE)
             End If
         End If
 
         ' bCorrect is set when EP or ADDIN was given, even if ADDIN was dropped later. Only then
         ' does EPAPROFILE require TEMPLATE.
-        If bCorrect AndAlso GetCmdLineEntry("TEMPLATE") Is Nothing AndAlso GetCmdLineEntry("EPAPROFILE") IsNot Nothing Then
+        If bCorrect AndAlso GetCmdLineEntry(CCMDLINE_TEMPLATE) Is Nothing AndAlso GetCmdLineEntry(CCMDLINE_EPAPROFILE) IsNot Nothing Then
             'Fehler EPAPROFILE kann nur mit TEMPLATE gestartet werden
             If PWBOError IsNot Nothing Then PWBOError.Add(PWPO, "Cmdline-Argument not supported /EPAPROFILE without /TEMPLATE!")
-            m_CmdCol.Remove("EPAPROFILE")
+            m_CmdCol.Remove(CCMDLINE_EPAPROFILE)
         End If
 
         Return ret
@@ -244,14 +244,14 @@ Friend Class clsCmdLine
                 End If
                 If arg <> "" AndAlso m_CmdCol.Count > 0 Then
                     Dim cmlentry As clsCmdLineEntry = m_CmdCol.Item(m_CmdCol.Count)
-                    If cmlentry.Name = "TCI" AndAlso cmlentry.Value = "" Then
+                    If cmlentry.Name = CCMDLINE_TCI AndAlso cmlentry.Value = "" Then
                         m_CmdCol.Remove(m_CmdCol.Count)
                         m_CmdCol.Add(New clsCmdLineEntry(cmlentry.Name, arg), cmlentry.Name)
                         arg = ""
                     End If
                 End If
 
-                If arg <> "" Then parameter = "PROJECT"
+                If arg <> "" Then parameter = CCMDLINE_PROJECT
             End If
 
             If parameter <> "" Then

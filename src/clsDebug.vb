@@ -13,7 +13,7 @@ Public Class clsDebug
 
     Public ReadOnly Property [id]() As String Implements PWID.IQuaneVelDescriptor.id
         Get
-            [id] = "{014E0071-2B69-4970-AB2E-34726133179A}"
+            [id] = CCLASSID_DEBUG
         End Get
     End Property
 

@@ -24,7 +24,7 @@ Public Class clsFileLogging
 
     Public Overrides ReadOnly Property IQuaneVelDescriptor_id() As String
         Get
-            IQuaneVelDescriptor_id = "{534F8A86-459D-4d24-BD9D-C498288590A1}"
+            IQuaneVelDescriptor_id = CCLASSID_FILELOG
         End Get
     End Property
 

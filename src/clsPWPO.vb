@@ -177,11 +177,11 @@ Public Class clsPWPO
         Dim template As String
         template = ""
 
-        cle = cl.GetCmdLineEntry("PROJECT")
+        cle = cl.GetCmdLineEntry(CCMDLINE_PROJECT)
         If cle IsNot Nothing Then
           projfile = cle.Value
         End If
-        cle = cl.GetCmdLineEntry("TEMPLATE")
+        cle = cl.GetCmdLineEntry(CCMDLINE_TEMPLATE)
         If cle IsNot Nothing Then
           template = cle.Value
         End If
@@ -271,7 +271,7 @@ Public Class clsPWPO
 
   Public Overrides ReadOnly Property IQuaneVelDescriptor_id() As String
     Get
-      Return "{9AC09BB2-9741-4b43-92DB-DF99D928A18E}"
+      Return CCLASSID_PWPO
 
     End Get
   End Property
@@ -382,7 +382,7 @@ Public Class clsPWPO
         If m_RegKeyAddins Is Nothing Then
           ' Opened read-only under HKEY_LOCAL_MACHINE. The subkey name is appended to the path
           ' without adding a separator here.
-          m_RegKeyAddins = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(QuaneVel.LocalMachineRegistryPath & "PWADDIN", False)
+          m_RegKeyAddins = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(QuaneVel.LocalMachineRegistryPath & CPWADDIN, False)
         End If
 
 
@@ -426,7 +426,7 @@ Public Class clsPWPO
 
         If m_RegKeySettings Is Nothing Then
           ' Unlike the other two keys, this one is under HKEY_CURRENT_USER and is opened writable.
-          m_RegKeySettings = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(QuaneVel.CurrentUserRegistryPath & "Settings", True)
+          m_RegKeySettings = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(QuaneVel.CurrentUserRegistryPath & CSETTINGS, True)
         End If
 
         result = m_RegKeySettings
@@ -813,7 +813,7 @@ Public Class clsPWPO
       Dim window As IQuaneVelWindow
 
       ' A fixed source id selects the start window instead of a normal progress window.
-      If src.id = "{3BB26ABA-F49F-4264-B610-39E402402986}" Then
+      If src.id = CCLASSID_PWCAT Then
         'Startup
         startwindow = New frmStart(clsGuid.GetGuid(), True)
         window = startwindow

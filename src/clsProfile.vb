@@ -354,7 +354,7 @@ Public Class clsProfile
                         xmlWr.WriteAttributeString(CWINUITYPATTR, CStr(pWindow.UiTyp))
                         xmlWr.WriteAttributeString(CWINTYPINFOATTR, pWindow.UiTypInfo)
                         xmlWr.WriteEndElement()
-                    ElseIf pWindow.UiTypInfo = "{6CFE2534-1F78-4b30-AC8F-0A89CAAD974E}" Or pWindow.UiTypInfo = "{4D7C5625-6687-4dc5-A7F8-B6D5EBDF045C}" Then
+                    ElseIf pWindow.UiTypInfo = CCLASSID_WND_PROJECT Or pWindow.UiTypInfo = CCLASSID_WND_DEVICECATALOGUE Then
                         xmlWr.WriteStartElement(CPWPOWINDOWNODE)
                         xmlWr.WriteAttributeString(CSRCIDATTR, pWindow.Source.id)
                         xmlWr.WriteAttributeString(CWINUITYPATTR, CStr(pWindow.UiTyp))
@@ -708,7 +708,7 @@ Public Class clsProfile
             ' These two TypInfo values must stay the same as the ones CaptureProfile uses to write
             ' PWPOWindow entries. Windows of these types are opened on the main form rather than
             ' through an add-in.
-            If prof.TypInfo = "{6CFE2534-1F78-4b30-AC8F-0A89CAAD974E}" Or prof.TypInfo = "{4D7C5625-6687-4dc5-A7F8-B6D5EBDF045C}" Then
+            If prof.TypInfo = CCLASSID_WND_PROJECT Or prof.TypInfo = CCLASSID_WND_DEVICECATALOGUE Then
                 uqId = PWPOUiKernel.ShowWindow(MainForm, prof.UITyp, prof.TypInfo)
                 IsLoaded = (uqId <> "")
             Else

@@ -866,7 +866,7 @@ Public Class clsProfileCollection
     '---------------------------------------------------------------------------
     Public Overrides ReadOnly Property IQuaneVelDescriptor_id() As String
         Get
-            Return "{EBC6F0D3-65AD-491F-8802-6C7B88BBE010}"
+            Return CCLASSID_PROFILE_COL
         End Get
     End Property
 

@@ -164,7 +164,7 @@ Partial Public Class clsProfileLayoutHelper
     Private Shared Function IsProfileWindow(ByVal window As PWID.IQuaneVelWindow) As Boolean
         If window.Source Is Nothing Then Return False
         Return TypeOf window.Source Is PWID.IQuaneVelProjectNode OrElse TypeOf window.Source Is PWID.IQuaneVelAddinKernel _
-            OrElse window.UiTypInfo = "{6CFE2534-1F78-4b30-AC8F-0A89CAAD974E}" OrElse window.UiTypInfo = "{4D7C5625-6687-4dc5-A7F8-B6D5EBDF045C}"
+            OrElse window.UiTypInfo = CCLASSID_WND_PROJECT OrElse window.UiTypInfo = CCLASSID_WND_DEVICECATALOGUE
     End Function
 
     Private Shared Function FindElement(ByVal elements As Collection, ByVal window As PWID.IQuaneVelWindow) As clsProfileElement

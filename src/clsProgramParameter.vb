@@ -118,14 +118,14 @@ Friend MustInherit Class clsProgramParameter
         Dim str As String
         ' The default, in registry format, is passed as the fallback value.
         str = ConvertToRegistryFormat(m_DefValue)
-        str = PWUtil4.clsRegistry.GetSettingExt(QuaneVel.LocalMachineRegistryPath, "Settings", m_RegName, str)
+        str = PWUtil4.clsRegistry.GetSettingExt(QuaneVel.LocalMachineRegistryPath, CSETTINGS, m_RegName, str)
         Value = ConvertFromRegistryFormat(str)
     End Sub
 
     Friend Overridable Sub SaveToRegistry()
         Dim str As String
         str = ConvertToRegistryFormat(Value)
-        PWUtil4.clsRegistry.SaveSettingExt(QuaneVel.LocalMachineRegistryPath, "Settings", m_RegName, str)
+        PWUtil4.clsRegistry.SaveSettingExt(QuaneVel.LocalMachineRegistryPath, CSETTINGS, m_RegName, str)
     End Sub
 
     ''' <summary>

@@ -103,7 +103,7 @@ Friend Class clsStartupWizard
 	''' </summary>
 	Friend Function ShowStartUpWizard(ByVal recentfiles As String()) As Boolean
 		Dim BOk As Boolean = True
-           Dim ACmdLineEntry As clsCmdLineEntry = m_CmdLine.GetCmdLineEntry("SANDBOX")
+           Dim ACmdLineEntry As clsCmdLineEntry = m_CmdLine.GetCmdLineEntry(CCMDLINE_SANDBOX)
            If ACmdLineEntry Is Nothing Then
                Dim i As Integer
                Dim AddinWrapper As clsAddinWrapper
@@ -114,7 +114,7 @@ Friend Class clsStartupWizard
                m_Addin = Nothing
                ' MANU filters the dialog by manufacturer and forces it on; /EP and /ADDIN are
                ' then not read.
-               ACmdLineEntry = m_CmdLine.GetCmdLineEntry("MANU")
+               ACmdLineEntry = m_CmdLine.GetCmdLineEntry(CCMDLINE_MANU)
                If ACmdLineEntry IsNot Nothing Then
                    Manu = ACmdLineEntry.Value
                    showWizard = True
@@ -124,14 +124,14 @@ Friend Class clsStartupWizard
                    ACmdLineEntry = m_CmdLine.GetCmdLineEntry("EP")
                    If ACmdLineEntry IsNot Nothing Then
                        Dim toEntryPointDesc As New clsEntryPointDesc(ACmdLineEntry.Value)
-                       m_CmdLine.AddCmdLineEntry("ADDIN", toEntryPointDesc.AddinId)
-                       m_CmdLine.AddCmdLineEntry("UITYPE", CInt(toEntryPointDesc.UiTyp).ToString)
-                       m_CmdLine.AddCmdLineEntry("CONFIGSTRING", toEntryPointDesc.UiTypInfo)
-                       m_CmdLine.AddCmdLineEntry("TEMPLATE", toEntryPointDesc.Template)
-                       m_CmdLine.AddCmdLineEntry("EPAPROFILE", toEntryPointDesc.EpaProfile)
-                       m_CmdLine.AddCmdLineEntry("WINDOWTYPE", toEntryPointDesc.WindowType)
+                       m_CmdLine.AddCmdLineEntry(CCMDLINE_ADDIN, toEntryPointDesc.AddinId)
+                       m_CmdLine.AddCmdLineEntry(CCMDLINE_UITYPE, CInt(toEntryPointDesc.UiTyp).ToString)
+                       m_CmdLine.AddCmdLineEntry(CCMDLINE_CONFIGSTRING, toEntryPointDesc.UiTypInfo)
+                       m_CmdLine.AddCmdLineEntry(CCMDLINE_TEMPLATE, toEntryPointDesc.Template)
+                       m_CmdLine.AddCmdLineEntry(CCMDLINE_EPAPROFILE, toEntryPointDesc.EpaProfile)
+                       m_CmdLine.AddCmdLineEntry(CCMDLINE_WINDOWTYPE, toEntryPointDesc.WindowType)
                    End If
-                   ACmdLineEntry = m_CmdLine.GetCmdLineEntry("ADDIN")
+                   ACmdLineEntry = m_CmdLine.GetCmdLineEntry(CCMDLINE_ADDIN)
                    If ACmdLineEntry IsNot Nothing Then
                        Dim addinID As String = ACmdLineEntry.Value
                        ' ADDINCol is 1-based, and the first add-in with a matching Id wins.
@@ -145,7 +145,7 @@ Friend Class clsStartupWizard
                        If m_Addin Is Nothing Then
                            PWBOError.Add(CType(PWPO, PWID.IQuaneVelDescriptor), "Cmline argument /ADDIN: Addin not found!")
                        Else
-                           ACmdLineEntry = m_CmdLine.GetCmdLineEntry("UITYPE")
+                           ACmdLineEntry = m_CmdLine.GetCmdLineEntry(CCMDLINE_UITYPE)
                            If ACmdLineEntry IsNot Nothing Then
                                Try
                                    ' Val reads the leading number, so non-numeric text gives 0;
@@ -160,19 +160,19 @@ Friend Class clsStartupWizard
                                ' window is still shown.
                                PWBOError.Add(CType(PWPO, PWID.IQuaneVelDescriptor), "Cmline argument /ADDIN: Cmdline argument UITYPE not found")
                            End If
-                           ACmdLineEntry = m_CmdLine.GetCmdLineEntry("CONFIGSTRING")
+                           ACmdLineEntry = m_CmdLine.GetCmdLineEntry(CCMDLINE_CONFIGSTRING)
                            If ACmdLineEntry IsNot Nothing Then
                                m_UiTypeInfo = ACmdLineEntry.Value
                            End If
-                           ACmdLineEntry = m_CmdLine.GetCmdLineEntry("WINDOWTYPE")
+                           ACmdLineEntry = m_CmdLine.GetCmdLineEntry(CCMDLINE_WINDOWTYPE)
                            If ACmdLineEntry IsNot Nothing Then
                                m_WindowType = ACmdLineEntry.Value
                            End If
-                           ACmdLineEntry = m_CmdLine.GetCmdLineEntry("TEMPLATE")
+                           ACmdLineEntry = m_CmdLine.GetCmdLineEntry(CCMDLINE_TEMPLATE)
                            If ACmdLineEntry IsNot Nothing Then
                                msTempLate = ACmdLineEntry.Value
                                ' EPAPROFILE is read only together with TEMPLATE.
-                               ACmdLineEntry = m_CmdLine.GetCmdLineEntry("EPAPROFILE")
+                               ACmdLineEntry = m_CmdLine.GetCmdLineEntry(CCMDLINE_EPAPROFILE)
                                If ACmdLineEntry IsNot Nothing Then
                                    m_EpaProfile = ACmdLineEntry.Value
                                End If
@@ -256,25 +256,25 @@ Friend Class clsStartupWizard
                        ' trailing space in "Tpl :" and "Epa :". The text after the tag is the
                        ' path, index or key.
                        Dim ActionKz As String = clsStringUtil.NextString(sRet, ":", "", False) & ":"
-                       If ActionKz = "File:" Then
+                       If ActionKz = CWIZ_PREFIX_FILE Then
                            BOk = False
                            PWBOAction.OpenProject(sRet, PWID.QuaneVelEnumSaveMode.VersionMode_Login)
-                       ElseIf ActionKz = "Tpl :" Then
+                       ElseIf ActionKz = CWIZ_PREFIX_TEMPLATE Then
                            BOk = False
                            PWBOAction.OpenProject(sRet, PWID.QuaneVelEnumSaveMode.VersionMode_Login)
-                       ElseIf ActionKz = "Open:" Then
+                       ElseIf ActionKz = CWIZ_PREFIX_PROJECTOPEN Then
                            ' An empty path is passed, and BOk turns False only when OpenProject
                            ' reports True.
                            If PWBOAction.OpenProject("", PWID.QuaneVelEnumSaveMode.VersionMode_Login) Then
                                BOk = False
                            End If
-                       ElseIf ActionKz = "Addi:" Then
+                       ElseIf ActionKz = CWIZ_PREFIX_ADDIN Then
                            ' m_Addin stays Nothing on this path, so the instance is disposed
                            ' below.
                            addinco = CType(MenuAddinCol.Item(Val(sRet), Nothing), PWID.IQuaneVelAddinKernel)
                            Dim AMenuItem As PWID.IQuaneVelMenuItem = CType(NodeCol.Item(Val(sRet), Nothing), PWID.IQuaneVelMenuItem)
                            PWPOUiKernel.ShowModalWindow(CType(addinco, PWID.IQuaneVelDescriptor), AMenuItem.UiTyp, AMenuItem.UiTypInfo)
-                       ElseIf ActionKz = "Epa :" Then
+                       ElseIf ActionKz = CWIZ_PREFIX_ENTRYPOINT Then
                            Dim AProject As clsEntryPointDesc = CType(AddinNodeCol.Item(sRet, Nothing), clsEntryPointDesc)
                            If Not AProject Is Nothing Then
                                For i = 1 To ADDINCol.Count

@@ -109,7 +109,7 @@ Public Class ctrlEmbeddeControlContainer
 
   Public Overridable ReadOnly Property Name() As String Implements PWID.IQuaneVelInfomation.Name
     Get
-      Name = "PW Object"
+      Name = CDEFAULTPWNAME
     End Get
   End Property
 

@@ -85,7 +85,7 @@ Public Class frmAddinManager
 		' checked only for 1.
 		Dim Flag As Integer = IIf(chkLoadOnStart.Checked, 1, 0)
 
-        PWUtil4.clsRegistry.SetRegValue(Microsoft.Win32.Registry.LocalMachine, modGlobalVariables.QuaneVel.LocalMachineRegistryPath, "PWADDIN", ad.Id, Flag)
+        PWUtil4.clsRegistry.SetRegValue(Microsoft.Win32.Registry.LocalMachine, modGlobalVariables.QuaneVel.LocalMachineRegistryPath, CPWADDIN, ad.Id, Flag)
     End Sub
 
 	Private Sub btUnload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btUnload.Click
@@ -242,7 +242,7 @@ Public Class frmAddinManager
 				' Id.
 				If name = "" AndAlso (Not addin Is Nothing) AndAlso TypeOf addin.Addin Is PWID.IQuaneVelInfomation Then
 					name = CType(addin.Addin, PWID.IQuaneVelInfomation).Name
-					If name = "PW Object" Then name = ""
+					If name = CDEFAULTPWNAME Then name = ""
                 End If
 				If name = "" Then name = ad.Id
 
@@ -306,13 +306,13 @@ Public Class frmAddinManager
             addin = GetAddin(ad)
 
             'Status
-			State = PWUtil4.clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, LM_CUU_Path, "PWADDIN", ad.Id, Nothing)
+			State = PWUtil4.clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, LM_CUU_Path, CPWADDIN, ad.Id, Nothing)
 			' If the machine path has no entry for this add-in, fall back to the "State" value
 			' under the add-in's own base path. -1 there means the add-in has no start state, so
 			' an unloaded add-in can be neither loaded nor marked for startup.
-			If State Is Nothing Then State = PWUtil4.clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, ad.RegBasePath & "PWADDIN", ad.Id, "State", -1)
+			If State Is Nothing Then State = PWUtil4.clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, ad.RegBasePath & CPWADDIN, ad.Id, CPWADDIN_STATE, -1)
 			'Schutzstatus
-			Enabled = (PWUtil4.clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, ad.RegBasePath & "PWADDIN", ad.Id, "Protected", 0) = 0)
+			Enabled = (PWUtil4.clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, ad.RegBasePath & CPWADDIN, ad.Id, CPWADDIN_PROTECTED, 0) = 0)
 
 			txtAddin.Text = Item.SubItems(0).Text
 

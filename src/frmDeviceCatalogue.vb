@@ -45,12 +45,12 @@ Friend Class frmDeviceCatalogue
                 Dim sText As String = ""
                 If TypeOf ctrl Is IQuaneVelInfomation Then
                     sText = CType(ctrl, IQuaneVelInfomation).Name
-                    If sText = "PW Object" Then sText = ""
+                    If sText = CDEFAULTPWNAME Then sText = ""
                 End If
                 If sText = "" Then
                     If TypeOf addin Is IQuaneVelInfomation Then
                         sText = CType(addin, IQuaneVelInfomation).Name
-                        If sText = "PW Object" Then sText = ""
+                        If sText = CDEFAULTPWNAME Then sText = ""
                     End If
                 End If
                 If sText = "" Then
@@ -383,7 +383,7 @@ Friend Class frmDeviceCatalogue
     ' *** DO NOT DELETE
     Friend Overrides ReadOnly Property ControlId() As String
         Get
-            Return "{4D7C5625-6687-4dc5-A7F8-B6D5EBDF045C}"
+            Return CCLASSID_WND_DEVICECATALOGUE
         End Get
     End Property
     ' *** DO NOT DELETE

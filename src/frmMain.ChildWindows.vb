@@ -348,17 +348,17 @@ Partial Friend Class frmMain
         ' Only these two type infos are tracked; the result is written to the registry as "1" or
         ' "0" unless in exclusive add-in or sandbox mode.
         Select Case PWPOWindowCol.Item(tmpid).UiTypInfo
-          Case "{4D7C5625-6687-4dc5-A7F8-B6D5EBDF045C}"
+          Case CCLASSID_WND_DEVICECATALOGUE
             catalogVisible = True
-          Case "{6CFE2534-1F78-4b30-AC8F-0A89CAAD974E}"
+          Case CCLASSID_WND_PROJECT
             projectwindowVisible = True
         End Select
       Next
 
       If (Not m_ExclusiveAddinMode And Not SandboxMode) Then
-        clsRegistry.SaveSettingExt(path, "Settings", "frmDeviceCatalogue", _
+        clsRegistry.SaveSettingExt(path, CSETTINGS, "frmDeviceCatalogue", _
           CStr(IIf(catalogVisible, "1", "0")))
-        clsRegistry.SaveSettingExt(path, "Settings", "frmProjectWindow", _
+        clsRegistry.SaveSettingExt(path, CSETTINGS, "frmProjectWindow", _
           CStr(IIf(projectwindowVisible, "1", "0")))
       End If
 
@@ -394,7 +394,7 @@ Partial Friend Class frmMain
           If m_RecentFiles(tmpid) = "" Then
             Exit For
           End If
-          clsRegistry.SaveSettingExt(path, "PREVIOUSFILES", "FILE" & Trim(Str(tmpid)), m_RecentFiles(tmpid))
+          clsRegistry.SaveSettingExt(path, CPREVFILES, CFILE & Trim(Str(tmpid)), m_RecentFiles(tmpid))
         Next
       End If
 

@@ -53,7 +53,7 @@ Partial Friend Class frmMain
         m_CmdLine = cmdline
         ' Only the presence of the EXCLUSIVEADDIN entry counts, not its value, and it is read
         ' before InitializeComponent runs.
-        m_ExclusiveAddinMode = m_CmdLine.GetCmdLineEntry("EXCLUSIVEADDIN") IsNot Nothing
+        m_ExclusiveAddinMode = m_CmdLine.GetCmdLineEntry(CCMDLINE_EXCLUSIVEADDIN) IsNot Nothing
         InitializeComponent()
         'Font entspricht den Einstellungen der Menüschriftart in der Systemsteuerung
         Me.Font = New Font(SystemInformation.MenuFont.FontFamily, SystemInformation.MenuFont.SizeInPoints, FontStyle.Regular, GraphicsUnit.Point)
@@ -521,17 +521,17 @@ Partial Friend Class frmMain
 
         Select Case typinfo
 
-            Case "{6CFE2534-1F78-4b30-AC8F-0A89CAAD974E}"
+            Case CCLASSID_WND_PROJECT
                 pwWin = New frmProject(id)
 
-            Case "{4D7C5625-6687-4dc5-A7F8-B6D5EBDF045C}"
+            Case CCLASSID_WND_DEVICECATALOGUE
                 pwWin = New frmDeviceCatalogue(id)
 
             Case Else
                 Dim uiTyp As QuaneVelEnumUserinterfaceType
                 Dim path As String = "", descriptorId As String = ""
                 Dim printId As String = ExtractPrintWindowId(typinfo, uiTyp, path, descriptorId)
-                If printId = "{8D2A86EF-1841-4522-A559-F160FE8338C8}" Or printId = "{71A9A3FC-C869-4fa9-BA90-02184542424D}" Then
+                If printId = CCLASSID_WND_PRINTPROJECT Or printId = CCLASSID_WND_PRINTDEVICE Then
                     Dim closed As Boolean
                     pwWin = New frmPrint(id, src, typinfo, closed)
                     ' The frmPrint constructor reports through closed that it gave up, and then no

@@ -172,7 +172,7 @@ Partial Friend Class frmMain
                 Dim tempcol As New Collection
                 For index = 1 To menu.Count
                     pwmenuitem = menu.Item(index)
-                    If pwmenuitem.Caption = "-" Then
+                    If pwmenuitem.Caption = CSEPARATOR_CAPTION Then
                         menuitem = New ToolStripSeparator()
                     Else
                         menuitem = New ToolStripMenuItem(pwmenuitem.Caption)
@@ -251,7 +251,7 @@ Partial Friend Class frmMain
                     For index = 1 To menu.Count
                         pwmenuitem = menu.Item(index)
 
-                        If pwmenuitem.Caption = "-" Then
+                        If pwmenuitem.Caption = CSEPARATOR_CAPTION Then
                             menuitem = New ToolStripSeparator()
                         Else
                             menuitem = New ToolStripMenuItem(pwmenuitem.Caption)
@@ -310,7 +310,7 @@ Partial Friend Class frmMain
                 Dim tempcol As New Collection
                 For index = 1 To menu.Count
                     pwmenuitem = menu.Item(index)
-                    If pwmenuitem.Caption = "-" Then
+                    If pwmenuitem.Caption = CSEPARATOR_CAPTION Then
                         menuitem = New ToolStripSeparator()
                     Else
                         menuitem = New ToolStripMenuItem(pwmenuitem.Caption)
@@ -527,7 +527,7 @@ Partial Friend Class frmMain
                     addinmenuflag = True
                     Dim addinMenuItem As ToolStripItem
                     Dim addinMenuItemEntry As IQuaneVelMenuItem = addinmenu.Item(j)
-                    If addinMenuItemEntry.Caption = "-" Then
+                    If addinMenuItemEntry.Caption = CSEPARATOR_CAPTION Then
                         addinMenuItem = New System.Windows.Forms.ToolStripSeparator
                     Else
                         addinMenuItem = New System.Windows.Forms.ToolStripMenuItem(addinMenuItemEntry.Caption)

@@ -771,7 +771,7 @@ Partial Friend Class frmMain
         Try
             ' A missing or non-numeric value gives 0; a failed read leaves the current value. The
             ' memory timer runs only for a count above 0.
-            m_MemoryMessageNodeCount = CInt(Val(clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, QuaneVel.LocalMachineRegistryPath, "PWPO", "MemoryMessageNodeCount", "")))
+            m_MemoryMessageNodeCount = CInt(Val(clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, QuaneVel.LocalMachineRegistryPath, CREGPWPO, "MemoryMessageNodeCount", "")))
         Catch
             '-- Do Nothing in error case
         End Try
@@ -793,7 +793,7 @@ Partial Friend Class frmMain
         ToolStripManager.VisualStylesEnabled = True
 
         ' Get rendermode
-        If clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, QuaneVel.LocalMachineRegistryPath, "PWPO", "RenderMode", "") = "System" Then
+        If clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, QuaneVel.LocalMachineRegistryPath, CREGPWPO, "RenderMode", "") = "System" Then
             ToolStripManager.RenderMode = ToolStripManagerRenderMode.System
         Else
             ToolStripManager.RenderMode = ToolStripManagerRenderMode.Professional
@@ -818,9 +818,9 @@ Partial Friend Class frmMain
         Next
 
 
-        m_ErrorMonitorAddinId = CStr(PWUtil4.clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, RegPath, "ErrorIndicator", "Addin", ""))
-        m_ErrorMonitorAddinUiTyp = CType(PWUtil4.clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, RegPath, "ErrorIndicator", "UiTyp", 0), PWID.QuaneVelEnumUserinterfaceType)
-        m_ErrorMonitorAddinUiTypInfo = CStr(PWUtil4.clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, RegPath, "ErrorIndicator", "UiTypInfo", ""))
+        m_ErrorMonitorAddinId = CStr(PWUtil4.clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, RegPath, CREGERRORINDICATOR, "Addin", ""))
+        m_ErrorMonitorAddinUiTyp = CType(PWUtil4.clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, RegPath, CREGERRORINDICATOR, "UiTyp", 0), PWID.QuaneVelEnumUserinterfaceType)
+        m_ErrorMonitorAddinUiTypInfo = CStr(PWUtil4.clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, RegPath, CREGERRORINDICATOR, "UiTypInfo", ""))
 
         '---- Window is created, disable function for showing the main window later than processing the message queue
         m_FormInit = True
@@ -846,7 +846,7 @@ Partial Friend Class frmMain
         ' Reads FILE1 up to FILE5 into slots 1 to 5 and stops at the first empty value, so a gap
         ' hides every later entry.
         Do
-            Tmp = clsRegistry.GetSettingExt(RegPath, "PREVIOUSFILES", "FILE" & Trim(Str(Cnt)), "")
+            Tmp = clsRegistry.GetSettingExt(RegPath, CPREVFILES, CFILE & Trim(Str(Cnt)), "")
             If Tmp = "" Then Exit Do
             m_RecentFiles(CInt(Cnt)) = Tmp
             Cnt = Cnt + 1
@@ -865,7 +865,7 @@ Partial Friend Class frmMain
 
         ' If not set by program start up then check command line for defaultview
         If DefaultViewFlag = False Then
-            If m_CmdLine.GetCmdLineEntry("DEFAULTVIEW") IsNot Nothing Then
+            If m_CmdLine.GetCmdLineEntry(CCMDLINE_DEFAULTVIEW) IsNot Nothing Then
                 DefaultViewFlag = True
             End If
         End If
@@ -880,7 +880,7 @@ Partial Friend Class frmMain
             DoOnSetParameter()
         End If
 
-        If m_CmdLine.GetCmdLineEntry("PROT") IsNot Nothing Then
+        If m_CmdLine.GetCmdLineEntry(CCMDLINE_PROT) IsNot Nothing Then
             m_FileLog = New clsFileLogging()
         End If
 
@@ -891,21 +891,21 @@ Partial Friend Class frmMain
             End If
         End If
 
-        LastParam = m_CmdLine.GetCmdLineEntry("PROJECT")
+        LastParam = m_CmdLine.GetCmdLineEntry(CCMDLINE_PROJECT)
         ' A PROJECT entry on the command line overrides the reloaded last project.
         If Not (LastParam Is Nothing) Then
             ProjectFile = LastParam.Value
         End If
 
-        LastParam = m_CmdLine.GetCmdLineEntry("TEMPLATE")
+        LastParam = m_CmdLine.GetCmdLineEntry(CCMDLINE_TEMPLATE)
         If Not (LastParam Is Nothing) Then
             TemplateFile = LastParam.Value
         End If
 
         ' Check for exclusive addin mode
-        InfoApp = m_CmdLine.GetCmdLineEntry("MANU")
+        InfoApp = m_CmdLine.GetCmdLineEntry(CCMDLINE_MANU)
         EpApp = m_CmdLine.GetCmdLineEntry("EP")
-        addinApp = m_CmdLine.GetCmdLineEntry("ADDIN")
+        addinApp = m_CmdLine.GetCmdLineEntry(CCMDLINE_ADDIN)
 
         'Set is load layout to prevent DockStateChange Event
         LayoutIsLoading = True
@@ -950,8 +950,8 @@ Partial Friend Class frmMain
             ' Without a saved docking layout, or in default view, the two default frame windows
             ' are opened instead.
             If DockingLoaded = False Then
-                PWPOUiKernel.ShowWindow(Me, QuaneVelEnumUserinterfaceType.eUiTypFrame, "{6CFE2534-1F78-4b30-AC8F-0A89CAAD974E}")
-                PWPOUiKernel.ShowWindow(Me, QuaneVelEnumUserinterfaceType.eUiTypFrame, "{4D7C5625-6687-4dc5-A7F8-B6D5EBDF045C}")
+                PWPOUiKernel.ShowWindow(Me, QuaneVelEnumUserinterfaceType.eUiTypFrame, CCLASSID_WND_PROJECT)
+                PWPOUiKernel.ShowWindow(Me, QuaneVelEnumUserinterfaceType.eUiTypFrame, CCLASSID_WND_DEVICECATALOGUE)
             End If
         End If
 

@@ -215,7 +215,7 @@ Partial Friend Class frmMain
         Dim cptrProgId As String = ""
         ' A predefined catalogue add-in takes precedence. The built-in device selector is used
         ' only when none is found.
-        adn = GetFunctionPredefinedAddIn("CatalogueAdministration", addinId, cptrType, cptrProgId) 'Device Catalog Administration
+        adn = GetFunctionPredefinedAddIn(CREGCATALOGUEADMIN, addinId, cptrType, cptrProgId) 'Device Catalog Administration
         If Not adn Is Nothing Then
             PWPOUiKernel.ShowModalWindow(adn.Addin, cptrType, cptrProgId)
         Else

@@ -423,11 +423,11 @@ Partial Friend Class frmMain
     End Sub
 
     Public Sub mnProjectWindow_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
-        ShowStdWindow(mnProjectWindow, "{6CFE2534-1F78-4b30-AC8F-0A89CAAD974E}", m_WndProject)
+        ShowStdWindow(mnProjectWindow, CCLASSID_WND_PROJECT, m_WndProject)
     End Sub
 
     Public Sub mnCatalogue_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
-        ShowStdWindow(mnCatalogue, "{4D7C5625-6687-4dc5-A7F8-B6D5EBDF045C}", m_WndDeviceCatalogue)
+        ShowStdWindow(mnCatalogue, CCLASSID_WND_DEVICECATALOGUE, m_WndDeviceCatalogue)
     End Sub
 
     '#End Region

@@ -31,8 +31,8 @@ Partial Friend Class frmMain
 
                     ' For these two window classes an existing match is never reused. It is
                     ' unloaded, cuif stays Nothing, and a new window is opened below.
-                    If clsid = "{8D2A86EF-1841-4522-A559-F160FE8338C8}" _
-                    Or clsid = "{71A9A3FC-C869-4fa9-BA90-02184542424D}" Then
+                    If clsid = CCLASSID_WND_PRINTPROJECT _
+                    Or clsid = CCLASSID_WND_PRINTDEVICE Then
                         win.Unload()
                         Exit For
                     End If
@@ -440,7 +440,7 @@ Partial Friend Class frmMain
     Public ReadOnly Property IQuaneVelDescriptor_id() As String Implements PWID.IQuaneVelDescriptor.id
         Get
             ' Fixed id of the main window. ID returns the same value through the interface.
-            Dim hr As String = "{D68A3662-A219-4166-856C-E582C163819E}"
+            Dim hr As String = CCLASSID_WND_MAIN
             Return hr
         End Get
     End Property
@@ -472,11 +472,11 @@ Partial Friend Class frmMain
                 ' ignored.
                 If pwwnd.UiTyp = PWID.QuaneVelEnumUserinterfaceType.pactwuiCustom Then
                     Select Case pwwnd.UiTypInfo
-                        Case "{6CFE2534-1F78-4b30-AC8F-0A89CAAD974E}" ' project window
+                        Case CCLASSID_WND_PROJECT ' project window
                             mnProjectWindow.Checked = True
                             ToolbarItemProject.Checked = True
                             m_WndProject = pwwnd.id
-                        Case "{4D7C5625-6687-4dc5-A7F8-B6D5EBDF045C}" ' catalogue window
+                        Case CCLASSID_WND_DEVICECATALOGUE ' catalogue window
                             mnCatalogue.Checked = True
                             ToolbarItemDeviceCatalogue.Checked = True
                             m_WndDeviceCatalogue = pwwnd.id
@@ -500,10 +500,10 @@ Partial Friend Class frmMain
                     ' Unchecks the same items DoOnAddWindow checks, so the marks follow the
                     ' window's lifetime.
                     Select Case pwwnd.UiTypInfo
-                        Case "{6CFE2534-1F78-4b30-AC8F-0A89CAAD974E}" ' project window
+                        Case CCLASSID_WND_PROJECT ' project window
                             mnProjectWindow.Checked = False
                             ToolbarItemProject.Checked = False
-                        Case "{4D7C5625-6687-4dc5-A7F8-B6D5EBDF045C}" ' catalogue window
+                        Case CCLASSID_WND_DEVICECATALOGUE ' catalogue window
                             mnCatalogue.Checked = False
                             ToolbarItemDeviceCatalogue.Checked = False
                     End Select

@@ -273,7 +273,7 @@ Partial Friend Class frmMain
           sf.LineAlignment = StringAlignment.Near
 
           rc = New RectangleF(pt.X, pt.Y + picBackground.Image.Height, picBackground.Image.Width, spc)
-          .DrawString("supported by", f, b, rc, sf)
+          .DrawString(CSUPPORTEDBY, f, b, rc, sf)
 
           rc.Y = rc.Y + spc
           .DrawString(CompanyStr, f, b, rc, sf)

@@ -251,7 +251,7 @@ Partial Friend Class frmMain
       ' Only the three built-in types are looked up, under the fixed main id and an empty typinfo.
       ' Any other type returns Nothing.
       If typ = PWID.QuaneVelEnumMenuTyp.MNT_TOOLBAR_PROJECT Or typ = PWID.QuaneVelEnumMenuTyp.MNT_TOOLBAR_VIEW Or typ = PWID.QuaneVelEnumMenuTyp.MNT_TOOLBAR_DEVICE Then
-        Return GetToolStrip(modToolStrip.BuildUniqueName("{D68A3662-A219-4166-856C-E582C163819E}", typ, ""))
+        Return GetToolStrip(modToolStrip.BuildUniqueName(CCLASSID_WND_MAIN, typ, ""))
       Else
         Return Nothing
       End If
@@ -284,7 +284,7 @@ Partial Friend Class frmMain
     Dim tbProject As New System.Windows.Forms.ToolStrip()
     tbProject.Text = "Project"
     AddToolStrip(tbProject, "ToolbarProject", PWID.QuaneVelEnumMenuTyp.MNT_TOOLBAR_PROJECT.ToString)
-    m_MainToolbarName = modToolStrip.BuildUniqueName("{D68A3662-A219-4166-856C-E582C163819E}", PWID.QuaneVelEnumMenuTyp.MNT_TOOLBAR_PROJECT, "")
+    m_MainToolbarName = modToolStrip.BuildUniqueName(CCLASSID_WND_MAIN, PWID.QuaneVelEnumMenuTyp.MNT_TOOLBAR_PROJECT, "")
 
     ' Create the 'New File' button
     ToolbarItemNew = New System.Windows.Forms.ToolStripButton("", imgIcons16.Images(C_IMAGEINDEX_NEW), New System.EventHandler(AddressOf mnNew_Click))
@@ -699,7 +699,7 @@ Partial Friend Class frmMain
     m_MenuCol = New PWUtil4.clsCollection
 
     'store unique name of mainmenu
-    m_MainMenuUniqueName = modToolStrip.BuildUniqueName("{D68A3662-A219-4166-856C-E582C163819E}", PWID.QuaneVelEnumMenuTyp.MNT_MAINMENU_FILE, "")
+    m_MainMenuUniqueName = modToolStrip.BuildUniqueName(CCLASSID_WND_MAIN, PWID.QuaneVelEnumMenuTyp.MNT_MAINMENU_FILE, "")
 
     ' ==========================================================
     CreateFileMenu()
@@ -886,7 +886,7 @@ Partial Friend Class frmMain
     If file = "" Then Exit Sub
 
     ' Files whose extension equals tpw, in any case, are never added to the list.
-    If clsFile.GetExtension(file).ToLower = "tpw".ToLower Then
+    If clsFile.GetExtension(file).ToLower = CPWTEMPLATE_EXTENSION.ToLower Then
       Exit Sub
     End If
 

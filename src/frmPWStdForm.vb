@@ -559,7 +559,7 @@ Public Class frmPWStdForm
                                     String.Concat(addin.AddinDesc.RegSection, "\Controls\", Me.ControlId))
               End If
             ElseIf Source.typ = QuaneVelEnumObjectTyp.QuaneVelEnumObjectTypPaCtrl Then
-              m_ctrlinfo.Evaluate(RegRoot & "PWPO", _
+              m_ctrlinfo.Evaluate(RegRoot & CREGPWPO, _
                                   String.Concat("Controls\", Me.UiTypInfo))
             End If
             ' Important for restoring position

@@ -119,9 +119,9 @@ Friend Class frmPrint
         PrintWindowId = ExtractPrintWindowId(typinfo, Uityp, TypinfoExt, m_PrintData)
 
         Select Case PrintWindowId
-            Case "{8D2A86EF-1841-4522-A559-F160FE8338C8}"
+            Case CCLASSID_WND_PRINTPROJECT
                 m_PrintData = GetProjectPrintStream()
-            Case "{71A9A3FC-C869-4fa9-BA90-02184542424D}"
+            Case CCLASSID_WND_PRINTDEVICE
                 ' store common function data
                 Dim isFDTStyle As Boolean
                 Dim Xml As clsXml
@@ -348,7 +348,7 @@ Friend Class frmPrint
 
             ' The project print id selects the QuaneVel stylesheet. Every other id selects the DTM
             ' stylesheet and FDT style, which also decides whether SetLanguage runs in OnLoad.
-            If PrintWindowId = "{8D2A86EF-1841-4522-A559-F160FE8338C8}" Then
+            If PrintWindowId = CCLASSID_WND_PRINTPROJECT Then
                 styleSheet = m_Xsl.LoadXslFile(QuaneVel.XSLTemplatePath & "QuaneVelSTYLE.XSL", "", True)
                 m_fdtstyle = False
             Else

@@ -63,14 +63,14 @@ Friend Class frmPrintSettings
         Dim path As String = QuaneVel.LocalMachineRegistryPath
         For i As Integer = 0 To m_Options.GetUpperBound(0)
             If m_Options(i, 3) = "" OrElse m_Options(i, 3) = style Then
-                Dim value As String = PWUtil4.clsRegistry.GetSettingExt(path, "Settings\Print", m_Options(i, 0), m_Options(i, 2))
+                Dim value As String = PWUtil4.clsRegistry.GetSettingExt(path, CPRINTSETTINGS, m_Options(i, 0), m_Options(i, 2))
                 m_Panel.Controls.Add(New CheckBox With {.Name = m_Options(i, 0), .AutoSize = True,
                     .Text = MainLanguage.GetString("PrintSettings", m_Options(i, 0), m_Options(i, 1)),
                     .Checked = If(i = 0, value = "table", value = "1")})
             End If
         Next
         If Not fdtstyle Then
-            m_DepthIndent.Value = CDec(Val(PWUtil4.clsRegistry.GetSettingExt(path, "Settings\Print", "PrintDepthIndent", "20")))
+            m_DepthIndent.Value = CDec(Val(PWUtil4.clsRegistry.GetSettingExt(path, CPRINTSETTINGS, "PrintDepthIndent", "20")))
             m_Panel.Controls.Add(New Label With {.AutoSize = True, .Text = MainLanguage.GetString("PrintSettings", "PrintDepthIndent", "Einrückung je Ebene (Pixel)")})
             m_Panel.Controls.Add(m_DepthIndent)
         End If
@@ -79,10 +79,10 @@ Friend Class frmPrintSettings
             If TypeOf box Is CheckBox Then
                 Dim value As String = If(CType(box, CheckBox).Checked, "1", "0")
                 If box.Name = "PrintParsView" Then value = If(CType(box, CheckBox).Checked, "table", "list")
-                PWUtil4.clsRegistry.SaveSettingExt(path, "Settings\Print", box.Name, value)
+                PWUtil4.clsRegistry.SaveSettingExt(path, CPRINTSETTINGS, box.Name, value)
             End If
         Next
-        If Not fdtstyle Then PWUtil4.clsRegistry.SaveSettingExt(path, "Settings\Print", "PrintDepthIndent", CStr(m_DepthIndent.Value))
+        If Not fdtstyle Then PWUtil4.clsRegistry.SaveSettingExt(path, CPRINTSETTINGS, "PrintDepthIndent", CStr(m_DepthIndent.Value))
         Return True
     End Function
 End Class

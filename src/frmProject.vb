@@ -10,7 +10,7 @@ Partial Friend Class frmProject
 
     Friend Overrides ReadOnly Property ControlId() As String
         Get
-            Return "{6CFE2534-1F78-4b30-AC8F-0A89CAAD974E}"
+            Return CCLASSID_WND_PROJECT
         End Get
     End Property
 
@@ -41,7 +41,7 @@ Partial Friend Class frmProject
                     ctrlName = CType(ctrlcurr, PWID.IQuaneVelInfomation).Name
                     ' "PW Object" counts as no name, so the add-in's own name is tried next and
                     ' the type name last.
-                    If ctrlName = "PW Object" Then
+                    If ctrlName = CDEFAULTPWNAME Then
                         ctrlName = ""
                     End If
                 End If
@@ -50,7 +50,7 @@ Partial Friend Class frmProject
                 If ctrlName = "" Then
                     If TypeOf aID Is PWID.IQuaneVelInfomation Then
                         ctrlName = CType(aID, PWID.IQuaneVelInfomation).Name
-                        If ctrlName = "PW Object" Then
+                        If ctrlName = CDEFAULTPWNAME Then
                             ctrlName = ""
                         End If
                     End If

@@ -125,7 +125,7 @@ Friend Class frmStart
                     format.Alignment = StringAlignment.Near
                     format.LineAlignment = StringAlignment.Near
                     RClientsize = New RectangleF(0, BackgroundImage.Height, BackgroundImage.Width, companyheight)
-                    ee.DrawString("supported by", font, br, RClientsize, format)
+                    ee.DrawString(CSUPPORTEDBY, font, br, RClientsize, format)
                     RClientsize.Y += companyheight
                     ee.DrawString(CompanyStr, font, br, RClientsize, format)
                 End If

@@ -57,7 +57,7 @@ Module modMain
                 ' Every instance uses this mutex name. The window title searched below carries the
                 ' same GUID, so the two strings must stay in step with the title of the running
                 ' main window.
-                pw_mutex = New System.Threading.Mutex(True, "{37C478DE-3BE0-42E5-8313-F49D0812B26B}", CreatedNew)
+                pw_mutex = New System.Threading.Mutex(True, CSINGLEINSTANCEMUTEXID, CreatedNew)
 
                 If Not CreatedNew Then
                     ' if other instance exists; send the command line to the other instance

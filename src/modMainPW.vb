@@ -55,7 +55,7 @@ Module modMainPW
             ''================================================================================
             '' Read Language file
             ''================================================================================
-            MainLanguage = New clsLanguage(QuaneVel, "PWLNG", "PWHLPGER.CHM", "GER", "Deutsch", 1031)
+            MainLanguage = New clsLanguage(QuaneVel, LANGDESFILE, STDHELPFILE, "GER", "Deutsch", 1031)
 
             ''================================================================================
             '' Base Offer layers
@@ -129,7 +129,7 @@ Module modMainPW
 
                 ''-----------------------------------------------------------------
                 '' check cmdline mode
-                clentry = cmdline.GetCmdLineEntry("SANDBOX")
+                clentry = cmdline.GetCmdLineEntry(CCMDLINE_SANDBOX)
                 If Not clentry Is Nothing Then
                     SandboxMode = True
                 End If
@@ -137,8 +137,8 @@ Module modMainPW
                 ' When EXCLUSIVEADDIN is present, clentry becomes the ADDIN entry, whose value
                 ' names the only add-in to load. Without EXCLUSIVEADDIN, or without an ADDIN
                 ' entry, clentry is Nothing and every add-in is considered.
-                clentry = cmdline.GetCmdLineEntry("EXCLUSIVEADDIN")
-                If Not clentry Is Nothing Then clentry = cmdline.GetCmdLineEntry("ADDIN")
+                clentry = cmdline.GetCmdLineEntry(CCMDLINE_EXCLUSIVEADDIN)
+                If Not clentry Is Nothing Then clentry = cmdline.GetCmdLineEntry(CCMDLINE_ADDIN)
 
                 ''----------------------------------------------------
                 '' load addins if parameters are not available
@@ -164,7 +164,7 @@ Module modMainPW
                     If rtv = 1 Then
                         '' read from registry
                         rtv = PWUtil4.clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, _
-                                    regpath, "PWADDIN", addindesc.Id, Nothing)
+                                    regpath, CPWADDIN, addindesc.Id, Nothing)
                         If rtv Is Nothing Then
                             ' otherwise take default registry parameter
                             rtv = addindesc.AddinState

@@ -90,7 +90,7 @@ Friend Module modOptions
         LoadProgOptions()
 
         ' The last project is read from the same key that SaveOptions writes.
-        LastProject = PWUtil4.clsRegistry.GetSettingExt(QuaneVel.LocalMachineRegistryPath, "Settings", "LastProject", "")
+        LastProject = PWUtil4.clsRegistry.GetSettingExt(QuaneVel.LocalMachineRegistryPath, CSETTINGS, "LastProject", "")
     End Sub
 
     ''' -----------------------------------------------------------------------------
@@ -106,7 +106,7 @@ Friend Module modOptions
             Return
         End If
 
-        PWUtil4.clsRegistry.SaveSettingExt(QuaneVel.LocalMachineRegistryPath, "Settings", "LastProject", projectname)
+        PWUtil4.clsRegistry.SaveSettingExt(QuaneVel.LocalMachineRegistryPath, CSETTINGS, "LastProject", projectname)
 
         SaveProgOptions()
     End Sub

@@ -234,7 +234,7 @@ Module modUseCase
 
     Public Sub PrintProject()
         Dim dummy As String
-        dummy = PWPOUiKernel.ShowWindow(MainForm, QuaneVelEnumUserinterfaceType.cintUIT_DevicePrintModeless, "{8D2A86EF-1841-4522-A559-F160FE8338C8}")
+        dummy = PWPOUiKernel.ShowWindow(MainForm, QuaneVelEnumUserinterfaceType.cintUIT_DevicePrintModeless, CCLASSID_WND_PRINTPROJECT)
     End Sub
 
     Public Function GetProjectPrintStream() As String
@@ -416,7 +416,7 @@ Module modUseCase
 
         nod = Nothing
         add = Nothing
-        subsection = "DeviceSelector"
+        subsection = CREGDEVICESELECTOR
 
         ' A device selector add-in configured in the registry takes precedence over the built-in
         ' dialog.

@@ -49,9 +49,9 @@ Public Class frmUiWindow
         ' source types keep the default ControlInfo(False).
         If src.typ = QuaneVelEnumObjectTyp.QuaneVelEnumObjectTypAddin Then
             Dim clsAW As clsAddinWrapper = CType(ADDINCol.Item(src.id, Nothing), clsAddinWrapper)
-            If clsAW IsNot Nothing Then m_ctrlinfo.Evaluate(clsAW.AddinDesc.RegBasePath & "PWADDIN", clsAW.AddinDesc.RegSection & "\Controls\" & Me.ControlId)
+            If clsAW IsNot Nothing Then m_ctrlinfo.Evaluate(clsAW.AddinDesc.RegBasePath & CPWADDIN, clsAW.AddinDesc.RegSection & "\Controls\" & Me.ControlId)
         ElseIf src.typ = QuaneVelEnumObjectTyp.QuaneVelEnumObjectTypPaCtrl Then
-            m_ctrlinfo.Evaluate(basepath & "PWPO", "Controls\" & typinfo)
+            m_ctrlinfo.Evaluate(basepath & CREGPWPO, "Controls\" & typinfo)
         End If
 
         Dim canSize As Boolean
