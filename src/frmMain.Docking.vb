@@ -252,13 +252,13 @@ Partial Friend Class frmMain
 								' one is cut to 10 plus "...". iWidth 80 gives 2.5, which CInt
 								' rounds to 2, so the tag falls back to its first 3
 								' characters.
-								Dim iSign As Integer = CInt(((CDbl(iWidth) - CTABHEADERWIDTHOFFSET) / 8) / 2)
+								Dim iSign As Integer = CInt(((CDbl(iWidth) - CTABHEADERWIDTHOFFSET) / CAVERAGESYMBWIDTH) / 2)
 								If iSign >= sTag.Length Then
 									pwtabpage.Title = sTag & " " & sCaption
-								ElseIf iSign > 3 Then
+								ElseIf iSign > CCAPTIONPART1MINLENGTH Then
 									pwtabpage.Title = sTag.Substring(0, iSign) & "... " & sCaption
 								Else
-									pwtabpage.Title = sTag.Substring(0, 3) & "... " & sCaption
+									pwtabpage.Title = sTag.Substring(0, CCAPTIONPART1MINLENGTH) & "... " & sCaption
 								End If
 							Else
 								pwtabpage.Title = pwForm.Caption

@@ -270,7 +270,7 @@ Partial Friend Class frmMain
                         ' Only the first 10 child windows get a numbered entry. Every child window
                         ' is still counted, so the "more windows" entry can appear when there are
                         ' more than 10.
-                        If menCount <= 10 Then
+                        If menCount <= CMENU_WINDOW_MAX_COUNT Then
                             'save window
                             pwin = CType(ufrm, PWID.IQuaneVelWindow)
                             'save current window-ID
@@ -294,8 +294,8 @@ Partial Friend Class frmMain
                 End If
             Next
             'Flags for limited list
-            mnAdditionalWindowsSep.Visible = (menCount > 10)
-            mnAdditionalWindows.Visible = (menCount > 10)
+            mnAdditionalWindowsSep.Visible = (menCount > CMENU_WINDOW_MAX_COUNT)
+            mnAdditionalWindows.Visible = (menCount > CMENU_WINDOW_MAX_COUNT)
             ' The separator is shown only when at least one child window is listed.
             mnWindowListSep.Visible = (menCount > 0)
             TraceOut()

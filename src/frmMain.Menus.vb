@@ -594,14 +594,14 @@ Partial Friend Class frmMain
                         ' At most 10 profiles are listed. With 12 non-default profiles, 1 to 10
                         ' are shown and the rest can only be reached through the load dialog added
                         ' below.
-                        If counterNonDefaultProfiles >= 10 Then
+                        If counterNonDefaultProfiles >= CMENU_PROFILE_MAX_COUNT Then
                             Exit For
                         End If
                     End If
                 Next
 
                 'Should there be more than 10 non-default profiles present
-                If ProfileCol.NonDefaultProfilesCount > 10 Then
+                If ProfileCol.NonDefaultProfilesCount > CMENU_PROFILE_MAX_COUNT Then
                     ' This test uses NonDefaultProfilesCount, not the number of items listed, to
                     ' decide whether the "more profiles" entry appears.
                     menuItemProfileN = New ToolStripSeparator

@@ -365,13 +365,13 @@ Partial Friend Class frmMain
           mnProfileN = ToolbarItemProfiles.DropDownItems.Add(i.ToString & "  " & profilename, Nothing, AddressOf mnProfileN_Click)
           mnProfileN.Tag = profilename
 
-          If i >= 10 Then Exit For
+          If i >= CMENU_PROFILE_MAX_COUNT Then Exit For
         End If
       Next ix
 
       ' With more than ten non-default profiles, a separator and a "more profiles" entry follow.
       ' Example: 12 non-default profiles give entries 1 to 10, the separator and that entry.
-      If ProfileCol.NonDefaultProfilesCount > 10 Then
+      If ProfileCol.NonDefaultProfilesCount > CMENU_PROFILE_MAX_COUNT Then
         mnProfileN = New System.Windows.Forms.ToolStripSeparator
         ToolbarItemProfiles.DropDownItems.Add(mnProfileN)
 
