@@ -25,13 +25,13 @@ Public Class clsAddinDesc
         ' Only when the section entry is absent is the per-id State value read; -1 matches the
         ' field's initial state.
         If lostate Is Nothing Then
-            lostate = clsRegistry.GetRegValue(Registry.LocalMachine, regbasepath & "\PWADDIN", id, CPWADDIN_STATE, -1)
+            lostate = clsRegistry.GetRegValue(Registry.LocalMachine, regbasepath & "\PWADDIN", id, CPWADDIN_STATE, CPWADDIN_DISABLE_LOCK)
 
         End If
         ' The empty value name reads the section's unnamed default value.
         m_Name = clsRegistry.GetRegValue(Registry.LocalMachine, regbasepath & "\PWADDIN", regsection, "", "")
         ' Only a stored 1 counts as protected; any other value, or none, does not.
-        m_ProtectedFlag = (clsRegistry.GetRegValue(Registry.LocalMachine, regbasepath & "\PWADDIN", regsection, CPWADDIN_PROTECTED, 0) = 1)
+        m_ProtectedFlag = (clsRegistry.GetRegValue(Registry.LocalMachine, regbasepath & "\PWADDIN", regsection, CPWADDIN_PROTECTED, CPWADDIN_NO) = CPWADDIN_YES)
         m_Manufacturer = clsRegistry.GetRegValue(Registry.LocalMachine, regbasepath & "\PWADDIN", regsection, CPWADDIN_MANUFACTURER, "")
 
         m_Id = id

@@ -83,7 +83,7 @@ Public Class frmAddinManager
 		ad = CType(Item.Tag, clsAddinDesc)
 		' 1 = load at startup, 0 = don't. UpdateSelectedItem reads this back and shows the box
 		' checked only for 1.
-		Dim Flag As Integer = IIf(chkLoadOnStart.Checked, 1, 0)
+		Dim Flag As Integer = IIf(chkLoadOnStart.Checked, CPWADDIN_ENABLE, CPWADDIN_DISABLE)
 
         PWUtil4.clsRegistry.SetRegValue(Microsoft.Win32.Registry.LocalMachine, modGlobalVariables.QuaneVel.LocalMachineRegistryPath, CPWADDIN, ad.Id, Flag)
     End Sub
@@ -310,9 +310,9 @@ Public Class frmAddinManager
 			' If the machine path has no entry for this add-in, fall back to the "State" value
 			' under the add-in's own base path. -1 there means the add-in has no start state, so
 			' an unloaded add-in can be neither loaded nor marked for startup.
-			If State Is Nothing Then State = PWUtil4.clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, ad.RegBasePath & CPWADDIN, ad.Id, CPWADDIN_STATE, -1)
+			If State Is Nothing Then State = PWUtil4.clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, ad.RegBasePath & CPWADDIN, ad.Id, CPWADDIN_STATE, CPWADDIN_DISABLE_LOCK)
 			'Schutzstatus
-			Enabled = (PWUtil4.clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, ad.RegBasePath & CPWADDIN, ad.Id, CPWADDIN_PROTECTED, 0) = 0)
+			Enabled = (PWUtil4.clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, ad.RegBasePath & CPWADDIN, ad.Id, CPWADDIN_PROTECTED, CPWADDIN_NO) = CPWADDIN_NO)
 
 			txtAddin.Text = Item.SubItems(0).Text
 
@@ -324,8 +324,8 @@ Public Class frmAddinManager
 				btUnload.Enabled = Enabled
 				CanUserChangeState = True
 			Else
-				btLoad.Enabled = Not (State = -1) And Enabled
-				CanUserChangeState = Not (State = -1)
+				btLoad.Enabled = Not (State = CPWADDIN_DISABLE_LOCK) And Enabled
+				CanUserChangeState = Not (State = CPWADDIN_DISABLE_LOCK)
             End If
 			chkLoadOnStart.Enabled = CanUserChangeState And Enabled
 
@@ -342,7 +342,7 @@ Public Class frmAddinManager
 
 			' Setting Checked raises CheckedChanged. m_ChangeBlocked is still True here, so the
 			' handler does not write this value back to the registry.
-			chkLoadOnStart.Checked = (State = 1)
+			chkLoadOnStart.Checked = (State = CPWADDIN_ENABLE)
 
 			m_ChangeBlocked = False
         End If
