@@ -8,7 +8,7 @@ Public MustInherit Class ViewBase
     Private ReadOnly m_Id As String = Guid.NewGuid().ToString("B").ToUpper()
     Private m_Language As Integer
     Protected Addin As AddinKernel
-    Protected Events As IQuaneVelControlEvents
+    Protected ControlEvents As IQuaneVelControlEvents
 
     Protected ReadOnly Property Kernel() As IQuaneVelKernel
         Get
@@ -20,7 +20,7 @@ Public MustInherit Class ViewBase
         Addin = TryCast(source, AddinKernel)
         If Addin Is Nothing Then Addin = AddinKernel.Current
         If Addin Is Nothing OrElse Addin.UiKernel Is Nothing Then Return False
-        Me.Events = events
+        ControlEvents = events
         Start()
         Return True
     End Function
@@ -127,7 +127,7 @@ Public Class ProjectView
         Return found(0)
     End Function
 
-    Private Sub Refresh(ByVal id As String)
+    Private Sub RefreshNode(ByVal id As String)
         Dim item As TreeNode = Find(id)
         If item IsNot Nothing Then item.Text = NodeText(CType(item.Tag, IQuaneVelProjectNode))
     End Sub
@@ -175,19 +175,19 @@ Public Class ProjectView
     End Sub
 
     Public Sub OnConnectNode(ByVal id As String) Implements IQuaneVelProjectEvents.OnConnectNode
-        Refresh(id)
+        RefreshNode(id)
     End Sub
 
     Public Sub OnDisconnectNode(ByVal id As String) Implements IQuaneVelProjectEvents.OnDisconnectNode
-        Refresh(id)
+        RefreshNode(id)
     End Sub
 
     Public Sub OnUploadNode(ByVal id As String, ByVal success As Boolean) Implements IQuaneVelProjectEvents.OnUploadNode
-        Refresh(id)
+        RefreshNode(id)
     End Sub
 
     Public Sub OnDownloadNode(ByVal id As String, ByVal success As Boolean) Implements IQuaneVelProjectEvents.OnDownloadNode
-        Refresh(id)
+        RefreshNode(id)
     End Sub
 
     Public Sub OnSaveProjectNode(ByVal id As String, ByVal success As Boolean) Implements IQuaneVelProjectEvents.OnSaveProjectNode
@@ -334,7 +334,7 @@ Public Class PlantView
     End Property
 
     Protected Overrides Sub Start()
-        Events.Caption = "Anlage"
+        ControlEvents.Caption = "Anlage"
         Timer_Tick(Nothing, EventArgs.Empty)
         m_Timer.Start()
     End Sub
@@ -405,7 +405,7 @@ Public Class InfoView
     Inherits ViewBase
 
     Protected Overrides Sub Start()
-        Events.Caption = "Ansichten - Info"
+        ControlEvents.Caption = "Ansichten - Info"
         Size = New Size(320, 120)
         Controls.Add(New Label With {.Dock = DockStyle.Fill, .Padding = New Padding(8),
             .Text = Addin.Name & " " & Addin.version & vbCrLf & Addin.Description & vbCrLf & Addin.Company})
@@ -419,7 +419,7 @@ Public Class OptionsView
     Private ReadOnly m_ShowTag As New CheckBox With {.Text = "Tag im Projektbaum anzeigen", .AutoSize = True, .Location = New Point(12, 12)}
 
     Protected Overrides Sub Start()
-        Events.Caption = "Ansichten - Optionen"
+        ControlEvents.Caption = "Ansichten - Optionen"
         Size = New Size(320, 80)
         m_ShowTag.Checked = ProjectView.ShowTag
         AddHandler m_ShowTag.CheckedChanged, AddressOf ShowTag_CheckedChanged
