@@ -250,7 +250,7 @@ Public Class clsAddinWrapper
                         AddHandler newMenu.Click, AddressOf Menu_Click
                     End If
 
-                    With CType(newMenu, ToolStripItem)
+                    With newMenu
                         .Enabled = pItem.Enabled
                         If Not IsNothing(pItem.Icon) Then
                             .Image = MainForm.FormatImage(pItem.Icon.ToBitmap)

@@ -20,7 +20,7 @@ Public Class clsShowMessageBoxAllowedEventArgs
 	Public Sub New(ByVal source As PWID.IQuaneVelDescriptor, ByVal message As String, _
                  ByVal messagereturn As PWID.QuaneVelEnumMessageReturn, ByVal title As String, _
         ByVal typ As PWID.QuaneVelEnumMessageTypes)
-		m_Source = CType(source, PWID.IQuaneVelDescriptor)
+		m_Source = source
            m_Message = message
            m_MessageReturn = messagereturn
            m_Title = title

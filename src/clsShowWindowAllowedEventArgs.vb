@@ -16,7 +16,7 @@ Public Class clsShowWindowAllowedEventArgs
 	Private m_TypInfo As String
 
 	Public Sub New(ByVal source As PWID.IQuaneVelDescriptor, ByVal uityp As PWID.QuaneVelEnumUserinterfaceType, ByVal typinfo As String)
-		m_Source = CType(source, PWID.IQuaneVelDescriptor)
+		m_Source = source
 		m_UiTyp = uityp
 		m_TypInfo = typinfo
 	End Sub

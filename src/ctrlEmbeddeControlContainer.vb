@@ -273,7 +273,7 @@ Public Class ctrlEmbeddeControlContainer
             If m_PWCtrl IsNot Nothing Then
                 ' A control that fails Initialise is dropped without being added, and the method
                 ' returns False.
-                If m_PWCtrl.Initialise(Me, CType(m_Source, PWID.IQuaneVelDescriptor), m_UiTyp, m_UiTypInfo) Then
+                If m_PWCtrl.Initialise(Me, m_Source, m_UiTyp, m_UiTypInfo) Then
                     Dim winctrl As System.Windows.Forms.Control
                     Me.Controls.Add(CType(m_PWCtrl, System.Windows.Forms.Control))
                     winctrl = CType(m_PWCtrl, System.Windows.Forms.Control)
