@@ -1407,9 +1407,7 @@ Public Class clsPWPO
 
 
   Public Function RemoveProjectNodeValid(ByVal refid As String, ByVal id As String) As Boolean Implements IQuaneVelProjectEvents.RemoveProjectNodeValid
-    Dim valid As Boolean = True
-
-    Return valid
+    Return True
   End Function
 
   Public Sub OnMoveProjectNode(ByVal id As String, ByVal newparentid As String, ByVal oldparentid As String) Implements IQuaneVelProjectEvents.OnMoveProjectNode

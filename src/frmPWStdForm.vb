@@ -514,8 +514,7 @@ Public Class frmPWStdForm
 
   Public Overridable Property Caption() As String Implements PWID.IQuaneVelWindow.Caption
     Get
-      Dim myCaption As String = m_Caption
-      Return myCaption
+      Return m_Caption
     End Get
     Set(ByVal Value As String)
       ' Setting Text calls OnTextChanged, which copies Text back into m_Caption and refreshes

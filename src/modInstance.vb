@@ -126,14 +126,11 @@ Module modInstance
     Public Function SwitchToProcessInstance(ByVal proc As Process, ByVal cmdline As String) As Boolean
 
         Dim hwnd As IntPtr
-        Dim rtv As Boolean = False
 
         ' MainWindowHandle is zero when the process has no main window. In that case False is
         ' returned and nothing is sent.
         hwnd = proc.MainWindowHandle
-        rtv = SwitchToWindowInstance(hwnd, cmdline)
-
-        Return rtv
+        Return SwitchToWindowInstance(hwnd, cmdline)
     End Function
 
     ''---------------------------------------------------------
